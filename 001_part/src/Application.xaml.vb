@@ -1,0 +1,4 @@
+Class Application
+    Inherits Windows.Application
+
+End Class

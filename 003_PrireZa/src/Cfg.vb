@@ -1,0 +1,27 @@
+Imports Newtonsoft.Json
+Module Cfg
+    Private Sub GetJsonFont()
+        Try
+            Com.FontLibTmp = JsonConvert.DeserializeObject(Of List(Of RalnoLio.Ziti))(New CyvoTo.MyJson With {.Key = GetFileMd5Code(AppDomain.CurrentDomain.BaseDirectory & "\" & Com.CheckF), .Obj = Com.FontLib, .Path = AppDomain.CurrentDomain.BaseDirectory & "\" & Com.FontMdb}.ReadJsonD)
+            For i As Integer = 0 To Com.FontLibTmp.Count - 1
+                Com.FontLibTmp(i).Path = Com.FontLibTmp(i).Path.Replace("D:\VS2017\WPF\RennoVex\RennoVex\bin\Release\", AppDomain.CurrentDomain.BaseDirectory)
+            Next
+        Catch ex As Exception
+            MsgBox(ex.Message.ToString)
+        End Try
+    End Sub
+    Function GetFileMd5Code(filePath As String) As String
+        Dim strb As New Text.StringBuilder
+        Using Md5Hash As System.Security.Cryptography.MD5CryptoServiceProvider = New System.Security.Cryptography.MD5CryptoServiceProvider
+            System.IO.File.Copy(filePath, filePath & Convert.ToString("e"))
+            Using fs As New System.IO.FileStream(filePath & Convert.ToString("e"), System.IO.FileMode.Open)
+                Dim btData As Byte() = Md5Hash.ComputeHash(fs)
+                For i As Integer = 0 To btData.Length - 1
+                    strb.Append(btData(i).ToString("x2"))
+                Next
+            End Using
+            System.IO.File.Delete(filePath & Convert.ToString("e"))
+        End Using
+        Return strb.ToString
+    End Function
+End Module

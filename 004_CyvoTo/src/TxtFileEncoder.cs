@@ -1,0 +1,9 @@
+using Microsoft.JScript;
+using Microsoft.JScript.Vsa;
+
+namespace CyvoTo
+{
+    public class TxtFileEncoder
+    {
+    }
+}

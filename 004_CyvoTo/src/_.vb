@@ -1,0 +1,28 @@
+Imports System.Windows
+
+Namespace CyvoTo
+Public Class 纸
+    Enum 单位
+        CM
+        MM
+        PX
+        IC
+    End Enum
+    Enum 纸型
+        A3
+        A4
+        A5
+        B5
+        K8
+        K16
+        XX
+    End Enum
+    Property 纸张 As 纸型 = 纸型.A4
+    ''' <summary>
+    ''' Width and height are in the unit named by 标准, which defaults to MM.
+    ''' </summary>
+    Property 尺寸 As Size = New Size(210, 296)
+    Property 标准 As 单位 = 单位.MM
+    Property 像素 As Size = New Size(1, 1)
+End Class
+End Namespace

@@ -1,0 +1,2 @@
+Partial Class CpBox
+End Class

@@ -1,0 +1,3 @@
+Public Class Aligli
+
+End Class

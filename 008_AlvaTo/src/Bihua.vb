@@ -1,0 +1,2 @@
+Public Class Bihua
+End Class

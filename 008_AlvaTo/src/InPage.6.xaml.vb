@@ -1,0 +1,4 @@
+Partial Public Class InPage
+    Inherits System.Windows.Controls.UserControl
+
+End Class

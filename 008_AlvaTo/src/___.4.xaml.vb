@@ -1,0 +1,3 @@
+Partial Public Class 文本框
+
+End Class
