@@ -184,7 +184,7 @@ Public Class 矢量化2404
                 Dim y As 曲线 = x(l)
                 If l = 0 Then myNewFigure.StartPoint = 两位坐标(New Windows.Point(y.起点.X, y.起点.Y))
                 ' A Line curve adds segments to both its start and its end point.
-                If y.类型 = 曲线类型.Line Then
+                If y.类型 = 曲线类型.线段 Then
                     myNewFigure.Segments.Add(New LineSegment(两位坐标(New Windows.Point(y.起点.X, y.起点.Y)), True))
                     myNewFigure.Segments.Add(New LineSegment(两位坐标(New Windows.Point(y.终点.X, y.终点.Y)), True))
                 Else

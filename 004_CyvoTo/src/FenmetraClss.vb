@@ -530,7 +530,7 @@ Public Class PDF2024
 
 
                 Using ms As New MemoryStream()
-                    Ilist(x).Btm.Save(ms, Drawing.Imaging.ImageFormat.Png)
+                    Ilist(x).Btm.Save(ms, System.Drawing.Imaging.ImageFormat.Png)
                     ' Rewind so XImage reads the PNG from its first byte.
                     ms.Position = 0
                     Dim logo = XImage.FromStream(ms)

@@ -2,7 +2,7 @@ Namespace CyvoTo
 ''' <summary>
 ''' Trigonometry on degrees; each function converts through AtoR first.
 ''' </summary>
-Public Class Triangle
+Partial Public Class Triangle
     ''' <summary>
     ''' 角度转弧度
     ''' </summary>

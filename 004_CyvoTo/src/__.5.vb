@@ -101,8 +101,8 @@ Namespace CyvoTo
         ''' Reflects P1 through P0 (2·P0 − P1). For P1 (1,2) and P0 (3,3), the result is (5,4).
         ''' </summary>
         Private Shared Function 对称点(ByVal P1 As Point, ByVal P0 As Point) As Point
-            Dim V1 As Vector = P1
-            Dim V0 As Vector = P0
+            Dim V1 As Windows.Vector = P1
+            Dim V0 As Windows.Vector = P0
             Return V0 + V0 - V1
         End Function
         Public Class 综合
@@ -242,7 +242,7 @@ Namespace CyvoTo
                 End Try
             End Sub
             Private Function GetBezierPoint1(ByVal T As Single, ByVal Points As List(Of Point)) As Point
-                Dim AryVectors(Points.Count - 1) As Vector
+                Dim AryVectors(Points.Count - 1) As Windows.Vector
                 For I As Integer = 0 To Points.Count - 1
                     AryVectors(I) = Points.Item(I)
                 Next
@@ -251,14 +251,14 @@ Namespace CyvoTo
             End Function
 
             Private Function GetBezierPoint2(ByVal T As Single, ByVal Points As List(Of Point)) As Point
-                Dim AryVectors(Points.Count - 1) As Vector
+                Dim AryVectors(Points.Count - 1) As Windows.Vector
                 For I As Integer = 0 To Points.Count - 1
                     AryVectors(I) = Points.Item(I)
                 Next
                 GetBezierPoint2 = Math.Pow(1 - T, 2) * AryVectors(0) + 2 * T * (1 - T) * AryVectors(1) + Math.Pow(T, 2) * AryVectors(2)
             End Function
             Private Function GetBezierPoint3(ByVal T As Single, ByVal Points As List(Of Point)) As Point
-                Dim AryVectors(Points.Count - 1) As Vector
+                Dim AryVectors(Points.Count - 1) As Windows.Vector
                 For I As Integer = 0 To Points.Count - 1
                     AryVectors(I) = Points.Item(I)
                 Next
@@ -292,7 +292,7 @@ Namespace CyvoTo
                 RaiseEvent 返回点集(点集)
             End Sub
             Public Function GetBezierPoint(ByVal T As Single) As Point
-                Dim AryVectors(Points.Length - 1) As Vector
+                Dim AryVectors(Points.Length - 1) As Windows.Vector
                 For I As Integer = 0 To Points.Length - 1
                     AryVectors(I) = Points(I)
                 Next

@@ -12,6 +12,7 @@ Namespace CyvoTo
 ''' copy, so the bitmap passed in is never written to.
 ''' </summary>
 Public Class 颜色
+    Inherits ColorFn
 
     ''' <summary>
     ''' These shared brushes are not frozen. A change made through any of them reaches every user,

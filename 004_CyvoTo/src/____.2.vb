@@ -54,7 +54,7 @@ Public Class 新矢量化
             ' VB "/" divides as Double, so a threshold of 128 gives about 0.502.
             Treshold = 阈值 / 255
             curveoptimizing = 优化
-            Potrace.turnpolicy = 歧意
+            mPotrace.Potrace.turnpolicy = 歧意
             Clear()
             曲线.Clear()
             Potrace_Trace(原片, 曲线, False)
