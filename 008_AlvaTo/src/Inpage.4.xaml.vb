@@ -11,9 +11,8 @@ Partial Public Class InPage
 
     ''' <summary>
     ''' InPage holds one routine per copybook preset. Each routine writes its settings into newp and
-    ''' then raises ReActionEvent with it. The presets differ only in the values they write.
+    ''' then raises ReAction with it. The presets differ only in the values they write.
     ''' </summary>
-    Public Event ReActionEvent As ReActionEventHandler       '定义事件
 #Region "硬笔楷书模板"
 
     '----------------------------------------------------------------
@@ -52,7 +51,7 @@ Partial Public Class InPage
         newp.Csize = New Size(60, 50)
         newp.Ziyang = "实心字"
         newp.Fsize = 62 '抄本，描红，白影字，描红，抄红字大小一致，让易字格四线三格一致
-        RaiseEvent ReActionEvent(newp)
+        RaiseEvent ReAction(newp)
     End Sub
     '----------------------------------
     Private Sub muban2019101901()
@@ -78,7 +77,7 @@ Partial Public Class InPage
         Catch ex As Exception
             Trace.WriteLine(ex.ToString())
         End Try
-        RaiseEvent ReActionEvent(newp)
+        RaiseEvent ReAction(newp)
     End Sub
     '2019.11.17模板
     Private Sub muban2019111701()
@@ -104,7 +103,7 @@ Partial Public Class InPage
             newp.Wop = 50
             newp.Tcolor = New SolidColorBrush(System.Windows.Media.Color.FromRgb(255, 0, 0))
             newp.Content = "锄禾日当午汗滴禾下土"
-            RaiseEvent ReActionEvent(newp)
+            RaiseEvent ReAction(newp)
         Catch ex As Exception
             Trace.WriteLine(ex.ToString())
         End Try
@@ -128,7 +127,7 @@ Partial Public Class InPage
         newp.Dige = "米字格"
         newp.Tcolor = 颜色.笔刷(颜色.中国.丹)
         newp.Content = "易字帖 孙红雷 张艺兴 王迅黄渤黄磊"
-        RaiseEvent ReActionEvent(newp)
+        RaiseEvent ReAction(newp)
     End Sub
     Private Sub muban20190112402()  ' //1行单字+1行字帖模板
         newp.Snum = 1
@@ -146,7 +145,7 @@ Partial Public Class InPage
         newp.Tcolor = 颜色.笔刷(颜色.中国.丹)
         newp.Dige = "米字格"
         newp.Content = "易字帖"
-        RaiseEvent ReActionEvent(newp)
+        RaiseEvent ReAction(newp)
     End Sub
     '2020.04.04模板
     Private Sub muban2020040400()
@@ -175,7 +174,7 @@ Partial Public Class InPage
         newp.Csize = New Size(60, 50)
         newp.Ziyang = "实心字"
         newp.Fsize = 62 '抄本，描红，白影字，描红，抄红字大小一致，让易字格四线三格一致
-        RaiseEvent ReActionEvent(newp)
+        RaiseEvent ReAction(newp)
     End Sub
     '2021.09.05模板
     Private Sub muban2021090500()
@@ -217,7 +216,7 @@ Partial Public Class InPage
         newp.Csize = New Size(55, 55)
         newp.Ziyang = "实心字"
         newp.Fsize = 50 '抄本，描红，白影字，描红，抄红字大小一致，让易字格四线三格一致
-        RaiseEvent ReActionEvent(newp)
+        RaiseEvent ReAction(newp)
     End Sub
     '2021.03.01模板  单字田字格
     Private Sub muban2021030100()   '//自动生成一行三格临摹本
@@ -246,7 +245,7 @@ Partial Public Class InPage
         newp.Csize = New Size(60, 60)
         newp.Ziyang = "实心字"
         newp.Fsize = 50 '抄本，描红，白影字，描红，抄红字大小一致，让易字格四线三格一致
-        RaiseEvent ReActionEvent(newp)
+        RaiseEvent ReAction(newp)
     End Sub
     Private Sub muban2021042100()
         newp.Font = Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\楷体.ttf")(0)   '20191015初次加入
@@ -275,7 +274,7 @@ Partial Public Class InPage
         newp.LTG = New Size(1 * 打印纸.Dpi / 2.54 - 10, 2 * 打印纸.Dpi / 2.54 - 10)    '页内留白20单位
         newp.Ziyang = "实心字"
         newp.Fsize = 45 '抄本，描红，白影字，描红，抄红字大小一致，让易字格四线三格一致
-        RaiseEvent ReActionEvent(newp)
+        RaiseEvent ReAction(newp)
     End Sub
     Private Sub muban2021042101()
         newp.Font = Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\楷体.ttf")(0)   '20191015初次加入
@@ -303,7 +302,7 @@ Partial Public Class InPage
         newp.LTG = New Size(1 * 打印纸.Dpi / 2.54 - 10, 2 * 打印纸.Dpi / 2.54 - 10)    '页内留白20单位
         newp.Ziyang = "实心字"
         newp.Fsize = 42 '抄本，描红，白影字，描红，抄红字大小一致，让易字格四线三格一致
-        RaiseEvent ReActionEvent(newp)
+        RaiseEvent ReAction(newp)
     End Sub
     '--空白格练习---处理的是文本
     Private Sub muban_kongbi00()
@@ -332,7 +331,7 @@ Partial Public Class InPage
         newp.LTG = New Size(1 * 打印纸.Dpi / 2.54 - 10, 2 * 打印纸.Dpi / 2.54 - 10)    '页内留白20单位
         newp.Ziyang = "实心字"
         newp.Fsize = 50   '抄本，描红，白影字，描红，抄红字大小一致，让易字格四线三格一致
-        RaiseEvent ReActionEvent(newp)
+        RaiseEvent ReAction(newp)
     End Sub
     Private Sub muban_kongbi02()   '空白格
         ' The Style written here is not the routine's own name, unlike most presets. Keep it as it
@@ -364,7 +363,7 @@ Partial Public Class InPage
         newp.XYN = New Size(paperSize.Width + 20, paperSize.Height + 20)
         newp.LTG = New Size(1 * 打印纸.Dpi / 2.54 - 10, 2 * 打印纸.Dpi / 2.54 - 10)    '页内留白20单位
         newp.Ziyang = "实心字"
-        RaiseEvent ReActionEvent(newp)
+        RaiseEvent ReAction(newp)
     End Sub
     Private Sub muban_kongbi05()   '空白格
         newp.Font = Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\楷体.ttf")(0)   '20191015初次加入
@@ -392,7 +391,7 @@ Partial Public Class InPage
         newp.LTG = New Size(1 * 打印纸.Dpi / 2.54 - 10, 2 * 打印纸.Dpi / 2.54 - 10)    '页内留白20单位
         newp.Ziyang = "实心字"
         newp.Fsize = 50   '抄本，描红，白影字，描红，抄红字大小一致，让易字格四线三格一致
-        RaiseEvent ReActionEvent(newp)
+        RaiseEvent ReAction(newp)
     End Sub
     Private Sub muban_ceshi00()   '用于测试新功能
         ' Fsize is set here, but Font and Zuju come from this routine's own assignments.
@@ -424,7 +423,7 @@ Partial Public Class InPage
         newp.XYN = New Size(paperSize.Width + 20, paperSize.Height + 20)
         newp.LTG = New Size(1 * 打印纸.Dpi / 2.54 - 10, 2 * 打印纸.Dpi / 2.54 - 10)    '页内留白20单位
         newp.Ziyang = "实心字"
-        RaiseEvent ReActionEvent(newp)
+        RaiseEvent ReAction(newp)
     End Sub
 
     '用于测试InPages的新特性
@@ -458,7 +457,7 @@ Partial Public Class InPage
         newp.XYN = New Size(paperSize.Width + 20, paperSize.Height + 20)
         newp.LTG = New Size(1 * 打印纸.Dpi / 2.54 - 10, 2 * 打印纸.Dpi / 2.54 - 10)    '页内留白20单位
         newp.Ziyang = "实心字"
-        RaiseEvent ReActionEvent(newp)
+        RaiseEvent ReAction(newp)
     End Sub
 #End Region
 
@@ -496,7 +495,7 @@ Partial Public Class InPage
         newp.WaiKuang = 2
         newp.Tcolor = 颜色.笔刷(颜色.中国.品红)
         newp.Content = "衣服 脱掉 果冻 解冻 冻冰 小溪 溪水 棉花 棉衣 棉被 打探zhi 探头 探身 探亲 摇头 摇动 田野 野草 野花 野外 原野 视野 野生 躲开 躲闪 讲解 理解 解放 解开 分解 了解 一知半解 枝条解冻的小溪丁丁冬冬，那是春天的琴声  未来 未知 追赶 追问 追求 追寻 书店 店员 花店 干枯 枯草 枯黄 烧火 发烧 烧水 光荣 荣幸 荣华 白菜 青菜 菜园 住宿 徐徐上升 清风徐来 前所未有 井冈山 山冈 世界 世上 边界 轰动 轰走 轰响 竹笋 笋芽 豆芽 大喊 呼喊 喊叫 外界 喊声 欢呼 呼叫 呼吸 叫唤 呼唤 呼风唤雨 鸟语花香 春色满园 欢声笑语"
-        RaiseEvent ReActionEvent(newp)
+        RaiseEvent ReAction(newp)
     End Sub
     Private Sub touming()   '用于测试新功能
         newp.WaiKuang = 0
@@ -527,7 +526,7 @@ Partial Public Class InPage
         newp.JianJu = -1
         newp.Tcolor = 颜色.笔刷(颜色.中国.品红)
         newp.Content = "易字帖"
-        RaiseEvent ReActionEvent(newp)
+        RaiseEvent ReAction(newp)
     End Sub
 
 #End Region

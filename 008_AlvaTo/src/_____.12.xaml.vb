@@ -23,6 +23,11 @@ Partial Public Class 模板生成器
         ' SignLi sends the clicked label as JSON in 信息. The table-row handler below receives the
         ' plain name instead.
         Dim L = JsonConvert.DeserializeObject(Of RalnoLio.Label)(编号.信息)
+        ' The eye on a row reports its new Show state; St_ReLabel applies it and redraws the table.
+        If 指令 = 模板.单元事件.实时流值接入 Then
+            St_ReLabel("E", L)
+            Return
+        End If
         Dim F = 功能.列表.Find(Function(x) x.名称 = L.Content)
         If F IsNot Nothing Then
             单项 = F
