@@ -1,0 +1,82 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports CyvoTo
+Imports Xunit
+
+Public Class CyvoToPiecesTests
+    Private Shared Function 空闲端口() As Integer
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        Dim p = CType(l.LocalEndpoint, IPEndPoint).Port
+        l.Stop()
+        Return p
+    End Function
+
+    Private Shared Function 表单(ParamArray kv As String()) As List(Of KeyValuePair(Of String, String))
+        Dim l As New List(Of KeyValuePair(Of String, String))
+        For i = 0 To kv.Length - 1 Step 2
+            l.Add(New KeyValuePair(Of String, String)(kv(i), kv(i + 1)))
+        Next
+        Return l
+    End Function
+
+    <Fact>
+    Public Sub HttpPost_Send_PostsTheFormAndRaisesTheReply()
+        Dim url = "http://127.0.0.1:" & 空闲端口() & "/"
+        Using l As New HttpListener
+            l.Prefixes.Add(url)
+            l.Start()
+            Dim 收到 As String = Nothing, 方法 As String = Nothing
+            Dim 服务 = Threading.Tasks.Task.Run(Sub()
+                                                  Dim c = l.GetContext()
+                                                  方法 = c.Request.HttpMethod
+                                                  Using r As New StreamReader(c.Request.InputStream)
+                                                      收到 = Uri.UnescapeDataString(r.ReadToEnd().Replace("+", " "))
+                                                  End Using
+                                                  Dim b = System.Text.Encoding.UTF8.GetBytes("{""Han"":""永""}")
+                                                  c.Response.OutputStream.Write(b, 0, b.Length)
+                                                  c.Response.Close()
+                                              End Sub)
+            Dim p As New HttpPost(url, 表单("Action", "Hanzi", "char", "永", "Path", "1"))
+            Dim 回复 As String = Nothing
+            AddHandler p.ReGet, Sub(s) 回复 = s
+            p.Send()
+            Assert.True(服务.Wait(10000))
+            Assert.Equal("POST", 方法)
+            Assert.Equal("Action=Hanzi&char=永&Path=1", 收到)
+            Assert.Equal("{""Han"":""永""}", 回复)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub HttpPost_Send_RaisesNothingWhenNoServerAnswers()
+        Dim p As New HttpPost("http://127.0.0.1:" & 空闲端口() & "/", 表单("Action", "Version"))
+        Dim 次数 = 0
+        AddHandler p.ReGet, Sub(s) 次数 += 1
+        p.Send()
+        Assert.Equal(0, 次数)
+    End Sub
+
+    <Fact>
+    Public Sub SqlHelper_CreatesTheSchemaThenInsertsAndReadsZi()
+        Dim 目录 = Path.Combine(Path.GetTempPath(), "rennovex-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(目录)
+        Try
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Lib", "rennovex.sql"), Path.Combine(目录, "rennovex.sql"))
+            Dim db As New SqlHelper(New DbClass With {.Type = 3, .DbName = "rennovex", .DbPath = 目录})
+            Assert.True(File.Exists(Path.Combine(目录, "rennovex")))
+            Assert.Equal(1, db.ExecuteNonLite("insert into Zi(Zi,Yin,Bu) values('好','hǎo|hào','女')", CommandType.Text))
+            db.ExecuteNonLite("insert into Zi(Zi,Yin) values('穷','qióng')", CommandType.Text)
+            Dim dt = db.ExecuteLite("select Yin,Bu,Gou from Zi where Zi='好'", CommandType.Text)
+            Assert.Equal(1, dt.Rows.Count)
+            Assert.Equal("hǎo|hào", dt.Rows(0).Item(0))
+            Assert.Equal("女", dt.Rows(0)("Bu"))
+            Assert.Equal("", dt.Rows(0)("Gou"))
+            Assert.Equal(0, db.ExecuteLite("select Zi from Zi where Zi='无'", CommandType.Text).Rows.Count)
+        Finally
+            Microsoft.Data.Sqlite.SqliteConnection.ClearAllPools()
+            Directory.Delete(目录, True)
+        End Try
+    End Sub
+End Class
