@@ -4,13 +4,13 @@ Imports CyvoTo
 Imports Newtonsoft.Json
 
 Public Class ED_IMG
-    Public Event 返回指令(ByVal 指令 As CyvoTo.模板.单元事件, ByVal 内容 As CyvoTo.模板.事件内容)
-    Public Event 控件更新(ByVal 指令 As CyvoTo.模板.操作类型, ByVal C As CyvoTo.模板.控件)
+    Public Event 返回指令(ByVal 指令 As 模板.单元事件, ByVal 内容 As 模板.事件内容)
+    Public Event 控件更新(ByVal 指令 As 模板.操作类型, ByVal C As 模板.控件)
 
     Public Property 页尺寸 As Size = New Size(100, 100)
     Public Property 从页 As Integer = 1
 
-    Public Property 图 As New CyvoTo.模板.图片
+    Public Property 图 As New 模板.图片
 
     Public Property 锁定 As Boolean
         Get
@@ -243,7 +243,7 @@ Public Class ED_IMG
     Private 基本 As New 模板.基本
 
     Private Sub 返回基本()
-        Dim 内容 As New CyvoTo.模板.事件内容(图.编号)
+        Dim 内容 As New 模板.事件内容(图.编号)
         基本.标记 = "图片"
         基本.坐标 = 图.坐标
         基本.尺寸 = 图.尺寸
@@ -322,7 +322,7 @@ Public Class ED_IMG
     Private Sub DG_指令(C As 模板.操作类型)
         Select Case C
             Case 模板.操作类型.属性
-                Dim CT As New CyvoTo.模板.控件
+                Dim CT As New 模板.控件
                 CT.类型 = 模板.控件类型.图片
                 CT.编号 = 图.编号
                 CT.数据 = JsonConvert.SerializeObject(图)
@@ -334,15 +334,15 @@ Public Class ED_IMG
                 If DG.Dv.锁定 = True Then
                     RaiseEvent 返回指令(模板.单元事件.显示提示, New 模板.事件内容 With {.编号 = 0, .信息 = "当前元素已锁定,无法进行鼠标操作"})
                 End If
-                Dim CT As New CyvoTo.模板.控件
+                Dim CT As New 模板.控件
                 CT.锁定 = DG.Dv.锁定
                 CT.编号 = 图.编号
                 CT.数据 = ""
-                Dim 内容 As New CyvoTo.模板.事件内容(CT.编号)
+                Dim 内容 As New 模板.事件内容(CT.编号)
                 内容.信息 = JsonConvert.SerializeObject(CT)
                 RaiseEvent 返回指令(模板.单元事件.锁定控件, 内容)
             Case Else
-                Dim CT As New CyvoTo.模板.控件
+                Dim CT As New 模板.控件
                 CT.类型 = 模板.控件类型.图片
                 CT.编号 = 图.编号
                 CT.数据 = JsonConvert.SerializeObject(图)
@@ -368,7 +368,7 @@ Public Class ED_IMG
     Private Sub ED_IMG_PreviewMouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs) Handles Me.MouseUp
         图.坐标 = New Point(Canvas.GetLeft(Me), Canvas.GetTop(Me))
         修坐标()
-        Dim C As New CyvoTo.模板.控件
+        Dim C As New 模板.控件
         C.类型 = 模板.控件类型.图片
         C.编号 = 图.编号
         C.数据 = JsonConvert.SerializeObject(图)
@@ -382,7 +382,7 @@ Public Class ED_IMG
 
         ' 基本 is shared with 返回基本 and 尺寸 is not set here, so this record carries the size from the
         ' last 返回基本 call, or the default if none has run.
-        Dim 内容 As New CyvoTo.模板.事件内容(图.编号)
+        Dim 内容 As New 模板.事件内容(图.编号)
         基本.标记 = "图片"
         基本.坐标 = 图.坐标
         基本.边界 = 图.边界
@@ -412,7 +412,7 @@ Public Class ED_IMG
             End If
         End If
 
-        Dim C As New CyvoTo.模板.控件
+        Dim C As New 模板.控件
         C.类型 = 模板.控件类型.图片
         C.编号 = 图.编号
         C.数据 = JsonConvert.SerializeObject(图)
@@ -425,7 +425,7 @@ Public Class ED_IMG
         ' This raises 复制 on every move report while a modifier is held, carrying 图 as it was
         ' before this step. Left Shift also limits the move below to X.
         If Keyboard.IsKeyDown(Key.LeftAlt) Or Keyboard.IsKeyDown(Key.LeftCtrl) Or Keyboard.IsKeyDown(Key.LeftShift) Then
-            Dim C As New CyvoTo.模板.控件
+            Dim C As New 模板.控件
             C.类型 = 模板.控件类型.图片
             C.编号 = 图.编号
             C.数据 = JsonConvert.SerializeObject(图)
@@ -494,7 +494,7 @@ Public Class ED_IMG
     End Function
 
     Private Sub ED_IMG_PreviewMouseRightButtonUp(sender As Object, e As MouseButtonEventArgs) Handles Me.PreviewMouseRightButtonUp
-        Dim C As New CyvoTo.模板.控件
+        Dim C As New 模板.控件
         C.类型 = 模板.控件类型.图片
         C.编号 = 图.编号
         C.数据 = JsonConvert.SerializeObject(图)
