@@ -19,7 +19,6 @@ Partial Public Class Div_Ul
     Private 文本组 As List(Of ED_Text)
     Private 表格组 As List(Of ED_LIP)
     Private 模块组 As List(Of ED_MOK)
-    Friend WithEvents MainCV As Canvas
 
     Public Sub 刷新控件(ByVal 编号 As Long)
         Dim 号 As New 数据.编号

@@ -27,11 +27,6 @@ Imports System.Windows.Ink
 Partial Public Class FixBox
     Inherits UserControl
 
-    Friend WithEvents Mbox As Grid
-    Friend WithEvents BGLine As FixedBox
-    Friend WithEvents MainGrid As Grid
-    Friend WithEvents DG As ED_Drag
-
     Private Sub Meilan(g As Grid, wh As Size, cs As Size)
         g.Width = wh.Width
         g.Height = wh.Height
