@@ -79,6 +79,8 @@ Public Class Api
             MlT.Add(New KeyValuePair(Of String, String)("Tmp", Unix.Ms))
             Dim Mp As New HttpPost(Para.Server, MlT)
             AddHandler Mp.ReGet, AddressOf post_ReLock
+            Dim Rth As New Threading.Thread(AddressOf Mp.Send)
+            Rth.Start()
         Catch ex As Exception
             RaiseEvent ReLock(False)
         End Try

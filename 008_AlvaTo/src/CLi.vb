@@ -18,7 +18,7 @@ Public Class Data
     Property Con As String = ""
 End Class
 Public Class E_Logo
-    Public Property Img As String = "/AlvaTo;component/Resources/Elogo.png"
+    Public Property Img As String = "pack://application:,,,/Resources/Elogo.png"
     Public Property Size As New Size(60, 60)
     Public Property Point As New Point(100, 20)
     Public Property IsShow As Boolean = True

@@ -150,7 +150,7 @@ Partial Public Class InPage
         newp.Ziyang = "实心字"
         newp.Content = ""
         newp.Wop = 20
-        newp.Dige = 80
+        newp.Dop = 80
         RaiseEvent ReAction(newp)
     End Sub
     Private Sub Bihuahanzi_Click(sender As Object, e As RoutedEventArgs)

@@ -592,7 +592,7 @@ Public Class ScrollBox
                 l.Add(New KeyValuePair(Of String, String)("Action", "CheckFile"))
                 l.Add(New KeyValuePair(Of String, String)("Cid", Cid))
                 l.Add(New KeyValuePair(Of String, String)("File", SaleId))
-                Dim hp As New CyvoTo.HttpPost(Server, l)
+                Dim hp As New CyvoTo.HttpPost(Para.Server, l)
                 AddHandler hp.ReGet, AddressOf post_ReGet
                 Dim t As New Thread(AddressOf hp.Send)
 
@@ -683,7 +683,7 @@ Public Class ScrollBox
         ILi.Clear()
         Getini()
         Trace.WriteLine("Ltime===" & Ltime & "     Stime==" & Stime & "    Ritme===" & Rtime)
-        打印.总页 = IIf(Page <= 0, Pnum - 1, 0)
+        打印.总页 = IIf(Page <= 0, Pnum - 1, Page - 1)
         打印.页码 = IIf(Page <= 0, 0, Page - 1)
         打印.翻页间隔 = Ltime
         打印.保存间隔 = Stime
@@ -773,8 +773,8 @@ Public Class ScrollBox
             Dim pd As New PrintDialog
             Dim doc As FlowDocument
             If pd.ShowDialog() = True Then
-                Dim 预览 As New PrintPreviewWindow("/AlvaTo;component/Page/PrPage.xaml", psize, li, New ImageRender)
-                doc = 预览.LoadDocumentAndRender("/AlvaTo;component/Page/PrPage.xaml", li, New ImageRender)
+                Dim 预览 As New PrintPreviewWindow("/Page/PrPage.xaml", psize, li, New ImageRender)
+                doc = 预览.LoadDocumentAndRender("/Page/PrPage.xaml", li, New ImageRender)
                 ' Printing is queued at ApplicationIdle so the preview document is rendered before
                 ' it is paginated. "Over" below is raised before DoPrint runs, and also when the
                 ' dialog is cancelled.

@@ -16,7 +16,7 @@ Inherits FenmetraControls.WindowBase
 
     Public 生成 As New 生成打印
     Dim Qli As New ObservableCollection(Of ComboLi)
-    Dim Sdpi As String = "初始DPI：" & CyvoTo.打印纸.Dpi & "，屏幕DPI：" & RalnoLio.GridToBmp.getLogPiex & "，生成DPI：150"
+    Dim Sdpi As String = "初始DPI：" & CyvoTo.打印纸.Dpi & "，屏幕DPI：" & RalnoLio.GridToBmp.getLogPiex & "，生成DPI："
 
     '图片导出
     Private Sub PNG_Click(sender As Object, e As RoutedEventArgs)
@@ -144,8 +144,7 @@ Inherits FenmetraControls.WindowBase
     End Sub
 
     Private Sub Shengcheng_Activated(sender As Object, e As EventArgs) Handles Me.Activated
-        ' Each activation shows the text built at construction, which reports 150 whatever is
-        ' selected.
-        ShowDpi.Content = Sdpi
+        ' Each activation shows the DPI that is selected now.
+        ShowDpi.Content = Sdpi & PrintDpi.SelectedValue
     End Sub
 End Class

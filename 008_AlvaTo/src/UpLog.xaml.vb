@@ -16,7 +16,7 @@ Public Class UpLog
         wbo = New WebBrowserOverlay(_webBrowserPlacementTarget)
         wb = wbo.WebBrowser
         ' The title shows the running version from PubVer.
-        Title = "升级日志  当前使用版本：" & PubVer
+        Title = "升级日志  当前使用版本：" & Para.PubVer
 
     End Sub
 

@@ -6,6 +6,7 @@ Module WebBrowserExtensions
     ''' <param name="hide">True to hide errors, False to show errors</param>
     ''' <remarks>Based on: http://stackoverflow.com/questions/2847391/hide-webbrowser-control-dialogues </remarks>
 
+    <Runtime.CompilerServices.Extension()>
     Public Sub SuppressScriptErrors(ByVal webBrowser As WebBrowser, ByVal hide As Boolean)
         ' Reads a private field by name; if the field is absent, nothing changes and no error is
         ' raised.

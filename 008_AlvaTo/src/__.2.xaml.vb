@@ -245,15 +245,15 @@ Public Class 笔势
             点阵.StrokeThickness = 0
             重点.Fill = BS.颜色
         End If
-        Dim V1 As Vector = BS.Points(3) - BS.Points(2)
+        Dim V1 As System.Windows.Vector = BS.Points(3) - BS.Points(2)
         Dim p2 As Point = New Point(BS.Points(2).X + 100, BS.Points(2).Y)
-        Dim V2 As Vector = p2 - BS.Points(2)
+        Dim V2 As System.Windows.Vector = p2 - BS.Points(2)
         ' Example: CC 2 and 缩放 1.5 give RS 3, so the arrow is 9 wide and 6 tall, with its base
         ' centred on the last anchor.
         Dim RS As Single = CC * BS.缩放
         ' V2 points along +x, so rotating by -b turns the arrow, whose tip points along +x, to
         ' match the last segment.
-        Dim b As Double = Vector.AngleBetween(V1, V2)
+        Dim b As Double = System.Windows.Vector.AngleBetween(V1, V2)
         箭头.RenderTransform = New Media.RotateTransform(-b)
         箭头.Data = Media.Geometry.Parse("M0,0" & "l" & RS * 3 & "," & RS & "l" & -RS * 3 & "," & RS & "Z")
         箭头.Width = RS * 3
@@ -453,12 +453,12 @@ Public Class 笔势
             If DJ.Count > 1 Then
                 ' The direction comes from the last two entries of DJ, while the position always
                 ' comes from BS.Points.Last. In MZ_返回点集, DJ is the thinned dot list.
-                Dim V1 As Vector = DJ.Last - DJ(DJ.Count - 2)
+                Dim V1 As System.Windows.Vector = DJ.Last - DJ(DJ.Count - 2)
                 Dim p2 As Point = New Point(DJ(DJ.Count - 2).X + 100, DJ(DJ.Count - 2).Y)
-                Dim V2 As Vector = p2 - DJ(DJ.Count - 2)
+                Dim V2 As System.Windows.Vector = p2 - DJ(DJ.Count - 2)
                 ' 大小 is the last dot's radius when called from MZ_返回点集, and BS.端点 otherwise.
                 Dim RS As Single = 大小 * BS.缩放
-                Dim b As Double = Vector.AngleBetween(V1, V2)
+                Dim b As Double = System.Windows.Vector.AngleBetween(V1, V2)
                 箭头.RenderTransform = New Media.RotateTransform(-b)
                 箭头.Data = Media.Geometry.Parse("M0,0" & "l" & RS * 3 & "," & RS & "l" & -RS * 3 & "," & RS & "Z")
                 箭头.Width = RS * 3

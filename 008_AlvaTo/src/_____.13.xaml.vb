@@ -89,7 +89,7 @@ Partial Public Class 流文设置器
 
     Private Sub 系统字体()
         MyFlib.Clear()
-        Dim fontList As FontFamilyCollection = Fonts.SystemFontFamilies
+        Dim fontList As ICollection(Of FontFamily) = Fonts.SystemFontFamilies
         Dim fontFamily As FontFamily
         For Each fontFamily In fontList
             Dim typefaces As LanguageSpecificStringDictionary
