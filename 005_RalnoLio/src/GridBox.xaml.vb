@@ -167,7 +167,7 @@ Public Class GridBox
     Private Sub Init(g As Grid, Optional d As Boolean = False)
         Dim de As New DoEvents
         AddHandler de.ReEv, AddressOf Me.DoE_ReEv
-        de.mm(True)
+        de.DoEvents(True)
         g.RowDefinitions.Clear()
         g.ColumnDefinitions.Clear()
         g.Children.Clear()

@@ -246,7 +246,7 @@ Public Class GridPanel : Inherits UserControl : Implements ICloneable
             For Each ind As StrBox In MainGrid.Children
                 ind.Kongxin = Kongxinzi.KxLine
                 ind.Foreground = Kongxinzi.Foreground
-                de.mm(True)
+                de.DoEvents(True)
             Next
         End Set
         Get
@@ -333,14 +333,14 @@ Public Class GridPanel : Inherits UserControl : Implements ICloneable
                 '重绘事件，为了面板控件的重绘
                 Dim d2 As New DoEvents
                 AddHandler d2.ReEv, AddressOf DoE_ReEv
-                d2.mm(True)
+                d2.DoEvents(True)
             Next
         Next
 
         '重绘事件
         Dim d1 As New DoEvents
         AddHandler d1.ReEv, AddressOf DoE_ReEv
-        d1.mm(True)
+        d1.DoEvents(True)
 
         SetTag()
         SetTxt(_Text)
@@ -381,7 +381,7 @@ Public Class GridPanel : Inherits UserControl : Implements ICloneable
             '重绘事件，为了面板控件的重绘
             Dim d2 As New DoEvents
             AddHandler d2.ReEv, AddressOf DoE_ReEv
-            d2.mm(True)
+            d2.DoEvents(True)
         Next
     End Sub
 
@@ -508,7 +508,7 @@ Public Class GridPanel : Inherits UserControl : Implements ICloneable
 
                 Dim d2 As New DoEvents
                 AddHandler d2.ReEv, AddressOf DoE_ReEv
-                d2.mm(True)
+                d2.DoEvents(True)
             Next
         Next
 

@@ -11,7 +11,7 @@ Public Class DoEvents
     ''' Raises ReEv before pumping, so handlers run even if the pump fails; any exception from
     ''' pumping is discarded.
     ''' </summary>
-    Public Shadows Sub mm(Optional 提示 As Boolean = True)
+    Public Shadows Sub DoEvents(Optional 提示 As Boolean = True)
         RaiseEvent ReEv(提示)
         Try
             Dim frame = New DispatcherFrame()
@@ -26,7 +26,7 @@ Public Class DoEvents
 
 
     ''' <summary>
-    ''' Same pump as mm without raising ReEv, usable without an instance.
+    ''' Same pump as DoEvents without raising ReEv, usable without an instance.
     ''' </summary>
     Public Shared Sub 执行()
         Try

@@ -26,7 +26,7 @@ Public Class UL_LI
     Private _排列 As 模板.布局
     Private DoE As New DoEvents
     Private Sub Doevent(Optional S As String = "页面生成中，请等待……")
-        DoE.mm(True)
+        DoE.DoEvents(True)
     End Sub
 
     Public Sub AddLen(Optional Type As String = "Auto")

@@ -656,7 +656,7 @@ Public Class ED_BOX
         End Select
 
     End Sub
-    Public Function SaveMem() As Drawing.Bitmap
+    Public Function SaveMem() As System.Drawing.Bitmap
         Dim GP As New GridToBmp()
         ' Only SBox is captured, at 96 DPI, so the export holds the vector shape.
         Return GP.BitmapImage2Bitmap(SBox, 96)
