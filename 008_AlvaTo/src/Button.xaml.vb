@@ -43,9 +43,7 @@ Partial Public Class InPage
         GSty.Pid = s
         GSty.Typ = typ
         GSty.Name = n
-        Dim worker As New ew
-        worker.vr = GSty
-        Threading.ThreadPool.QueueUserWorkItem(AddressOf worker.vs)
+        Threading.ThreadPool.QueueUserWorkItem(AddressOf GSty.getTe)
     End Sub
 
 

@@ -308,7 +308,7 @@ Partial Public Class InPage
         End Try
     End Sub
 
-    Private Sub 打开模板(Path As String)
+    Public Sub 打开模板(Path As String)
         Dim str As String
         Dim s = 文件.后缀(Path)
         Dim bh = 文件.名称(Path)

@@ -3,6 +3,7 @@ Imports CyvoTo
 Imports RalnoLio
 Partial Public Class 线条属性
     Public Property 模块 As Boolean = True
+    Public Property 已加载 As Boolean = False
     Public Event 返回数据(元 As 模板.图元, 对 As 模板.操作对象)
     Public Event 返回指令(指令 As String, 编号 As Long)
     Public Property 元 As New 模板.图元

@@ -1049,7 +1049,7 @@ Public Class 解析设置器
         Try
             Select Case 解.单元.状态
                 Case 模板.内容类型.汉字笔画
-                    Dim L = New 笔画选择器
+                    Dim L = New 部首选择器
                     AddHandler L.返回指令, AddressOf UL_返回指令
                     L.关闭 = True
                     L.标记号 = 解.单元.编号

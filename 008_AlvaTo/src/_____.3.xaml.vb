@@ -767,7 +767,7 @@ Class 笔势设置器
     End Sub
 
     Private Sub 笔画选择()
-        Dim S As New 笔画选择器
+        Dim S As New 部首选择器
         AddHandler S.返回指令, AddressOf UL_返回指令
         S.关闭 = True
         S.版本 = 软件版本

@@ -24,6 +24,10 @@ Public Class 部首选择器
     Public Property 卡片 As New Card
     Private 手写部首库 As New List(Of DWB)
     Public Event 返回指令(指令 As 单元事件, 编号 As 事件内容)
+    Public Property 对象 As 目标对象 = 目标对象.部首
+    ''' <summary>True closes the window for good; otherwise closing only hides it for reuse.</summary>
+    Public Property 关闭 As Boolean = False
+    Public Delegate Sub 重载Handler(M As 单元)
     Public Sub New()
         InitializeComponent()
     End Sub
@@ -44,9 +48,15 @@ Public Class 部首选择器
         T1.Start()
         已加载 = True
     End Sub
+    ''' <summary>Loads the single strokes (文字库.笔划, drawn in the stroke font) instead of the radicals.</summary>
+    Public Sub SetBi()
+        库 = 文字库.笔划
+        类 = 内容类型.单笔拆解
+        SetBu()
+    End Sub
 
     Private Sub 加载部首(M As 单元)
-        Dim F As New 笔画选择器.重载Handler(AddressOf 添加部首)
+        Dim F As New 重载Handler(AddressOf 添加部首)
         ' The loader calls back on the worker thread; Mbox may only be changed on the UI thread,
         ' and Invoke blocks the loader until the cell is added.
         Me.Dispatcher.Invoke(F, M)
@@ -115,10 +125,11 @@ Public Class 部首选择器
         End If
     End Sub
     ''' <summary>
-    ''' Closing is cancelled and the window only hidden, so the same instance and its loaded cells
-    ''' are reused on the next show.
+    ''' Unless 关闭 is set, closing is cancelled and the window only hidden, so the same instance and
+    ''' its loaded cells are reused on the next show.
     ''' </summary>
     Private Sub 笔画选择器_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+        If 关闭 Then Return
         Hide()
         e.Cancel = True
     End Sub

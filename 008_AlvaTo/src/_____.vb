@@ -25,7 +25,7 @@ Partial Public Class 模块设计器
     Private 模块设置 As New 模块属性
     Private 文特格设置 As New 文特格属性
     Private 笔顺格设置 As New 笔顺格属性
-    Private 线框设置 As New 线框属性
+    Private 线框设置 As New 线条属性
     Private 图片设置 As New 图片属性
     Private 矢画图设置 As New 矢画图属性
     Private 图形设置 As New 图元属性
@@ -688,7 +688,7 @@ Partial Public Class 模块设计器
                     Me.当选组.Remove(内容.编号)
 
                 Case RalnoLio.模板.单元事件.向上追加笔顺, RalnoLio.模板.单元事件.向下追加笔顺
-                    Dim B录入器 As New 笔画选择器
+                    Dim B录入器 As New 部首选择器
                     ' The selector reports back to this same method, so its events re-enter here.
                     AddHandler B录入器.返回指令, AddressOf UL_返回指令
                     B录入器.版本 = Me.版本
@@ -884,7 +884,7 @@ Partial Public Class 模块设计器
                         MoluControls.日志.警告存档(ex)
                     End Try
                 Case RalnoLio.模板.单元事件.部首录入
-                    Dim Bu录入器 As New 笔画选择器
+                    Dim Bu录入器 As New 部首选择器
                     AddHandler Bu录入器.返回指令, AddressOf UL_返回指令
                     Bu录入器.关闭 = True
                     Bu录入器.对象 = RalnoLio.模板.目标对象.部首

@@ -1,0 +1,219 @@
+Imports CyvoTo
+Imports RalnoLio
+Imports RalnoLio.模板
+
+''' <summary>
+''' The main window. A template from a gallery (InPage, Index) becomes the page in the page view
+''' (ScrollBox); the page toolbar, the option strips and the title-bar buttons open the windows
+''' that answer their commands. The windows are made once and hidden, never closed.
+''' </summary>
+Public Class MainWindow
+    Inherits MoluControls.WindowBase
+
+    Private WithEvents 接口 As New Api With {.Cid = Comm.Cid}
+    Private WithEvents 代理 As New Proxy
+    Private WithEvents 导出 As New Shengcheng
+    Private WithEvents 字体 As New FontsLib
+    Private WithEvents 对齐 As New Align
+    Private WithEvents 取色 As New Cpick
+    Private WithEvents 新对齐 As New NewAlign
+    Private 页 As New RalnoLio.Page
+    Private 当前 As Integer = 1
+
+    Private Sub MainWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        ' The start's checks: user id, expiry and, through the agent id, the file check.
+        接口.GetUid()
+        接口.GetLock()
+        代理.Id()
+        If Para.StarPath <> "" Then Gallery.打开模板(Para.StarPath)
+    End Sub
+
+    Private Sub 接口_ReUid(U As User) Handles 接口.ReUid
+        Dispatcher.Invoke(Sub()
+                              Box.uInfo = U
+                              Box.版本 = U.Vtype
+                              导出.版本 = U.Vtype
+                          End Sub)
+    End Sub
+
+    Private Sub 接口_ReLock(R As Boolean) Handles 接口.ReLock
+        If Not R Then Dispatcher.Invoke(Sub() Tip.Text = "授权已过期")
+    End Sub
+
+    Private Sub 代理_ReProXY(s As String) Handles 代理.ReProXY
+        Dispatcher.Invoke(Sub() Box.SaleId = s)
+    End Sub
+
+    ''' <summary>Builds the page view from a template and shows its first sheet.</summary>
+    Private Sub 新页(P As RalnoLio.Page)
+        If P Is Nothing OrElse P.Snum <= 0 Then
+            FenmetraControls.Msg.Warning("当前模板出现未知错误，请重新选择")
+            Return
+        End If
+        页 = P
+        Galleries.Visibility = Visibility.Collapsed
+        PageBar.新建 = "撤销新建"
+        Box.页参 = P
+        Box.Ptyp = IIf(P.Type = "", "Auto", P.Type)
+        Box.Page = P.Paper
+        Box.Fx = P.Pfx
+        Box.Dige = P.Dige
+        Box.Snum = P.Snum
+        Box.Content = IIf(P.Content = "", " ", P.Content)
+        Dim M As New Template.MainPanel With {.Sty = P.Style, .Page = P.Paper, .Fx = P.Pfx, .Ptype = Box.Ptyp,
+            .XYnum = P.XYN, .底格 = P.Dige, .书写 = P.Shuxie, .字体 = P.Font, .字号 = P.Fsize, .单元尺寸 = P.Csize,
+            .Tool = P.Tool, .sNum = P.Snum, .内容 = Box.Content}
+        Box.AddGp(M, 1)
+        M.ModiAll()
+        当前 = 1
+        Box.Pnum = Math.Max(1, CInt(Math.Ceiling(Len(Box.Content) / P.Snum)))
+        PageBar.当前页 = 当前
+        PageBar.总页数 = Box.Pnum
+        Page_Set.默认 = P.Paper
+        Fx_Set.默认 = P.Pfx
+        Tool_Set.默认 = P.Tool
+        Dige_Set.默认 = P.Dige
+        Ziyang_Set.默认 = P.Ziyang
+    End Sub
+
+    Private Sub Gallery_ReTemplate(P As RalnoLio.Page, m As String)
+        新页(P)
+    End Sub
+
+    Private Sub 翻到(n As Integer)
+        当前 = Math.Min(Math.Max(1, n), Box.Pnum)
+        Box.ModiCon(当前 - 1)
+        PageBar.当前页 = 当前
+    End Sub
+
+    Private Sub Box_RePage(n As Integer, i As Integer)
+        Box.Pnum = n
+        PageBar.总页数 = n
+        PageBar.当前页 = i
+        当前 = i
+    End Sub
+
+    Private Sub Box_RePrint(typ As String, str As String)
+        Dispatcher.Invoke(Sub() Tip.Text = IIf(typ = "Over", "", str))
+    End Sub
+
+    Private Sub Box_ReAction(Act As String, msg As String)
+        Tip.Text = msg
+    End Sub
+
+    Private Sub PageBar_ReAction(Act As String)
+        Select Case Act
+            Case "Fpage" : 翻到(1)
+            Case "Ppage" : 翻到(当前 - 1)
+            Case "Npage" : 翻到(当前 + 1)
+            Case "Lpage" : 翻到(Box.Pnum)
+            Case "AddPage"
+                Box.Pnum += 1
+                PageBar.总页数 = Box.Pnum
+                翻到(Box.Pnum)
+            Case "DelPage"
+                If Box.Pnum > 1 Then Box.Pnum -= 1
+                PageBar.总页数 = Box.Pnum
+                翻到(当前)
+            Case "New"
+                Gallery.SetNewp()
+                Galleries.Visibility = Visibility.Visible
+                PageBar.新建 = "撤销新建"
+            Case "Back"
+                Galleries.Visibility = Visibility.Collapsed
+                PageBar.新建 = "新建"
+            Case "刷新" : Gallery.刷新首页()
+            Case "Font" : 字体.Show()
+            Case "Align" : 对齐.Show()
+            Case "ColorSet" : 取色.Show()
+            Case "Print"
+                Dim 内容 As New 事件内容(0) With {.信息 = Newtonsoft.Json.JsonConvert.SerializeObject(导出.生成)}
+                Box.打印输出(打印休眠.任务类型.直接打印, 内容)
+            Case "GotoPage", "EditAllPage"
+                Dim n = 替换.转数字(InputBox(IIf(Act = "GotoPage", "跳转到第几页", "总页数"), "易字帖", CStr(IIf(Act = "GotoPage", 当前, Box.Pnum))))
+                If n <= 0 Then Return
+                If Act = "EditAllPage" Then Box.Pnum = n : PageBar.总页数 = n
+                翻到(IIf(Act = "GotoPage", n, 当前))
+        End Select
+    End Sub
+
+    ''' <summary>The commands (单元事件) of the toolbar, the page view and the windows it opens.</summary>
+    Private Sub 执行指令(指令 As 单元事件, 内容 As 事件内容)
+        Select Case 指令
+            Case 单元事件.文件打开 : Gallery.加载模板()
+            Case 单元事件.文件加载 : Box.MoP = Gallery.加载模块()
+            Case 单元事件.文件保存
+                Dim D As New Microsoft.Win32.SaveFileDialog With {.Filter = "字帖 (*.png)|*.png", .InitialDirectory = AppDomain.CurrentDomain.BaseDirectory}
+                If D.ShowDialog() = True Then Box.saveMade(D.FileName)
+            Case 单元事件.设置对齐窗口 : 新对齐.Show()
+            Case 单元事件.文本图像生成 : 导出.Show()
+            Case 单元事件.导出图片 : Box.打印输出(打印休眠.任务类型.生成图片, 内容)
+            Case 单元事件.导出清单PDF : Box.打印输出(打印休眠.任务类型.生成文档, 内容)
+            Case 单元事件.多图生成 : Box.打印输出(打印休眠.任务类型.生成印刷, 内容)
+            Case 单元事件.基础版, 单元事件.升级闲置版
+                Dim d As New donate With {.Title = "版本介绍", .版本 = Box.版本, .Type = donate.类型.升级}
+                d.ShowDialog()
+        End Select
+    End Sub
+
+    Private Sub 导出_返回指令(指令 As 单元事件, 内容 As 事件内容) Handles 导出.返回指令
+        执行指令(指令, 内容)
+    End Sub
+
+    Private Sub 字体_ReFont(f As FontFamily) Handles 字体.ReFont
+        Box.页参.Font = f
+        Box.ModiFont()
+    End Sub
+
+    Private Sub 字体_ReFsize(s As Integer) Handles 字体.ReFsize
+        Box.页参.Fsize = s
+        Box.ModiFont()
+    End Sub
+
+    Private Sub 对齐_MoveVal(typ As String, xy As Point) Handles 对齐.MoveVal
+        If typ = "TXT" Then
+            Box.文字坐标(xy)
+        Else
+            Box.页参.LTG = xy
+            Box.ModiLTG()
+        End If
+    End Sub
+
+    ''' <summary>The option strips: paper, orientation, pen, grid and glyph style.</summary>
+    Private Sub ReSelect(S As String)
+        If Galleries.Visibility = Visibility.Visible OrElse S = "Enable" OrElse S = "Lock" Then Return
+        Select Case S
+            Case "A3", "A4"
+                Box.页参.Paper = S
+                Box.Page = S
+                Box.ModiPageSize()
+            Case "纵向", "横向"
+                Box.页参.Pfx = S
+                Box.Fx = S
+                Box.ModiPageSize()
+            Case "硬笔", "软笔"
+                Box.页参.Tool = S
+                Box.ModiTool()
+            Case "实心字", "空心字"
+                Box.页参.Ziyang = S
+                Box.ModiFont()
+            Case Else
+                Box.页参.Dige = S
+                Box.Dige = S
+                Box.ModiDige(True)
+        End Select
+    End Sub
+
+    Private Sub MainWindow_PowerEve(s As String) Handles Me.PowerEve
+        Select Case s
+            Case "CopyR" : Call New CopyRight().ShowDialog()
+            Case "Weixin"
+                Dim w As New Weixin
+                ' Binding may change the user, so the id is fetched again when the window closes.
+                AddHandler w.ReAction, Sub(a) If a = "WxClose" Then 接口.GetUid()
+                w.ShowDialog()
+            Case "UpLog" : Call New UpLog().ShowDialog()
+            Case "Donate" : Call New donate With {.版本 = Box.版本}.ShowDialog()
+        End Select
+    End Sub
+End Class
