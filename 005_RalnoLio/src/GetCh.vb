@@ -210,7 +210,7 @@ Public Class GetCh
         tm.Start()
     End Sub
     Public Sub getTe()
-        Dim _Md5 As New Md5
+        Dim _Md5 As New CyvoTo.Md5
         ' The style cache is keyed by MD5Y of HanA with length 16, under Style\.
         Dim Sta As String = AppDomain.CurrentDomain.BaseDirectory & "Style\" & _Md5.MD5Y(HanA, 16) & ".Sty"
         If FordFn.blnFileExist(Sta) = False Then
@@ -255,7 +255,7 @@ Public Class GetCh
     ''' request and its reply, or the file lands under another key.
     ''' </summary>
     Private Sub saveSty(ByVal s As String)
-        Dim _Md5 As New Md5
+        Dim _Md5 As New CyvoTo.Md5
         Dim Sta As String = AppDomain.CurrentDomain.BaseDirectory & "Style\" & _Md5.MD5Y(HanA, 16) & ".Sty"
         Dim st As New MyDes(s, Sta)
         Dim tm As New Threading.Thread(AddressOf st.WriteStr)

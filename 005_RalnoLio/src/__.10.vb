@@ -198,6 +198,8 @@ Partial Public Class 模板
             线条
             矢化
             矢量
+            图元
+            新画
         End Enum
 
         ''' <summary>
@@ -458,7 +460,7 @@ Partial Public Class 模板
         ''' 矢量图源：在WIN2D里它就是笔触的完全体
         ''' </summary>
         ''' <returns></returns>
-        Public Property bde As String
+        Public Property 矢量 As String
             Get
                 Return _矢量
             End Get

@@ -1,5 +1,6 @@
 Imports System.Windows
 Imports System.Windows.Controls
+Imports Label = System.Windows.Controls.Label
 Imports System.Windows.Documents
 Imports System.Windows.Input
 Imports System.Windows.Media

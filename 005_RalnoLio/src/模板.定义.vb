@@ -1033,6 +1033,18 @@ Partial Public Class 模板
         表格
     End Enum
 
+    ''' <summary>
+    ''' A row's links sized its cells as RalnoLio.关联 does; rows call it through their 关联.
+    ''' </summary>
+    Partial Public Class 关联组
+        Public Function 提取单元尺寸(S As Size, M As Size) As Size
+            Return RalnoLio.关联.提取单元尺寸(Me, S, M)
+        End Function
+        Public Shared Function 提取单元尺寸(G As 关联组, S As Size, M As Size) As Size
+            Return RalnoLio.关联.提取单元尺寸(G, S, M)
+        End Function
+    End Class
+
     Partial Public Class 矢量
         Public Enum 图形
             指示
