@@ -169,18 +169,23 @@ Public Class FileSelectpanel
 End Class
 
 ''' <summary>A run of flowing text on the page: 流 says which run (编号), where it starts (起点), how many
-''' characters it holds (长度) and their spacing (字距). Shows one empty cell per character; 刷新 redraws it.</summary>
+''' characters it holds (长度), and how they are set (字体, 字号, 字色, 字距, 行距). Shows one empty cell per
+''' character; 刷新 redraws it.</summary>
 Public Class 流文本
     Inherits UserControl
 
-    Public Class 流段
+    Public Class 流文
         Public Property 编号 As Integer
         Public Property 起点 As Integer
         Public Property 长度 As Integer
         Public Property 字距 As Integer
+        Public Property 行距 As Double
+        Public Property 字号 As Double = 16
+        Public Property 字体 As New FontFamily("宋体")
+        Public Property 字色 As New SolidColorBrush(Colors.Black)
     End Class
 
-    Public Property 流 As New 流段
+    Public Property 流 As New 流文
     Private ReadOnly Cells As New WrapPanel
 
     Public Sub New()
@@ -192,8 +197,8 @@ Public Class 流文本
     Public Sub 刷新()
         Cells.Children.Clear()
         For i = 1 To 流.长度
-            Cells.Children.Add(New Border With {.Width = 16, .Height = 16, .BorderBrush = Brushes.LightGray, .BorderThickness = New Thickness(0, 0, 0, 1),
-                               .Margin = New Thickness(0, 0, Math.Max(流.字距, 0), 2)})
+            Cells.Children.Add(New Border With {.Width = 流.字号, .Height = 流.字号, .BorderBrush = 流.字色, .Opacity = 0.3, .BorderThickness = New Thickness(0, 0, 0, 1),
+                               .Margin = New Thickness(0, 0, Math.Max(流.字距, 0), Math.Max(流.行距, 0))})
         Next
     End Sub
 End Class

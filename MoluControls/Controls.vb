@@ -137,6 +137,10 @@ Public Class Waiting
     Inherits FenmetraControls.Waiting
 End Class
 
+Public Class 流文本
+    Inherits FenmetraControls.流文本
+End Class
+
 Public Class Msg
     Inherits FenmetraControls.Msg
 End Class
