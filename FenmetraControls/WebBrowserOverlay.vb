@@ -8,23 +8,14 @@ Public Class WebBrowserOverlay
     Private ReadOnly Target As FrameworkElement
     Private ReadOnly Browser As New WebBrowser
     Private Zoom As Integer = 100
-    Private Zooming As Boolean
+    Private Zooming As Boolean, Hooked As Boolean
 
     Public Sub New(placementTarget As FrameworkElement)
         Target = placementTarget
         WindowStyle = WindowStyle.None : ResizeMode = ResizeMode.NoResize : ShowInTaskbar = False
         Content = Browser
         Dim owner = Window.GetWindow(placementTarget)
-        AddHandler owner.LocationChanged, Sub() Follow()
-        AddHandler owner.SizeChanged, Sub() Follow()
-        AddHandler Target.SizeChanged, Sub() Follow()
-        AddHandler Target.LayoutUpdated, Sub() Follow()
-        AddHandler owner.Closed, Sub() Close()
-        If owner.IsVisible Then
-            Attach(owner)
-        Else
-            AddHandler owner.ContentRendered, Sub() Attach(owner)
-        End If
+        If owner IsNot Nothing Then Hook(owner) Else AddHandler Target.Loaded, Sub() Hook(Window.GetWindow(Target))
     End Sub
 
     Public ReadOnly Property WebBrowser As WebBrowser
@@ -45,18 +36,35 @@ Public Class WebBrowserOverlay
                                            Case Key.D0, Key.NumPad0 : Zoom = 100
                                            Case Else : Return
                                        End Select
-                                       Try
-                                           wb.InvokeScript("eval", "document.body.style.zoom='" & Zoom & "%'")
-                                       Catch ex As Exception
-                                           ' No page yet, or scripts are off.
-                                       End Try
+                                       ApplyZoom(wb)
                                    End Sub
-        AddHandler wb.LoadCompleted, Sub() If Zoom <> 100 Then wb.InvokeScript("eval", "document.body.style.zoom='" & Zoom & "%'")
+        AddHandler wb.LoadCompleted, Sub() If Zoom <> 100 Then ApplyZoom(wb)
+    End Sub
+
+    Private Sub ApplyZoom(wb As WebBrowser)
+        Try
+            wb.InvokeScript("eval", "document.body.style.zoom='" & Zoom & "%'")
+        Catch ex As Exception
+            ' No page yet, or scripts are off.
+        End Try
+    End Sub
+
+    ''' <summary>Follows the owner: its place and size, its showing and hiding, and its closing.</summary>
+    Private Sub Hook(owner As Window)
+        If owner Is Nothing OrElse Hooked Then Return
+        Hooked = True
+        AddHandler owner.LocationChanged, Sub() Follow()
+        AddHandler owner.SizeChanged, Sub() Follow()
+        AddHandler Target.SizeChanged, Sub() Follow()
+        AddHandler Target.LayoutUpdated, Sub() Follow()
+        AddHandler owner.Closed, Sub() Close()
+        AddHandler owner.IsVisibleChanged, Sub() If owner.IsVisible Then Attach(owner) Else Hide()
+        Attach(owner)
     End Sub
 
     Private Sub Attach(owner As Window)
-        If Me.Owner IsNot Nothing OrElse Not owner.IsVisible Then Return
-        Me.Owner = owner
+        If Not owner.IsVisible Then Return
+        If Me.Owner Is Nothing Then Me.Owner = owner
         Show()
         Follow()
     End Sub
