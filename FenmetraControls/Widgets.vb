@@ -90,7 +90,8 @@ Public Class DSilder
             If start Then S至.Value = S起.Value Else S起.Value = S至.Value
             Return
         End If
-        RaiseEvent ReValue(CInt(S起.Value), CInt(S至.Value))
+        ' Values set while the window is still being built are no user's choice.
+        If IsLoaded Then RaiseEvent ReValue(CInt(S起.Value), CInt(S至.Value))
     End Sub
 
     Public Property Minimum As Double
@@ -146,12 +147,13 @@ Public Class DSilder
     ''' <summary>Width of each label.</summary>
     Public Property 项宽 As Integer
         Get
-            Return L起.Width
+            Return _项宽
         End Get
         Set(value As Integer)
-            L起.Width = value : L至.Width = value
+            _项宽 = value : L起.Width = value : L至.Width = value
         End Set
     End Property
+    Private _项宽 As Integer
     ''' <summary>Width of the two sliders together.</summary>
     Public Property SilderWidth As Double
         Get
