@@ -83,7 +83,7 @@ Public Class 计数器
 
     ''' <summary>
     ''' Never returns, so run it on its own thread. It reports 滚动 while the last Push, 双击 or 初始 is
-    ''' under 时长 ms old, then 停止 once, then 静止.
+    ''' under 时长 ms old, then 结束滚轮 once, then 静止.
     ''' </summary>
     Sub 滚轮()
         Dim ms As Long = Unix.Ms(0)
@@ -92,10 +92,10 @@ Public Class 计数器
             If (ms - 始时) < 时长 Then
                 _滚轮 = 滚轮状态.滚动
             ElseIf _滚轮 = 滚轮状态.滚动 Then
-                _滚轮 = 滚轮状态.停止
+                _滚轮 = 滚轮状态.结束滚轮
             End If
             RaiseEvent 返回滚轮(_滚轮)
-            If _滚轮 = 滚轮状态.停止 Then
+            If _滚轮 = 滚轮状态.结束滚轮 Then
                 _滚轮 = 滚轮状态.静止
             End If
             Thread.Sleep(间隔)

@@ -104,11 +104,17 @@ Public Class MyDes
         Return ret.ToString
     End Function
 
+    ''' <summary>
+    ''' 默认 reads and writes the text in the system encoding, the others in UTF-8. The ciphertext is
+    ''' hex, or Base64 with Base64.
+    ''' </summary>
     Enum 编码类型
         默认
         UTF8
         ASCII
         Unicode
+        Base64
+        十六进制
     End Enum
     Function encrypt(ByVal s As String, Optional ByVal u As 编码类型 = 编码类型.默认) As String
         Dim DES As New DESCryptoServiceProvider
@@ -120,6 +126,7 @@ Public Class MyDes
         Dim cs As New CryptoStream(ms, DES.CreateEncryptor, CryptoStreamMode.Write)
         cs.Write(inputByteArray, 0, inputByteArray.Length)
         cs.FlushFinalBlock()
+        If u = 编码类型.Base64 Then Return System.Convert.ToBase64String(ms.ToArray())
         Dim ret As New System.Text.StringBuilder
         Dim b As Byte
         For Each b In ms.ToArray()
@@ -195,10 +202,14 @@ Public Class MyDes
         Dim DES As New DESCryptoServiceProvider
         Dim uBound As Integer = ss.Length / 2 - 1
         Dim rgbInput(uBound) As Byte
-        For x As Integer = 0 To uBound
-            Dim i As Integer = System.Convert.ToInt32(ss.Substring(x * 2, 2), 16)
-            rgbInput(x) = CType(i, Byte)
-        Next
+        If u = 编码类型.Base64 Then
+            rgbInput = System.Convert.FromBase64String(ss)
+        Else
+            For x As Integer = 0 To uBound
+                Dim i As Integer = System.Convert.ToInt32(ss.Substring(x * 2, 2), 16)
+                rgbInput(x) = CType(i, Byte)
+            Next
+        End If
         DES.Key = Encoding.ASCII.GetBytes(Left(mSkey, 8))
         DES.IV = Encoding.ASCII.GetBytes(Right(mSkey, 8))
         Dim ms As New MemoryStream

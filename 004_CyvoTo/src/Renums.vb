@@ -35,6 +35,8 @@ Public Enum 指令集
     放弃
     返回
     确定
+    图片
+    素材
 End Enum
 
     Public Enum 数据指令
@@ -44,9 +46,9 @@ End Enum
 
     ' 滚轮状态
     Public Enum 滚轮状态
-        启动
+        开始滚轮
         滚动
-        停止
+        结束滚轮
         静止
     End Enum
 

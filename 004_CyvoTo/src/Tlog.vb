@@ -127,7 +127,7 @@ Public Class Tlog
 
     End Sub
     '自定义输出
-    Public Shared Sub 写日志(类 As String, e As String)
+    Public Shared Sub 写日志(类 As String, Optional e As String = "")
 
         If Setting.Read("Tlog", "Debug", "") = "1" Then
 

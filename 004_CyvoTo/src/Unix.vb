@@ -11,6 +11,9 @@ Public Class Unix
         Dim strt2 As DateTime = Now.AddDays(t)
         Return CLng(Int((strt2 - strt).TotalSeconds))
     End Function
+    Public Shared Function Unix(ByVal t As Integer) As Long
+        Return bo(t)
+    End Function
     Public Shared Function Ms(Optional ByVal t As Integer = 0) As Long
         Dim strt As DateTime = TimeZone.CurrentTimeZone.ToLocalTime(New DateTime(1970, 1, 1))
         Dim strt2 As DateTime = Now.AddDays(t)

@@ -8,6 +8,7 @@ Public Class User
     Public Property Vtype As 软件版本 = 软件版本.基础版
     Public Property Ux As Long = Unix.bo(0)
     Public Property Allow As String = ""
+    Public Property Vip As String = ""
     Public Property Other As String = ""
     Public Property ST As Integer = 0
     Public Property Msg As String = ""

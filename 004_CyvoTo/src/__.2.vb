@@ -18,6 +18,9 @@ Public Class 文件
         字体 = 8
         图片 = 9
         文本 = 10
+        Html = 11
+        模板 = 12
+        矢图 = 13
     End Enum
 
     Public Property 地址 As String = ""
@@ -108,7 +111,7 @@ Public Class 文件
         End Try
     End Sub
 
-    Public Shared Function 路径(ByVal 初始目录 As String, Optional 缀 As String = "") As String
+    Public Shared Function 路径(ByVal 初始目录 As String, 缀 As String) As String
         Dim FilePath As String = ""
 
         ' A Nothing filter shows all files.
@@ -128,7 +131,7 @@ Public Class 文件
         Return FilePath
     End Function
 
-    Public Shared Function 路径(ByVal 初始目录 As String, Optional 缀 As 后缀类型 = 后缀类型.未知) As String
+    Public Shared Function 路径(Optional ByVal 初始目录 As String = "", Optional 缀 As 后缀类型 = 后缀类型.未知) As String
         Dim FilePath As String = ""
         Dim filter As String = ""
         Select Case 缀
@@ -181,11 +184,13 @@ Public Class 文件
             ''时间排序
             Dim fileInfoList = LL.OrderByDescending(Function(file) file.LastWriteTime).ToList()
 
+            ' 图片, 字体 and 文本 stand for several extensions.
+            Dim 扩展名 As String = If(后缀 = 后缀类型.图片, "BMP,JPG,JPEG,PNG", If(后缀 = 后缀类型.字体, "TTF,OTF", If(后缀 = 后缀类型.文本, "TXT", 后缀.ToString)))
             For Each NextFile In fileInfoList
                 Dim ext = NextFile.Extension.ToUpper.Trim(New Char() {"."})
-                ' The extension is matched as a substring of the enum name. For example, with
+                ' The extension is matched as a substring of the kind's extensions. For example, with
                 ' 后缀类型.TXT a ".txt" file gives "TXT" and is kept.
-                If InStr(后缀.ToString, ext) <> 0 Then
+                If InStr(扩展名, ext) <> 0 Then
                     L.Add(NextFile)
                 End If
             Next

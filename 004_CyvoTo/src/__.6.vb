@@ -39,6 +39,10 @@ Public Class 寻址
         Sub 获取()
             RaiseEvent ReShouXie(编号, 详情())
         End Sub
+        ''' <summary>获取 in the WaitCallback form, for the thread pool.</summary>
+        Sub LoadSx(state As Object)
+            获取()
+        End Sub
         Function 图像() As String
             ' 字序 is a zero-based index into the png list, so the default of 1 selects the second
             ' image.

@@ -181,13 +181,13 @@ Public Class 打印休眠
     End Enum
     Public Enum 操作状态
         翻页 = 0
-        PDF = 1
-        PNG = 2
-        TIFF = 3
-        保存 = 4
-        整合 = 5
+        存PDF = 1
+        存内存 = 2
+        存TIFF = 3
+        存图片 = 4
+        合成PDF = 5
         打印 = 6
-        查看 = 7
+        完成 = 7
     End Enum
 
     Public Property 任务 As 任务类型 = 任务类型.生成图片
@@ -216,16 +216,16 @@ Public Class 打印休眠
             End While
 
             Select Case 任务
-                Case 任务类型.生成图片 : RaiseEvent 返回任务(I, 分辨率, 操作状态.保存)
-                Case 任务类型.生成印刷 : RaiseEvent 返回任务(I, 分辨率, 操作状态.TIFF)
-                Case 任务类型.生成文档 : RaiseEvent 返回任务(I, 分辨率, 操作状态.PDF)
-                Case 任务类型.直接打印 : RaiseEvent 返回任务(I, 分辨率, 操作状态.PNG)
+                Case 任务类型.生成图片 : RaiseEvent 返回任务(I, 分辨率, 操作状态.存图片)
+                Case 任务类型.生成印刷 : RaiseEvent 返回任务(I, 分辨率, 操作状态.存TIFF)
+                Case 任务类型.生成文档 : RaiseEvent 返回任务(I, 分辨率, 操作状态.存PDF)
+                Case 任务类型.直接打印 : RaiseEvent 返回任务(I, 分辨率, 操作状态.存内存)
             End Select
             System.Threading.Thread.Sleep(保存间隔)
         Next
         Select Case 任务
-            Case 任务类型.生成图片 : RaiseEvent 返回任务(0, 分辨率, 操作状态.查看)
-            Case 任务类型.生成文档 : RaiseEvent 返回任务(0, 分辨率, 操作状态.整合)
+            Case 任务类型.生成图片 : RaiseEvent 返回任务(0, 分辨率, 操作状态.完成)
+            Case 任务类型.生成文档 : RaiseEvent 返回任务(0, 分辨率, 操作状态.合成PDF)
             Case 任务类型.直接打印 : RaiseEvent 返回任务(0, 分辨率, 操作状态.打印)
         End Select
     End Sub

@@ -742,6 +742,14 @@ Public Class 颜色
                 _色彩 = value
             End Set
         End Property
+        Public Property 色彩 As Color
+            Get
+                Return _色彩
+            End Get
+            Set(ByVal value As Color)
+                _色彩 = value
+            End Set
+        End Property
         Public Property 反色 As Color
             Get
                 Return _反色

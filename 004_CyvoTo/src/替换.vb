@@ -218,9 +218,11 @@ Public Class 替换
         Dim s = If(读音, "").Trim.Normalize(System.Text.NormalizationForm.FormD)
         Return If(s = "", "", UCase(s.Substring(0, 1)).Replace("Ü", "U"))
     End Function
-    ''' <summary>The icon font character of a hex code (e.g. "F055").</summary>
+    ''' <summary>The icon font character of a hex code (e.g. "F055"); text that is no code passes unchanged.</summary>
     Public Shared Function 图标输入(代码 As String) As String
-        Return ChrW(Convert.ToInt32(代码, 16))
+        Dim n As Integer
+        If Integer.TryParse(代码, Globalization.NumberStyles.AllowHexSpecifier, Nothing, n) AndAlso n <= &H10FFFF AndAlso (n < &HD800 OrElse n > &HDFFF) Then Return Char.ConvertFromUtf32(n)
+        Return If(代码, "")
     End Function
     ''' <summary>An icon given as hex code or as its character: both forms.</summary>
     Public Class 字图
@@ -228,8 +230,8 @@ Public Class 替换
         Public Property 文本 As String = ""
     End Class
     Public Shared Function 图标(s As String) As 字图
-        If s Is Nothing OrElse s.Length <= 1 Then Return New 字图 With {.图标 = If(s, ""), .文本 = If(s = "", "", Hex(AscW(s)))}
-        Return New 字图 With {.图标 = 图标输入(s), .文本 = UCase(s)}
+        Dim 字 = 图标输入(s)
+        Return New 字图 With {.图标 = 字, .文本 = If(字 = "" OrElse 字 <> s, UCase(s), Hex(Char.ConvertToUtf32(字, 0)))}
     End Function
     ''' <summary>The picture of a file (">>>::" marks the program folder); the placeholder resource when it is missing.</summary>
     Public Shared Function 绝对路径(p As String) As Media.ImageSource
