@@ -139,7 +139,7 @@ Public Class DLineS
         For CA As Integer = 0 To Item.Count - 1
             ' Both dimensions come from cs.Width, so the target is square and cs.Height is
             ' ignored. CInt rounds to nearest, so 300.6 becomes 301.
-            Dim svp As New CyvoTo.SvgPath With {.Nsize = New Drawing.Size(CInt(cs.Width), CInt(cs.Width)), .Content = Item(CA).数据}
+            Dim svp As New CyvoTo.SvgPath With {.Nsize = New System.Drawing.Size(CInt(cs.Width), CInt(cs.Width)), .Content = Item(CA).数据}
             Dim B As String = svp.ZoomPath()
             Item(CA).数据 = B
         Next

@@ -477,7 +477,7 @@ Partial Public Class Div_Ul
     Public Sub 特格赋值(T As List(Of 模板.特格), Optional 编号 As Long = -1, Optional 提示 As String = "")
         Me.参.特殊格 = T
         表格组.ForEach(Sub(x) x.行.特殊格 = T)
-        Me.笔顺组.ForEach(Sub(x) x.单元.特殊格 = T)
+        Me.笔顺组.ForEach(Sub(x) x.行.特殊格 = T)
         Me.模块组.ForEach(Sub(x) x.M.参.特殊格 = T)
     End Sub
 

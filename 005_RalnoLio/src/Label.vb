@@ -42,7 +42,7 @@ Public Class Label
             .方向 = 方向,
             .字号 = FontSize,
             .坐标 = Point,
-            .水印 = BackCon, .字号 = FontSize, .字色 = FColor, .字体 = FFont, .尺寸 = 尺寸, .角度 = If(Ran = 0, 角度, If(Ran = 3, 90, -90)),
+            .水印 = BackCon, .字色 = FColor, .字体 = FFont, .尺寸 = 尺寸, .角度 = If(Ran = 0, 角度, If(Ran = 3, 90, -90)),
             .背透 = 背透, .背色 = 背色, .适应 = 适应,
             .类型 = If(Type = "RpStr", 模板.文本类型.页码, 模板.文本类型.文本),
             .可见 = Show

@@ -162,7 +162,7 @@ Partial Public Class PathDige
 
         ' Both sides use the width, so the cell is treated as square. Nsize is set once here and
         ' reused by every later ZoomPath call in this method.
-        Np.Nsize = New Drawing.Size(CInt(Bsize.Width), CInt(Bsize.Width))
+        Np.Nsize = New System.Drawing.Size(CInt(Bsize.Width), CInt(Bsize.Width))
         Np.Content = S
         Arr.Xu = Np.ZoomPath
 
@@ -185,7 +185,7 @@ Partial Public Class PathDige
         Dim Arr As New XArr, S As String
         S = "M 316 0 L 316 1024 M 705 0 L 705 1024 M 0 316 L 1024 316 M 0 705 L 1024 705"
 
-        Np.Nsize = New Drawing.Size(CInt(Bsize.Width), CInt(Bsize.Width))
+        Np.Nsize = New System.Drawing.Size(CInt(Bsize.Width), CInt(Bsize.Width))
         Np.Content = S
         Arr.Xu = Np.ZoomPath
 

@@ -118,7 +118,7 @@ Partial Public Class PathDige
  " M 768 128 L 768 145 M 768 170 L 768 195 M 768 220 L 768 245 M 768 270 L 768 295 M 768 320 L 768 345 M 768 370 L 768 395 M 768 420 L 768 445 M 768 470 L 768 498 M 768 526 L 768 554 M 768 579 L 768 604 M 768 629 L 768 654 M 768 679 L 768 704 M 768 729 L 768 754 M 768 779 L 768 804 M 768 829 L 768 854 M 768 879 L 768 896"
         ' Np is one shared instance. Nsize must be set before the first ZoomPath, and the second
         ' ZoomPath below reuses it with only Content changed.
-        Np.Nsize = New Drawing.Size(Bsize.Width, Bsize.Width)
+        Np.Nsize = New System.Drawing.Size(Bsize.Width, Bsize.Width)
         Np.Content = Str
 
         Dim Z1 As String = Np.ZoomPath
@@ -135,7 +135,7 @@ Partial Public Class PathDige
         Dim Str As String
 
         Str = "M 146 146 L 878 146 L 878 878 L 146 878 Z M 390 146 L 390 878 M 634 146 L 634 878 M 146 390 L 878 390 M 146 634 L 878 634"
-        Np.Nsize = New Drawing.Size(Bsize.Width, Bsize.Width)
+        Np.Nsize = New System.Drawing.Size(Bsize.Width, Bsize.Width)
         Np.Content = Str
         Dim Z1 As String = Np.ZoomPath
         Xt.Shi = Z1
@@ -152,7 +152,7 @@ Partial Public Class PathDige
         ' The trailing arc uses the same one-unit offset to close a full circle: radius 444 about
         ' 512, spanning 68 to 956.
         Str = "M 256 256 L 768 256 L 768 768 L 256 768 Z M 384 256 L 384 768 M 640 768 L 640 256 M 256 384 L 768 384 M 256 640 L 768 640 M 512 68 L 512 956 M 68,512 L 956 512 M 68 512 A 444 444 360 1 1 68 513 Z "
-        Np.Nsize = New Drawing.Size(Bsize.Width, Bsize.Width)
+        Np.Nsize = New System.Drawing.Size(Bsize.Width, Bsize.Width)
         Np.Content = Str
 
         Xt.Xu = Np.ZoomPath
@@ -166,7 +166,7 @@ Partial Public Class PathDige
         Str = "M 102.4 438.2 L 102.4 643 M 375.5 419.1 L 375.5 623.9 M 648.5 400.1 L 648.5 608.6 " &
              "M921.6 381 L 921.6 585.8 M 238.9 304.3 L 238.9 819.2 L 758.1 819.2 L 758.1 204.8 Z " &
              "M 102.4 540.6 L921.6 483.4 M 375.5 102.4 L 648.5 102.4 M 375.5 921.6 L 648.5 921.6 M 512 102.4 L 512 921.6"
-        Np.Nsize = New Drawing.Size(Bsize.Width, Bsize.Width)
+        Np.Nsize = New System.Drawing.Size(Bsize.Width, Bsize.Width)
         Np.Content = Str
 
         Dim Z1 As String = Np.ZoomPath
@@ -187,7 +187,7 @@ Partial Public Class PathDige
         Dim X2 As New XArr
 
 
-        Np.Nsize = New Drawing.Size(Bsize.Width, Bsize.Width)
+        Np.Nsize = New System.Drawing.Size(Bsize.Width, Bsize.Width)
         Np.Content = X1.Shi
         X2.Shi = Np.ZoomPath
         ' Dash and Dash0 are copied unchanged, not rescaled with the paths.
@@ -225,7 +225,7 @@ Partial Public Class PathDige
 
         ' Diagonals and centre cross over 180–844 in the 1024 frame, drawn dashed.
         Str = "M 180 180 L 844 844 M 512 180 L 512 844 M 844 180 L 180 844 M 180 512 L 844 512"
-        Np.Nsize = New Drawing.Size(Bsize.Width, Bsize.Width)
+        Np.Nsize = New System.Drawing.Size(Bsize.Width, Bsize.Width)
         Np.Content = Str
         Dim Z1 As String = Np.ZoomPath
         Xt.Xu = Z1
@@ -245,7 +245,7 @@ Partial Public Class PathDige
 
         Str = "M 254 254 L 770 193 L 770 798 L 254 798 Z M 254 466 L 770 426 M 512 225 L 512 798"
         Dim Xt As New XArr
-        Np.Nsize = New Drawing.Size(Bsize.Width, Bsize.Width)
+        Np.Nsize = New System.Drawing.Size(Bsize.Width, Bsize.Width)
 
         Np.Content = Str
         Dim Z1 As String = Np.ZoomPath
@@ -259,7 +259,7 @@ Partial Public Class PathDige
         Dim Str As String
         Str = "M 0 512 L 1024 512"
         Dim Xt As New XArr
-        Np.Nsize = New Drawing.Size(Bsize.Width, Bsize.Width)
+        Np.Nsize = New System.Drawing.Size(Bsize.Width, Bsize.Width)
         Np.Content = Str
 
         Xt.Xu = Np.ZoomPath

@@ -8,7 +8,7 @@ Public Class RowCp2
     Property Sty As String = ""
     Property 锁定 As String = "0"
     Property 可调 As String = "6,7"
-    Property 字条 As New 生字条
+    Property 字条 As New 模板.生字条
     Event ReHy(h As Card)
     Event 返回指令(指令 As 单元事件, 编号 As 事件内容)
     Delegate Sub RunHandler(数据 As String)

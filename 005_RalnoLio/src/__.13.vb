@@ -78,7 +78,7 @@ Public Class 标注
                 .方向 = t.方向,
                 .字号 = t.FontSize,
                 .坐标 = t.Point,
-                .水印 = t.BackCon, .字号 = t.FontSize, .字色 = t.FColor, .字体 = t.FFont, .尺寸 = t.尺寸, .角度 = If(t.Ran = 0, t.角度, If(t.Ran = 3, 90, -90)),
+                .水印 = t.BackCon, .字色 = t.FColor, .字体 = t.FFont, .尺寸 = t.尺寸, .角度 = If(t.Ran = 0, t.角度, If(t.Ran = 3, 90, -90)),
                 .背透 = t.背透, .背色 = t.背色, .适应 = True,
                 .类型 = If(t.Type = "RpStr", 模板.文本类型.页码, 模板.文本类型.文本),
                 .可见 = t.Show

@@ -31,7 +31,7 @@ Partial Public Class 模板
     Public Property 控件库 As New List(Of 控件)
 
     Public Sub 改当前页(页 As Integer)
-        Me.控件库.ForEach(Sub(x) x.页码 = 页)
+        Me.控件库.ForEach(Sub(x) x.页数 = 页)
     End Sub
     Public Function 最大页() As Integer
         Try

@@ -255,7 +255,7 @@ Partial Public Class 模板
         Try
             库.ForEach(Sub(K As 模板.控件)
                            If K.页数 = 页 Then
-                               列表.Add(Tset.新组号(K.编号))
+                               列表.Add(数据.取组号(K.编号))
                            End If
                        End Sub)
         Catch ex As Exception

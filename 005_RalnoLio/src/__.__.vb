@@ -81,7 +81,7 @@ Partial Public Class 模板
         Dim gId = New 数据.编号()
         gId.分解(id)
 
-        Dim Tg As 特格 = M.特殊格.Find(Function(x) x.编号.编码 = gId.编码)
+        Dim Tg As 特格 = M.特殊格.Find(Function(x) x.编号 = gId.合成)
         Dim G As 单元 = If(Tg Is Nothing, Nothing, 特格转单元(Tg))
 
         Dim isSpe As Boolean = IIf(G Is Nothing, False, True) '特格是否存在

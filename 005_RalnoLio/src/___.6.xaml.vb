@@ -1,6 +1,5 @@
 Imports System.Windows
 Imports System.Windows.Controls
-Imports Label = System.Windows.Controls.Label
 Imports System.Windows.Documents
 Imports System.Windows.Input
 Imports System.Windows.Media
@@ -25,28 +24,28 @@ Public Class 生字条
     ''' reachable from application resources, or FindResource throws. The names PINYIN0/BUSHOU0 are
     ''' what Ctr_PreviewMouseDoubleClick switches on.
     ''' </summary>
-    Private _拼音 As New Label With {.Style = FindResource("圆角"), .Name = "PINYIN0", .Content = "拼音", .Margin = New Thickness(5, 0, 10, 0)}
-    Private _部首 As New Label With {.Style = FindResource("圆角"), .Name = "BUSHOU0", .Content = "部首", .Margin = New Thickness(10, 0, 10, 0)}
-    Private _笔画 As New Label With {.Style = FindResource("圆角"), .Content = "笔画", .Margin = New Thickness(10, 0, 10, 0)}
-    Private _笔顺 As New Label With {.Style = FindResource("圆角"), .Content = "笔顺", .Margin = New Thickness(10, 0, 10, 0)}
-    Private _结构 As New Label With {.Style = FindResource("圆角"), .Content = "结构", .Margin = New Thickness(10, 0, 10, 0)}
-    Private _繁体 As New Label With {.Style = FindResource("圆角"), .Content = "繁体", .Margin = New Thickness(10, 0, 10, 0)}
+    Private _拼音 As New Controls.Label With {.Style = FindResource("圆角"), .Name = "PINYIN0", .Content = "拼音", .Margin = New Thickness(5, 0, 10, 0)}
+    Private _部首 As New Controls.Label With {.Style = FindResource("圆角"), .Name = "BUSHOU0", .Content = "部首", .Margin = New Thickness(10, 0, 10, 0)}
+    Private _笔画 As New Controls.Label With {.Style = FindResource("圆角"), .Content = "笔画", .Margin = New Thickness(10, 0, 10, 0)}
+    Private _笔顺 As New Controls.Label With {.Style = FindResource("圆角"), .Content = "笔顺", .Margin = New Thickness(10, 0, 10, 0)}
+    Private _结构 As New Controls.Label With {.Style = FindResource("圆角"), .Content = "结构", .Margin = New Thickness(10, 0, 10, 0)}
+    Private _繁体 As New Controls.Label With {.Style = FindResource("圆角"), .Content = "繁体", .Margin = New Thickness(10, 0, 10, 0)}
     ''' <summary>
     ''' PINYIN1 and BUSHOU1 pair the value labels with their header labels for double-click routing.
     ''' </summary>
-    Private 拼音 As New Label With {.Style = FindResource("标题"), .Name = "PINYIN1",
+    Private 拼音 As New Controls.Label With {.Style = FindResource("标题"), .Name = "PINYIN1",
             .VerticalAlignment = VerticalAlignment.Center,
             .MinWidth = 50, .Foreground = CyvoTo.颜色.黑色笔刷, .FontFamily = 模板.字体库.雅黑, .FontSize = 24}
-    Private 部首 As New Label With {.Style = FindResource("标题"), .Name = "BUSHOU1",
+    Private 部首 As New Controls.Label With {.Style = FindResource("标题"), .Name = "BUSHOU1",
             .VerticalAlignment = VerticalAlignment.Center,
             .MinWidth = 20, .Foreground = CyvoTo.颜色.黑色笔刷, .FontFamily = 模板.字体库.雅黑, .FontSize = 16, .Margin = New Thickness(0, -2, 0, 0)}
-    Private 笔画 As New Label With {.Style = FindResource("标题"),
+    Private 笔画 As New Controls.Label With {.Style = FindResource("标题"),
             .VerticalAlignment = VerticalAlignment.Center,
             .MinWidth = 25, .Foreground = CyvoTo.颜色.黑色笔刷, .FontFamily = 模板.字体库.雅黑, .FontSize = 16, .Margin = New Thickness(0, -2, 0, 0)}
-    Private 结构 As New Label With {.Style = FindResource("标题"),
+    Private 结构 As New Controls.Label With {.Style = FindResource("标题"),
             .VerticalAlignment = VerticalAlignment.Center,
             .MinWidth = 25, .Foreground = CyvoTo.颜色.黑色笔刷, .FontFamily = 模板.字体库.雅黑, .FontSize = 16, .Margin = New Thickness(0, -2, 0, 0)}
-    Private 繁体 As New Label With {.Style = FindResource("标题"),
+    Private 繁体 As New Controls.Label With {.Style = FindResource("标题"),
             .VerticalAlignment = VerticalAlignment.Center,
             .MinWidth = 25, .Foreground = CyvoTo.颜色.黑色笔刷, .FontFamily = 模板.字体库.楷体, .FontSize = 18, .Margin = New Thickness(0, -2, 0, 0)}
     Private 笔顺 As New StackPanel With {.Orientation = Orientation.Horizontal}
@@ -241,7 +240,7 @@ Public Class 生字条
     End Sub
 
     Private Sub Ctr_PreviewMouseDoubleClick(sender As Object, e As MouseButtonEventArgs)
-        Dim lab As Label = CType(sender, Label)
+        Dim lab As Controls.Label = CType(sender, Controls.Label)
         Dim n As New 模板.事件内容
         n.编号 = CType(D.卡片, HanYin).编号
         ' The whole unit is passed along as JSON in 信息.

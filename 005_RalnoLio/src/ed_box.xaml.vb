@@ -650,9 +650,9 @@ Public Class ED_BOX
         g.Dispose()
         Select Case typ
             Case 文件.后缀类型.Jpg
-                bitmap.Save(p, Drawing.Imaging.ImageFormat.Jpeg)
+                bitmap.Save(p, System.Drawing.Imaging.ImageFormat.Jpeg)
             Case Else
-                bitmap.Save(p, Drawing.Imaging.ImageFormat.Png)
+                bitmap.Save(p, System.Drawing.Imaging.ImageFormat.Png)
         End Select
 
     End Sub

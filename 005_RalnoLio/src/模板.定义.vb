@@ -1034,6 +1034,44 @@ Partial Public Class 模板
     End Enum
 
     ''' <summary>
+    ''' The card of cell 列 of row M: its own card while the row has one, the row's cards again from the
+    ''' start when the row repeats (循环), else an empty card.
+    ''' </summary>
+    Public Shared Function 单元内容(列 As Long, M As 行, Optional 提示 As String = "") As Card
+        Dim n = M.音画.Count
+        If 列 < n Then Return M.音画(列)
+        If n > 0 AndAlso M.重复 = 重复类型.循环 Then Return M.音画(列 Mod n)
+        Return New Card With {.编号 = 列}
+    End Function
+
+    ''' <summary>
+    ''' The background of cell 列 of row M as its 使用背景 picks the cells: columns or rows counted from 1
+    ''' (奇/偶), the first of them (首), a chessboard (交替, its inverse 反交), all or none.
+    ''' </summary>
+    Public Shared Function 背景色(M As 行, 列 As Long) As SolidColorBrush
+        Dim 列数 = Math.Max(1, M.列数)
+        Dim c = 列 Mod 列数 + 1, r = 列 \ 列数 + 1
+        Dim 有 As Boolean
+        Select Case M.使用背景
+            Case 背景样式.全部, 背景样式.均满, 背景样式.纯色 : 有 = True
+            Case 背景样式.奇列 : 有 = c Mod 2 = 1
+            Case 背景样式.偶列 : 有 = c Mod 2 = 0
+            Case 背景样式.首列 : 有 = c = 1
+            Case 背景样式.奇行 : 有 = r Mod 2 = 1
+            Case 背景样式.偶行 : 有 = r Mod 2 = 0
+            Case 背景样式.首行 : 有 = r = 1
+            Case 背景样式.交替 : 有 = (r + c) Mod 2 = 0
+            Case 背景样式.反交, 背景样式.反差 : 有 = (r + c) Mod 2 = 1
+        End Select
+        Return If(有, M.背景颜色, 颜色.透明笔刷)
+    End Function
+
+    Partial Public Class 行
+        ''' <summary>The row's place among the rows of a module (修模块 finds the module holding "行" and it).</summary>
+        Public Property 序号 As Integer
+    End Class
+
+    ''' <summary>
     ''' A row's links sized its cells as RalnoLio.关联 does; rows call it through their 关联.
     ''' </summary>
     Partial Public Class 关联组
