@@ -60,9 +60,9 @@ Public Class 替换
     Public Shared Function 真随机(最大 As Integer, 最小 As Integer) As Integer
         Return New RealRand().Next(Math.Min(最大, 最小), Math.Max(最大, 最小) + 1)
     End Function
-    ''' <summary>The handwriting address of a character: 编号 × 10^7 + its code × 100 + 字序.</summary>
+    ''' <summary>The handwriting address of a cell's character: its code × 10^9 + 编号 × 1000 + 字序.</summary>
     Public Shared Function 手写入址(编号 As Long, 汉字 As String, 字序 As Integer) As Long
-        Return 编号 * 10000000L + 汉字转INT(汉字) * 100L + 字序
+        Return 汉字转INT(汉字) * 1000000000L + 编号 * 1000L + 字序
     End Function
 #End Region
 
