@@ -25,6 +25,7 @@ Public Class Dbconn
         开始 = 0
         过程 = 1
         结束 = 2
+        初始化 = 3
     End Enum
     Dim _H As Card = New Card With {.汉字 = "穷"}
     Dim _Cli As New CardLI
