@@ -48,6 +48,7 @@ Public Class UpDate
             strURL = Website & FileName
             myWebclient.DownloadFileAsync(New Uri(strURL), DiskPath)
         Catch ex As Exception
+            RaiseEvent ReAct("Error")
         End Try
     End Sub
     Private Sub myWebclient_DownloadProgressChanged(ByVal sender As Object, ByVal e As DownloadProgressChangedEventArgs)
@@ -58,7 +59,11 @@ Public Class UpDate
     End Sub
     Private Sub myWebclient_DownloadFileCompleted(ByVal sender As Object, ByVal e As AsyncCompletedEventArgs)
         Try
-            FileName = Files(RunNums)
+            If e.Error IsNot Nothing OrElse e.Cancelled Then
+                RaiseEvent ReAct("Error")
+                Exit Sub
+            End If
+            RunNums += 1 '执行序列颖增
             If RunNums >= Files.Count Then
                 Try
                     Process.Start(BulidPath & "\" & SoftMain)
@@ -66,9 +71,9 @@ Public Class UpDate
                 End Try
                 RaiseEvent ReAct("Over")
             Else
+                FileName = Files(RunNums)
                 UpdataStar(BulidPath)
             End If
-            RunNums += 1 '执行序列颖增
         Catch ex As Exception
             Process.Start(BulidPath & "\" & SoftMain)
             RaiseEvent ReAct("Over")
