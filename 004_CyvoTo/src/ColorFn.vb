@@ -19,7 +19,9 @@ Public Class ColorFn
 
 
     Shared Function C2Rgb(s As String) As Color
-        Dim s1 As String = s.Replace("#FF", "").Replace("#", "")
+        Dim s1 As String = s.Replace("#", "")
+        ' An eight-digit code carries alpha first, which is dropped.
+        If s1.Length = 8 Then s1 = Mid(s1, 3)
         ' Short codes are padded with zeros on the right, so "#12" reads as 120000.
         s1 = Left(s1 & "000000", 6)
         Dim rr As Integer = CLng("&H" & Mid(s1, 1, 2))

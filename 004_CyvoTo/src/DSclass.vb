@@ -128,9 +128,9 @@ Public Class 矢量化2404
     End Function
     Public Sub 生成()
         RaiseEvent 返回提示("开始初始化操作")
-        矢量.噪点 = Convert.ToInt32(忽略)
+        矢量.噪点 = Convert.ToInt32(忽略 / 100)
         Try
-            矢量.角阈 = Convert.ToDouble(角阈)
+            矢量.角阈 = Convert.ToDouble(角阈) / 100
         Catch ex As Exception
             角阈 = 矢量.角阈
         End Try

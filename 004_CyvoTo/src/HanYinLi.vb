@@ -281,7 +281,7 @@ Namespace CyvoTo
 
         Public Function 分笔(ByVal i As Integer) As String
             Try
-                If 列笔.Count < i Then Return 列笔.Max()
+                If 列笔.Count < i Then Return 列笔(笔画 - 1)
                 Return 列笔(i)
             Catch ex As Exception
                 Return ""
@@ -292,7 +292,7 @@ Namespace CyvoTo
             Dim 单笔 As String = ""
 
             Try
-                If 列笔.Count < 落 Then 落 = 列笔.Max()
+                If 列笔.Count < 落 Then 落 = 笔画
                 Dim u() = Split(全笔, "Z")
                 ' Returns strokes 起 to 落 - 1, each closed with "Z"; after an exception, whatever
                 ' was built so far is returned.

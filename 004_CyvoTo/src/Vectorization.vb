@@ -237,9 +237,7 @@ Public Class 矢量化
     ''' </summary>
     Private Sub Draw()
         If 曲线库 Is Nothing Then Exit Sub
-        ' Draws onto 原片 itself, so afterwards 原片 holds this rendering instead of the traced
-        ' picture.
-        Dim g As Graphics = Graphics.FromImage(原片)
+        Dim g As Graphics = Graphics.FromImage(成片)
         g.Clear(Color.White)
         Dim allPaths As GraphicsPath = New GraphicsPath()
 

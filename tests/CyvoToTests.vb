@@ -1,0 +1,139 @@
+Imports System.Drawing
+Imports System.IO
+Imports CyvoTo
+Imports Xunit
+
+Public Class CyvoToTests
+    Private Shared Function 临时目录() As String
+        Dim d = Path.Combine(Path.GetTempPath(), "cyvoto" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(d)
+        Return d
+    End Function
+
+    <Fact>
+    Public Sub MyDes_EncryptThenDecrypt_GivesTheChineseTextBack_InHexAndBase64()
+        Dim d As New MyDes
+        Dim hex = d.encrypt("永字八法")
+        Assert.Matches("^[0-9a-f]+$", hex)
+        Assert.Equal("永字八法", d.decrypt(hex))
+        Dim b64 = d.encrypt("永字八法", MyDes.编码类型.Base64)
+        Assert.Equal("永字八法", d.decrypt(b64, MyDes.编码类型.Base64))
+    End Sub
+
+    <Fact>
+    Public Sub MyJson_SaveJsonDes_ThenReadJsonDes_GivesTheObjectBack()
+        Dim f = Path.Combine(临时目录(), "a.json")
+        Dim j As New MyJson With {.Path = f, .Obj = New KeyVal With {.key = 3, .Val = "永"}}
+        j.SaveJsonDes()
+        Assert.DoesNotContain("永", File.ReadAllText(f))
+        Dim 读到 As Object = Nothing
+        AddHandler j.ReObj, Sub(o) 读到 = o
+        j.ReadJsonDes()
+        Assert.Equal("永", CStr(读到("Val")))
+        Assert.Equal(3, CInt(读到("key")))
+    End Sub
+
+    <Fact>
+    Public Sub Md5S_OfAbc_IsTheKnownDigest()
+        Assert.Equal("900150983cd24fb0d6963f7d28e17f72", Md5.MD5S("abc"))
+        Assert.Equal("3cd24fb0d6963f7d", Md5.MD5S("abc", 16))
+    End Sub
+
+    <Fact>
+    Public Sub 汉字转UT_IsAsciiAndUT转汉字_TurnsItBack()
+        Dim s = "{""字"":""永 a""}"
+        Dim ut = 替换.汉字转UT(s)
+        Assert.True(ut.All(Function(c) AscW(c) < 128))
+        Assert.Equal(s, 替换.UT转汉字(ut))
+    End Sub
+
+    <Fact>
+    Public Sub SvgPath_ZPath_ScalesEveryCommandToTheNewSize()
+        Dim p As New SvgPath With {.Content = "M 1024,512 L 512 0 Z", .Nsize = New Size(100, 100)}
+        Dim 结果 As String = Nothing
+        AddHandler p.ReP, Sub(t) 结果 = t
+        p.ZPath()
+        Assert.Equal("M 100 50L 50 0Z", 结果)
+    End Sub
+
+    <Fact>
+    Public Sub 矢量化_OfADrawnSquare_GivesOneClosedFigureAroundIt()
+        Dim bm As New Bitmap(40, 40)
+        Using g = Graphics.FromImage(bm)
+            g.Clear(Color.White)
+            g.FillRectangle(Brushes.Black, 10, 10, 20, 20)
+        End Using
+        Dim v As New 矢量化 With {.原片 = bm, .阈值 = 128, .矢量 = True}
+        Dim 路径 As String = Nothing
+        AddHandler v.返回路径, Sub(s) 路径 = s
+        v.生成()
+        Assert.Equal("M10 10 L30 10 L30 30 L10 30 L10 10 Z", 路径)
+        ' The traced picture itself is left as it was.
+        Assert.Equal(Color.Black.ToArgb, bm.GetPixel(15, 15).ToArgb)
+    End Sub
+
+    <Fact>
+    Public Sub 矢量化2404_生成_KeepsItsSettingsOnTheirScale()
+        Dim v As New 矢量化2404 With {.忽略 = 200, .角阈 = 100}
+        v.生成()
+        v.生成()
+        Assert.Equal(200, v.忽略)
+        Assert.Equal(100, v.角阈)
+    End Sub
+
+    <Fact>
+    Public Sub WR_AppendTwice_ThenGetTxt_ReadsBothLines()
+        Dim f = Path.Combine(临时目录(), "日志", "1.Log")
+        Dim w As New WR With {.FileName = f, .FileValue = "一"}
+        w.Append()
+        w.Append()
+        Assert.Equal("一" & Environment.NewLine & "一" & Environment.NewLine, w.GetTxt(f))
+    End Sub
+
+    <Fact>
+    Public Sub 笔顺库_拆分_SplitsOnZ_AndPastTheEndGivesTheLastStroke()
+        Dim b As New 笔顺库 With {.全笔 = "M1 1L2 2ZM3 3L4 4Z"}
+        b.拆分("")
+        Assert.Equal(2, b.笔画)
+        Assert.Equal("M1 1L2 2Z", b.分笔(0))
+        Assert.Equal("M3 3L4 4Z", b.分笔(9))
+        Assert.Equal("M1 1L2 2ZM3 3L4 4Z", b.区间(0, 9))
+    End Sub
+
+    <Fact>
+    Public Sub Unix_Unix0_IsUnixSecondsNow()
+        Assert.InRange(Unix.Unix(0), DateTimeOffset.UtcNow.ToUnixTimeSeconds - 5, DateTimeOffset.UtcNow.ToUnixTimeSeconds + 5)
+        Assert.InRange(Unix.Unix(1) - Unix.Unix(0), 86395, 86405)
+    End Sub
+
+    <Fact>
+    Public Sub 数据编号_PacksAndUnpacksPageGroupRowColumn()
+        Dim n = New 数据.编号(3, 2, 15, 7).合成
+        Assert.Equal(302015007L, n)
+        Dim b As New 数据.编号(n)
+        Assert.Equal({3L, 2L, 15L, 7L}, {b.页, b.组, b.行, b.列})
+        Assert.Equal(302015000L, b.分组(n))
+        Assert.Equal(399015007L, b.换组(n, 99))
+        Assert.Equal(15L, 数据.取行号(n))
+    End Sub
+
+    <Fact>
+    Public Sub 按序号_TextParts_AreFilledAndReadPerPart()
+        Dim s = 替换.按序号填充文本("", 2, "天地")
+        Assert.Equal("ϟϟ天地", s)
+        s = 替换.按序号更新位置文本(s, "人", 3, 2)
+        Assert.Equal("天地 人", 替换.按序号提取文本(s, 2))
+        Assert.Equal("", 替换.按序号提取文本(s, 5))
+        Assert.Equal("a你c", 替换.文本更新("abc", "你", 1, 1))
+    End Sub
+
+    <Fact>
+    Public Sub 获取所有文件_图片_FindsEachPictureExtension()
+        Dim d = 临时目录()
+        For Each n In {"a.png", "b.JPG", "c.txt"}
+            File.WriteAllText(Path.Combine(d, n), "")
+        Next
+        Dim l = 文件.获取所有文件(d, 文件.后缀类型.图片).Select(Function(f) f.Name).OrderBy(Function(x) x)
+        Assert.Equal({"a.png", "b.JPG"}, l)
+    End Sub
+End Class
