@@ -17,6 +17,7 @@ Public Class MainWindow
     Private WithEvents 对齐 As New Align
     Private WithEvents 取色 As New Cpick
     Private WithEvents 新对齐 As New NewAlign
+    Private WithEvents 手选 As New 手写字选择器
     Private 页 As New RalnoLio.Page
     Private 当前 As Integer = 1
 
@@ -150,13 +151,61 @@ Public Class MainWindow
             Case 单元事件.导出图片 : Box.打印输出(打印休眠.任务类型.生成图片, 内容)
             Case 单元事件.导出清单PDF : Box.打印输出(打印休眠.任务类型.生成文档, 内容)
             Case 单元事件.多图生成 : Box.打印输出(打印休眠.任务类型.生成印刷, 内容)
+            Case 单元事件.手写选择
+                手选.大编号 = 内容.编号
+                手选.ShowDialog()
+            Case 单元事件.部首选择, 单元事件.笔画选择
+                Dim S As New 部首选择器 With {.关闭 = True, .版本 = Box.版本, .编号 = 内容.编号, .标记号 = 内容.编号, .信息 = 内容.信息}
+                AddHandler S.返回指令, AddressOf 执行指令
+                If 指令 = 单元事件.笔画选择 Then S.SetBi() Else S.SetBu()
+                S.ShowDialog()
+            Case 单元事件.控笔选择
+                Dim K As New 控笔选择器 With {.版本 = Box.版本, .标记号 = 内容.编号, .信息 = 内容.信息}
+                AddHandler K.返回指令, AddressOf 执行指令
+                K.ShowDialog()
+            Case 单元事件.拼音选择
+                Dim P As New 拼音组合器 With {.编号 = 内容.编号}
+                AddHandler P.返回指令, AddressOf 执行指令
+                P.ShowDialog()
+            Case 单元事件.解析设置
+                Dim J As New 解析设置器 With {.关闭 = True, .编号 = 内容.编号}
+                AddHandler J.返回指令, AddressOf 执行指令
+                J.ShowDialog()
+            Case 单元事件.笔势设置
+                Dim B As New 笔势设置器 With {.来源编号 = 内容.编号, .软件版本 = Box.版本}
+                AddHandler B.返回指令, AddressOf 执行指令
+                B.ShowDialog()
+            Case 单元事件.区块设置
+                Dim Q As New 区块设置器 With {.编号 = 内容.编号}
+                AddHandler Q.返回指令, AddressOf 执行指令
+                Q.ShowDialog()
+            Case 单元事件.结构选择
+                Dim G As New 结构选择器 With {.编号 = 内容.编号}
+                AddHandler G.返回指令, AddressOf 执行指令
+                G.ShowDialog()
+            Case 单元事件.组词选择
+                Call New 组词选择器().ShowDialog()
+            Case 单元事件.造句输入
+                Call New 造句输入器 With {.编号 = 内容.编号}.ShowDialog()
+            Case 单元事件.流文输入
+                Dim L As New 流文设置器
+                AddHandler L.返回指令, AddressOf 执行指令
+                L.ShowDialog()
+            Case 单元事件.更多底格
+                Dim D As New DigeSel With {.版本 = Box.版本, .标记号 = 内容.编号}
+                AddHandler D.返回指令, AddressOf 执行指令
+                D.ShowDialog()
+            Case 单元事件.自制底格
+                Dim D As New 底格设计器
+                AddHandler D.返回指令, AddressOf 执行指令
+                D.ShowDialog()
             Case 单元事件.基础版, 单元事件.升级闲置版
                 Dim d As New donate With {.Title = "版本介绍", .版本 = Box.版本, .Type = donate.类型.升级}
                 d.ShowDialog()
         End Select
     End Sub
 
-    Private Sub 导出_返回指令(指令 As 单元事件, 内容 As 事件内容) Handles 导出.返回指令
+    Private Sub 导出_返回指令(指令 As 单元事件, 内容 As 事件内容) Handles 导出.返回指令, 手选.返回指令
         执行指令(指令, 内容)
     End Sub
 

@@ -224,6 +224,8 @@ Public Class ScrollBox
 
 
     Private Sub 接收指令(事件 As RalnoLio.模板.单元事件, 内容 As RalnoLio.模板.事件内容)
+        ' The page's cell commands go on to the host, which opens the picker that answers them.
+        RaiseEvent 返回指令(事件, 内容)
     End Sub
 
     Public Event 返回操作(指令 As RalnoLio.模板.操作类型, 控件 As RalnoLio.模板.控件)
