@@ -37,7 +37,7 @@ Public Class UpdateTests
         Directory.CreateDirectory(target)
         File.WriteAllText(OnDisk(target, "/c.txt"), "三") ' already up to date
         Using server As New UpdateServer(served)
-            Dim up As New upDate.UpDate With {.Website = server.Url.TrimEnd("/"c), .BulidPath = target}
+            Dim up As New upDate.UpDate With {.SoftMain = "易字帖.exe", .Website = server.Url.TrimEnd("/"c), .BulidPath = target}
             Dim g As New upDate.GetHtml(server.Url & "Upfile.txt")
             AddHandler g.ReServer, Sub(s)
                                        up.Files = upDate.Ford.DownF(upDate.mJson.Ge(s), target)
@@ -58,8 +58,8 @@ Public Class UpdateTests
         Dim target = Path.Combine(Root, "a", "app") & Path.DirectorySeparatorChar
         Directory.CreateDirectory(target)
         Using server As New UpdateServer(served)
-            Dim up As New upDate.UpDate With {.Website = server.Url.TrimEnd("/"c), .BulidPath = target,
-                                              .Files = New List(Of String) From {"\..\..\x"}}
+            Dim up As New upDate.UpDate With {.SoftMain = "易字帖.exe", .Website = server.Url.TrimEnd("/"c), .BulidPath = target,
+                                              .Files = New List(Of String) From {"\..\..\x"}} ' "\" parts a path on Windows only; on Mono it stays one name
             Assert.NotNull(RunUp(up, AddressOf up.Run))
         End Using
         Assert.Equal({"a", "served"}, Directory.GetFileSystemEntries(Root).Select(AddressOf Path.GetFileName).OrderBy(Function(f) f))
