@@ -128,6 +128,13 @@ Public Class CyvoToTests
     End Sub
 
     <Fact>
+    Public Sub NumberWords_ChineseRomanAndPinyinTones()
+        Assert.Equal({"十二", "一百零五", "一百一十二", "一千零一十", "二万"}, {12, 105, 112, 1010, 20000}.Select(Function(n) 替换.阿拉伯转中文(n)))
+        Assert.Equal("MCMXCIV", 替换.阿拉伯转希腊(1994))
+        Assert.Equal("nǐ hǎo lǜ ma", 替换.数字转声调("ni3 hao3 lv4 ma5"))
+    End Sub
+
+    <Fact>
     Public Sub 获取所有文件_图片_FindsEachPictureExtension()
         Dim d = 临时目录()
         For Each n In {"a.png", "b.JPG", "c.txt"}

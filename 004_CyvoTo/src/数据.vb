@@ -39,6 +39,12 @@ Public Class 数据
             Me.组 = 组
             Return 合成
         End Function
+        ''' <summary>编号 moved to page 页.</summary>
+        Public Function 新码(编号 As Long, 页 As Long) As Long
+            分解(编号)
+            Me.页 = 页
+            Return 合成
+        End Function
         Public Function 行号(编号 As Long) As Long
             Return New 编号(编号).行
         End Function

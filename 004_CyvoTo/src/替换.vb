@@ -75,6 +75,10 @@ Public Class 替换
         If TypeOf 列 Is String OrElse 列 Is Nothing Then Return 序列(列).Contains(CStr(n))
         Return CType(列, IEnumerable).Cast(Of Object).Any(Function(x) 转数字(x) = n)
     End Function
+    ''' <summary>True when the cell's column (or, with 整号, the whole cell number) is in the comma list.</summary>
+    Public Shared Function 单元在序列(编号 As Long, 列 As String, 整号 As Boolean) As Boolean
+        Return 序列(列).Contains(CStr(If(整号, 编号, 编号 Mod 1000)))
+    End Function
     ''' <summary>The comma list with n added (once).</summary>
     Public Shared Function 序列加字串(n As Long, s As String) As String
         Dim l = 序列(s)
@@ -191,6 +195,60 @@ Public Class 替换
     Public Shared Function 按序号更新位置文本(s As String, 新字 As String, 位置 As Integer, 序号 As Integer) As String
         Return 按序号填充文本(s, 序号, 文本更新(按序号提取文本(s, 序号), 新字, 位置, 1))
     End Function
+    ''' <summary>True for one Latin letter, pinyin's marked vowels included.</summary>
+    Public Shared Function 字母库(c As String) As Boolean
+        Return c IsNot Nothing AndAlso Regex.IsMatch(c, "^[A-Za-zāáǎàēéěèīíǐìōóǒòūúǔùǖǘǚǜüÜ]$")
+    End Function
+    ''' <summary>True for one punctuation mark or symbol (half- or full-width).</summary>
+    Public Shared Function 是符号(c As String) As Boolean
+        Return c <> "" AndAlso (Char.IsPunctuation(c, 0) OrElse Char.IsSymbol(c, 0))
+    End Function
+    ''' <summary>Full-width letters and digits as half-width ones.</summary>
+    Public Shared Function 汉字转字母(s As String) As String
+        Return String.Concat(If(s, "").Select(Function(c) If(c >= "！"c AndAlso c <= "～"c, ChrW(AscW(c) - &HFEE0), c)))
+    End Function
+    ''' <summary>Pinyin with tone numbers in tone marks ("hao3" gives "hǎo", "lv4" gives "lǜ").</summary>
+    Public Shared Function 数字转声调(s As String) As String
+        Return Regex.Replace(If(s, ""), "([a-zA-ZüÜ]+)([1-5])", AddressOf 标调)
+    End Function
+    Private Shared Function 标调(m As Match) As String
+        Dim 音 = m.Groups(1).Value.Replace("v", "ü").Replace("V", "Ü")
+        Dim 调 = CInt(m.Groups(2).Value)
+        Dim 小 = 音.ToLower
+        ' The mark goes on a or e, else on the o of "ou", else on the last vowel.
+        Dim 位 = 小.IndexOfAny({"a"c, "e"c})
+        If 位 < 0 Then 位 = 小.IndexOf("ou")
+        If 位 < 0 Then 位 = 小.LastIndexOfAny({"a"c, "e"c, "i"c, "o"c, "u"c, "ü"c})
+        If 调 = 5 OrElse 位 < 0 Then Return 音
+        Dim 元 = "aeiouüAEIOUÜ".IndexOf(音(位))
+        Dim 标 = Split("āēīōūǖĀĒĪŌŪǕ áéíóúǘÁÉÍÓÚǗ ǎěǐǒǔǚǍĚǏǑǓǙ àèìòùǜÀÈÌÒÙǛ")(调 - 1)
+        Return 音.Substring(0, 位) & 标(元) & 音.Substring(位 + 1)
+    End Function
+    ''' <summary>A whole number in Chinese numerals (105 gives "一百零五", 12 gives "十二").</summary>
+    Public Shared Function 阿拉伯转中文(n As Integer) As String
+        Const 数 As String = "零一二三四五六七八九"
+        If n < 0 Then Return "负" & 阿拉伯转中文(-n)
+        If n < 10 Then Return 数(n)
+        If n < 20 Then Return "十" & If(n Mod 10 = 0, "", 数(n Mod 10))
+        Dim 单位 = {"亿", "万", "千", "百", "十"}, 值 = {100000000, 10000, 1000, 100, 10}
+        Dim k = 0
+        Do While n < 值(k) : k += 1 : Loop
+        Dim 余 = n Mod 值(k)
+        Dim 后 = If(余 = 0, "", If(余 < 值(k) \ 10, "零", "") & If(余 >= 10 AndAlso 余 < 20, "一", "") & 阿拉伯转中文(余))
+        Return 阿拉伯转中文(n \ 值(k)) & 单位(k) & 后
+    End Function
+    ''' <summary>A whole number (1 to 3999) in Roman numerals (12 gives "XII").</summary>
+    Public Shared Function 阿拉伯转希腊(n As Integer) As String
+        Dim 值 = {1000, 900, 500, 400, 100, 90, 50, 40, 10, 9, 5, 4, 1}
+        Dim 字 = {"M", "CM", "D", "CD", "C", "XC", "L", "XL", "X", "IX", "V", "IV", "I"}
+        Dim r As New System.Text.StringBuilder
+        For k = 0 To 12
+            Do While n >= 值(k)
+                r.Append(字(k)) : n -= 值(k)
+            Loop
+        Next
+        Return r.ToString
+    End Function
 #End Region
 
 #Region "字码"
@@ -217,6 +275,15 @@ Public Class 替换
     Public Shared Function 音序(读音 As String) As String
         Dim s = If(读音, "").Trim.Normalize(System.Text.NormalizationForm.FormD)
         Return If(s = "", "", UCase(s.Substring(0, 1)).Replace("Ü", "U"))
+    End Function
+    ''' <summary>The pen-control shapes (private-use characters from U+E000, one per control grid).</summary>
+    Public Shared Function 汉字编号() As List(Of String)
+        Return Enumerable.Range(&HE000, 82).Select(Function(i) ChrW(i).ToString).ToList
+    End Function
+    ''' <summary>Stroke-picture numbers of characters whose picture is not named by their code (none are listed).</summary>
+    Public Shared ReadOnly Property 对应表 As New List(Of 数据.对应)
+    Public Shared Function 相对地址(p As String) As String
+        Return 寻址.相对地址(p)
     End Function
     ''' <summary>The icon font character of a hex code (e.g. "F055"); text that is no code passes unchanged.</summary>
     Public Shared Function 图标输入(代码 As String) As String
@@ -269,6 +336,10 @@ Public Class 替换
         End Function
         Public Shared Function 下(t As Thickness, v As Double) As Thickness
             t.Bottom = v : Return t
+        End Function
+        ''' <summary>The widest side.</summary>
+        Public Shared Function 最大(t As Thickness) As Double
+            Return Math.Max(Math.Max(t.Left, t.Top), Math.Max(t.Right, t.Bottom))
         End Function
     End Class
 #End Region
