@@ -238,7 +238,7 @@ Public Class EXIF
 
                     Dim xreadBitmapMetadata As BitmapMetadata = TryCast(readBitmapFrame.Metadata.Clone(), BitmapMetadata)
                     If xreadBitmapMetadata IsNot Nothing Then
-                        Dim commentBytes As Byte() = System.Text.Encoding.Default.GetBytes(xreadBitmapMetadata.GetQuery("/app1/ifd/exif:{uint=37510}").ToString)
+                        Dim commentBytes As Byte() = System.Text.Encoding.Default.GetBytes(If(xreadBitmapMetadata.GetQuery("/app1/ifd/exif:{uint=37510}"), "").ToString)
                         bitmapComments = System.Text.Encoding.GetEncoding("ascii").GetString(commentBytes)
                     End If
                 End If

@@ -93,7 +93,7 @@ Public Class mFont
                     Dim MyFilePath As String = arr(ub - 1) & "/" & arr(ub)
                     Hash = "file:///" & AppDomain.CurrentDomain.BaseDirectory.Replace("\", "/") + MyFilePath
                 Else
-                    Hash = ("file:///" & AppDomain.CurrentDomain.BaseDirectory.Replace("\", "/")) + "Fonts/楷体.ttf#STKaiti"""
+                    Hash = ("file:///" & AppDomain.CurrentDomain.BaseDirectory.Replace("\", "/")) + "Fonts/楷体.ttf#STKaiti"
                 End If
                 Str = Str.Replace(Str, Hash)
                 TTF = Windows.Media.Fonts.GetFontFamilies(Str)(0)
