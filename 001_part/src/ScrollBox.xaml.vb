@@ -521,12 +521,12 @@ Public Class ScrollBox
                     cp.Tool = _Tool
                     cp.XYnum = GetXy()
                     GridCount = GetXy()
-                    cp.Csize = _Csize
-                    cp.Fsize = _Fsize
-                    cp.Font = _Font
+                    cp.单元尺寸 = _Csize
+                    cp.字号 = _Fsize
+                    cp.字体 = _Font
                     AppGlobals.NewP.Csize = _Csize
                     AppGlobals.NewP.Fsize = _Fsize
-                    cp.ModiTool()
+                    cp.ModiAll()
                 End If
             Next
         Catch ex As Exception
@@ -607,8 +607,8 @@ Public Class ScrollBox
             For Each cp As Template.MainPanel In CtrlBox.Children
 
                 If cp IsNot Nothing Then
-                    cp.Font = _Font
-                    cp.Fsize = _Fsize
+                    cp.字体 = _Font
+                    cp.字号 = _Fsize
                     cp.ModiFont()
                 End If
             Next
@@ -635,7 +635,7 @@ Public Class ScrollBox
             Doevent()
             For Each cp As Template.MainPanel In CtrlBox.Children
                 If cp IsNot Nothing Then
-                    cp.LTG = _LTG
+                    cp.表格偏移 = New Point(_LTG.Width, _LTG.Height)
                     cp.ModiLTG()
                 End If
 
@@ -649,7 +649,7 @@ Public Class ScrollBox
             Doevent()
             For Each cp As Template.MainPanel In CtrlBox.Children
                 If cp IsNot Nothing Then
-                    cp.Dige = _Dige
+                    cp.底格 = _Dige
                     cp.XYnum = GetXy()
                     GridCount = GetXy()
                     cp.ModiDige()
@@ -665,7 +665,7 @@ Public Class ScrollBox
             Doevent()
             For Each cp As Template.MainPanel In CtrlBox.Children
                 If cp IsNot Nothing Then
-                    cp.Shuxie = _Shuxie
+                    cp.书写 = _Shuxie
                     cp.XYnum = GetXy()
                     GridCount = GetXy()
                     cp.ModiShuxie()
@@ -681,7 +681,7 @@ Public Class ScrollBox
             Doevent()
             For Each cp As Template.MainPanel In CtrlBox.Children
                 If cp IsNot Nothing Then
-                    cp.Shiti = _Ziyang
+                    cp.字样 = [Enum].Parse(GetType(RalnoLio.模板.实心字样), _Ziyang)
                     cp.ModiShiti()
                 End If
 
@@ -698,7 +698,7 @@ Public Class ScrollBox
             Doevent()
             For Each cp As Template.MainPanel In CtrlBox.Children
                 If cp IsNot Nothing Then
-                    cp.Wop = v
+                    cp.文字透明 = v
                     cp.ModiObj()
                 End If
 
@@ -712,7 +712,7 @@ Public Class ScrollBox
             Doevent()
             For Each cp As Template.MainPanel In CtrlBox.Children
                 If cp IsNot Nothing Then
-                    cp.Dop = v
+                    cp.底格透明 = v
                     cp.ModiObj()
                 End If
 
@@ -726,8 +726,8 @@ Public Class ScrollBox
             Doevent()
             For Each cp As Template.MainPanel In CtrlBox.Children
                 If cp IsNot Nothing Then
-                    cp.Input = _Content
-                    cp.ModiCon()
+                    cp.内容 = _Content
+                    cp.SetCon()
 
                 End If
 
@@ -745,7 +745,7 @@ Public Class ScrollBox
                     ' with a single space. Assigning through the property keeps _Content in step.
                     ' The parameterless ModiCon makes no such substitution.
                     If _Content = "" Then Content = " "
-                    cp.Input = _Content
+                    cp.内容 = _Content
                     cp.sNum = AppGlobals.NewP.Snum
                     cp.ModiCon(p)
 
@@ -766,7 +766,7 @@ Public Class ScrollBox
                 If _Content = "" Then Content = " "
                 cp.Path = _Path
                 cp.sNum = AppGlobals.NewP.Snum
-                cp.Pcount = AppGlobals.PageCount
+                cp.总页数 = AppGlobals.PageCount
                 cp.ModiCon(p)
 
             End If
@@ -782,10 +782,10 @@ Public Class ScrollBox
             Doevent()
             For Each cp As Template.MainPanel In CtrlBox.Children
                 If cp IsNot Nothing Then
-                    cp.Input = _Content
+                    cp.内容 = _Content
                     cp.Path = _Path
                     cp.sNum = AppGlobals.NewP.Snum
-                    cp.Pcount = AppGlobals.PageCount
+                    cp.总页数 = AppGlobals.PageCount
                     cp.ModiConPrint(p)
                 End If
 
@@ -814,7 +814,7 @@ Public Class ScrollBox
             For Each cp As Template.MainPanel In CtrlBox.Children
 
                 If cp IsNot Nothing Then
-                    cp.Pcount = n
+                    cp.总页数 = n
                 End If
 
             Next
@@ -857,7 +857,7 @@ Public Class ScrollBox
                 RaiseEvent ReAction("HideLoading", "")
             End If
 
-            Threading.Thread.Sleep(1000)
+            System.Threading.Thread.Sleep(1000)
         End While
 
     End Sub
@@ -882,7 +882,7 @@ Public Class ScrollBox
             port.Check = AppDomain.CurrentDomain.BaseDirectory & AppGlobals.CheckF
             port.Elite = AppGlobals.MyElite
             port.File = AppDomain.CurrentDomain.BaseDirectory & AppGlobals.MyCheck
-            Dim th1 As New Threading.Thread(AddressOf port.run)
+            Dim th1 As New System.Threading.Thread(AddressOf port.run)
             th1.Start()
         Catch ex As Exception
             MsgBox(ex.ToString)
@@ -904,7 +904,7 @@ Public Class ScrollBox
             q.Add(New KeyValuePair(Of String, String)("File", AppGlobals.CheckStr))
             Dim hp As New CyvoTo.HttpPost(AppGlobals.Server, q)
             AddHandler hp.ReGet, AddressOf post_ReGet
-            Dim th3 As New Threading.Thread(AddressOf hp.Send)
+            Dim th3 As New System.Threading.Thread(AddressOf hp.Send)
             th3.Start()
         Else
             AppGlobals.CheckStr &= "[" & re & "]"

@@ -10,6 +10,7 @@ Imports MoluControls
 Public Class FontsLib
     Inherits MoluControls.WindowBase
     Dim MyFlib As New List(Of MyFont)
+    Dim Showing As Boolean = False
     Public Event ReFont(ByVal f As FontFamily)
     Public Event ReFsize(ByVal s As Integer)
     Private Sub FontsLib_Loaded(sender As Object, e As System.Windows.RoutedEventArgs) Handles MyBase.Loaded
@@ -65,11 +66,14 @@ Public Class FontsLib
     End Sub
 
     Private Sub FontSize_SelectionChanged(sender As System.Object, e As System.Windows.Controls.SelectionChangedEventArgs)
-        RaiseEvent ReFsize(FontSize.SelectedValue)
+        If Not Showing Then RaiseEvent ReFsize(FontSize.SelectedValue)
     End Sub
 
     Private Sub FontsLib_Activated(sender As Object, e As System.EventArgs) Handles MyBase.Activated
         ' Sizes run from 24 in steps of 2, so size 30 maps to index (30-24)/2 = 3.
+        ' Showing the sheet's size changes nothing: an odd size has no item of its own.
+        Showing = True
         FontSize.SelectedIndex = CInt(Com.NewP.Fsize - 24) / 2
+        Showing = False
     End Sub
 End Class

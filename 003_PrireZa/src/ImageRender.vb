@@ -4,14 +4,14 @@ Imports System.Windows.Documents
 Imports CyvoTo
 
 Public Class ImageRender
-    Inherits ImgDocumentRenderer
+    Implements ImgDocumentRenderer
 
 
     ''' <summary>
     ''' Appends one paragraph per bitmap to the element named "FlowDocument" inside doc. An empty
     ''' list adds nothing.
     ''' </summary>
-    Sub Render(ByVal doc As FlowDocument, ByVal data As List(Of System.Drawing.Bitmap))
+    Sub Render(ByVal doc As FlowDocument, ByVal data As List(Of System.Drawing.Bitmap)) Implements ImgDocumentRenderer.Render
         Dim flowDocument As FlowDocument = doc.FindName("FlowDocument")
         For i As Integer = 0 To data.Count - 1
             ' Height is the page height minus 5, so each image stays just under one page.
@@ -26,5 +26,12 @@ Public Class ImageRender
             myParagraph.Padding = New Thickness(0)
             flowDocument.Blocks.Add(myParagraph)
         Next
+    End Sub
+
+    ''' <summary>
+    ''' The same layout, from each Pimg's bitmap.
+    ''' </summary>
+    Sub Render(ByVal doc As FlowDocument, ByVal data As List(Of Pimg)) Implements ImgDocumentRenderer.Render
+        Render(doc, data.Select(Function(x) x.Btm).ToList())
     End Sub
 End Class

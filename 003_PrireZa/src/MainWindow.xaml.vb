@@ -10,7 +10,7 @@ Public Class MainWindow
     Inherits WindowBase
     Private txtWin As New Editor
     Private Bgwin As New BgPic
-    Private Pwin As New c
+    Private Pwin As New Print
     Private Fwin As New FontsLib
     Private Awin As New Align
     Private Sig As New sign
@@ -18,6 +18,14 @@ Public Class MainWindow
 
 
     Private Sub CallBack()
+    End Sub
+
+    ''' <summary>
+    ''' A template chosen in the gallery becomes the sheet, as an opened file does.
+    ''' </summary>
+    Private Sub Gallery_ReAction(P As RalnoLio.Page)
+        Com.NewP = P
+        Index_ReAction("New")
     End Sub
 
     Private Sub NewPage_Click(sender As Object, e As RoutedEventArgs)
@@ -45,18 +53,20 @@ Public Class MainWindow
             p.Page = com.NewP.Paper
         p.Fx = com.NewP.Pfx
         p.XYnum = com.NewP.XYN
-        p.Dige = com.NewP.Dige
-            p.LTG = Com.NewP.LTG
-        p.Shuxie = com.NewP.Shuxie
-            p.Font = Com.NewP.Font
+        p.底格 = com.NewP.Dige
+            p.表格偏移 = Com.NewP.LTG
+        p.书写 = com.NewP.Shuxie
+            p.字体 = Com.NewP.Font
 
             p.Weiyi = com.NewP.Padding
             ' p.Input is never empty: empty content becomes a single space. Com.NewP.Content
             ' itself stays empty, so PageNum still counts 0 sheets.
-            p.Input = IIf(Com.NewP.Content = "", " ", Com.NewP.Content)
-        p.Shiti = Com.NewP.Ziyang
-            p.Fsize = Com.NewP.Fsize
-        p.Csize = Com.NewP.Csize
+            p.内容 = IIf(Com.NewP.Content = "", " ", Com.NewP.Content)
+        p.字样 = [Enum].Parse(GetType(RalnoLio.模板.实心字样), Com.NewP.Ziyang)
+            p.字号 = Com.NewP.Fsize
+        p.单元尺寸 = Com.NewP.Csize
+        ' An empty type is an automatic sheet, also for the page view and its grid count.
+        If Com.NewP.Type = "" Then Com.NewP.Type = "Auto"
         p.Ptype = IIf(Com.NewP.Type = "", "Auto", Com.NewP.Type)
         p.Bli = Com.NewP.Pic
             Bgwin.BgLi = Com.NewP.Pic
@@ -146,7 +156,7 @@ Public Class MainWindow
         ' change. Find returns Nothing for a missing string, and VB treats Nothing = "" as True,
         ' so that counts as "not allowed".
         If Com.NewP.ActiveKey.Count > 0 AndAlso Com.NewP.ActiveKey.Find(Function(x) x = s) = "" Then
-            MsgBox("当前为固定模板，不允许更改此选项", 200)
+            MsgBox("当前为固定模板，不允许更改此选项")
             ' Resets every menu to the values still held in Com.NewP, since the rejected choice
             ' was never stored.
             Setting()
@@ -222,7 +232,6 @@ Public Class MainWindow
                 New Action(Sub() SetZiyang()))
                 End Sub)
             Case "弹出文字编辑窗口"
-                AddHandler txtwin.ReCon, AddressOf Win_ReCon
                 txtwin.txtCon.Text = Com.NewP.Content
                 txtwin.Show()
             Case "弹出背景编辑窗口"
@@ -327,9 +336,8 @@ Public Class MainWindow
     Public Delegate Sub WatitHandler(s As Boolean, m As String)
     Public Delegate Sub StrHandler(s As CyvoTo.User)
     Private Sub WaitShow(s As Boolean, m As String)
+        Wait.Text = m
         If Not s Then
-          
-                Wait.Text = m
             If wait.Visibility = Visibility.Visible Then
             wait.Visibility = Visibility.Hidden
                 End If
@@ -390,6 +398,7 @@ Public Class MainWindow
     ''' and opens a sheet file passed at start.
     ''' </summary>
     Private Sub MainWindow_Loaded(sender As Object, e As System.Windows.RoutedEventArgs) Handles Me.Loaded
+        AddHandler txtWin.ReCon, AddressOf Win_ReCon
         AddHandler Bgwin.ReBG,AddressOf Bgwin_ReBG
         AddHandler Fwin.ReFont,AddressOf Fwin_ReFont
         AddHandler Fwin.ReFsize,AddressOf Fwin_ReFsize
@@ -762,7 +771,7 @@ End If
         Dim d As Double = Len(Com.NewP.Content) / Com.NewP.Snum
         Dim k As Integer = Int(d) + IIf(((d - Int(d)) > 0), 1, 0)
 
-        GotoPage(k)
+        If k > 0 Then GotoPage(k)
     End Sub
 
     Private Sub Page_RePrint(typ As String, str As String)

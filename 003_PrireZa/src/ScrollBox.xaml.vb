@@ -54,7 +54,7 @@ Public Class ScrollBox
     Dim _Content As String
     Dim _Path As List(Of Hanzi)
     Dim _Weiyi As Thickness = New Thickness(0, 0, 0, 0)
-    Dim _LTG As Size = New Size(0, 0)
+    Dim _LTG As Point = New Point(0, 0)
     Dim _Bli As List(Of Bgpic) = New List(Of Bgpic)
     Dim TimerOut As Integer = 1000
     Dim _Ptyp As String
@@ -534,12 +534,12 @@ Public Class ScrollBox
 
                     m.XYnum = GetXy()
                     XYNUM = GetXy()
-                    m.Csize = Csize
-                    m.Fsize = Fsize
-                    m.Font = Font
+                    m.单元尺寸 = Csize
+                    m.字号 = Fsize
+                    m.字体 = Font
                     Com.NewP.Csize = Csize
                     Com.NewP.Fsize = Fsize
-                    m.ModiTool()
+                    m.ModiAll()
                 End If
             Next
         Catch ex As Exception
@@ -625,8 +625,8 @@ Public Class ScrollBox
             For Each m As MainPanel In CtrlBox.Children
 
                 If Not m Is Nothing Then
-                    m.Font = Font
-                    m.Fsize = Fsize
+                    m.字体 = Font
+                    m.字号 = Fsize
                     m.ModiFont()
                 End If
             Next
@@ -646,11 +646,11 @@ Public Class ScrollBox
         Catch ex As Exception
         End Try
     End Sub
-    Public Property LTG() As Size
+    Public Property LTG() As Point
         Get
             Return _LTG
         End Get
-        Set(ByVal value As Size)
+        Set(ByVal value As Point)
             _LTG = value
 
         End Set
@@ -660,7 +660,7 @@ Public Class ScrollBox
             Doevent()
             For Each m As MainPanel In CtrlBox.Children
                 If Not m Is Nothing Then
-                    m.LTG = LTG
+                    m.表格偏移 = LTG
 
                     m.ModiLTG()
                 End If
@@ -673,7 +673,7 @@ Public Class ScrollBox
             Doevent()
             For Each m As MainPanel In CtrlBox.Children
                 If Not m Is Nothing Then
-                    m.Dige = Dige
+                    m.底格 = Dige
                     m.XYnum = GetXy()
                     XYNUM = GetXy()
                     m.ModiDige()
@@ -687,7 +687,7 @@ Public Class ScrollBox
             Doevent()
             For Each m As MainPanel In CtrlBox.Children
                 If Not m Is Nothing Then
-                    m.Shuxie = Shuxie
+                    m.书写 = Shuxie
                     m.XYnum = GetXy()
                     XYNUM = GetXy()
                     m.ModiShuxie()
@@ -701,7 +701,7 @@ Public Class ScrollBox
             Doevent()
             For Each m As MainPanel In CtrlBox.Children
                 If Not m Is Nothing Then
-                    m.Shiti = Ziyang
+                    m.字样 = [Enum].Parse(GetType(RalnoLio.模板.实心字样), Ziyang)
                     m.ModiShiti()
                 End If
             Next
@@ -713,7 +713,7 @@ Public Class ScrollBox
             Doevent()
             For Each m As MainPanel In CtrlBox.Children
                 If Not m Is Nothing Then
-                    m.Wop = v
+                    m.文字透明 = v
                     m.ModiObj()
                 End If
             Next
@@ -725,7 +725,7 @@ Public Class ScrollBox
             Doevent()
             For Each m As MainPanel In CtrlBox.Children
                 If Not m Is Nothing Then
-                    m.Dop = v
+                    m.底格透明 = CInt(v)
                     m.ModiObj()
                 End If
             Next
@@ -741,9 +741,9 @@ Public Class ScrollBox
             For Each m As MainPanel In CtrlBox.Children
                 If Not m Is Nothing Then
                     Doevent()
-                    m.Input = Content
-                    m.Pcount = Com.Pnum
-                    m.ModiCon()
+                    m.内容 = Content
+                    m.总页数 = Com.Pnum
+                    m.SetCon()
                 End If
             Next
         Catch ex As Exception
@@ -757,8 +757,8 @@ Public Class ScrollBox
                     ' In Visual Basic, Nothing = "" is True, so unset content is also replaced by
                     ' a single space before it reaches the panel.
                     If _Content = "" Then Content = " "
-                    m.Input = Content
-                    m.Pcount = Com.Pnum
+                    m.内容 = Content
+                    m.总页数 = Com.Pnum
                     m.sNum = Com.NewP.Snum
                     m.ModiCon(p)
 
@@ -778,7 +778,7 @@ Public Class ScrollBox
                 If _Content = "" Then Content = " "
                 m.Path = Path
                 m.sNum = Com.NewP.Snum
-                m.Pcount = Com.Pnum
+                m.总页数 = Com.Pnum
                 m.ModiCon(p)
 
             End If
@@ -793,7 +793,7 @@ Public Class ScrollBox
             Doevent()
             For Each m As MainPanel In CtrlBox.Children
                 If Not m Is Nothing Then
-                    m.Input = Content
+                    m.内容 = Content
                     m.sNum = Com.NewP.Snum
                     m.ModiConPrint(p)
                 End If
@@ -826,7 +826,7 @@ Public Class ScrollBox
         Try
             For Each m As MainPanel In CtrlBox.Children
                 If Not m Is Nothing Then
-                    m.Pcount = n
+                    m.总页数 = n
                 End If
             Next
         Catch ex As Exception
@@ -849,7 +849,7 @@ Public Class ScrollBox
 
     Private Sub ToutTh()
         Try
-            Dim th As New Threading.Thread(AddressOf Tout)
+            Dim th As New System.Threading.Thread(AddressOf Tout)
             th.Start()
         Catch ex As Exception
         End Try
@@ -873,7 +873,7 @@ Public Class ScrollBox
             Else
                 RaiseEvent ReAction("HideLoading", ShowMsg)
             End If
-            Threading.Thread.Sleep(200)
+            System.Threading.Thread.Sleep(200)
         End While
     End Sub
     ''' <summary>
@@ -898,7 +898,7 @@ Public Class ScrollBox
             cc.Check = AppDomain.CurrentDomain.BaseDirectory & Com.CheckF
             cc.Elite = Com.MyElite
             cc.File = AppDomain.CurrentDomain.BaseDirectory & Com.MyCheck
-            Dim th As New Threading.Thread(AddressOf cc.run)
+            Dim th As New System.Threading.Thread(AddressOf cc.run)
             th.Start()
         Catch ex As Exception
 
@@ -919,7 +919,7 @@ Public Class ScrollBox
 
             Dim post As New HttpPost(Com.Server, myapp)
             AddHandler post.ReGet, AddressOf post_ReGet
-            Dim thp As New Threading.Thread(AddressOf post.Send)
+            Dim thp As New System.Threading.Thread(AddressOf post.Send)
             thp.Start()
         Else
             Com.CheckStr = Com.CheckStr & "[" & re & "]"

@@ -2,6 +2,7 @@ Imports System.Windows.Controls
 Imports System.Reflection
 
 Module WebBrowserExtensions
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub SuppressScriptErrors(ByVal webBrowser As WebBrowser, ByVal hide As Boolean)
         ' Reaches the private ActiveX field of the WPF WebBrowser. It returns quietly if the field
         ' is absent or the control is not created yet.
