@@ -13,7 +13,7 @@ Public Class GetCh
     Private _Typ As String = "GetCh"
     Private _HanA As String = "爱情像个坟墓"
     Private _Card As New Card
-    Private Server As String = New MyDes().decrypt("208b9cb93a04a3acff459787f20c171aefc697daa0c66a2a4a0602ab9fb7047cf9f8c4c36042aa3fbf53e71a7fb0ee68", MyDes.编码类型.Hex)
+    Private Server As String = New MyDes().decrypt("208b9cb93a04a3acff459787f20c171aefc697daa0c66a2a4a0602ab9fb7047cf9f8c4c36042aa3fbf53e71a7fb0ee68", MyDes.编码类型.十六进制)
     Public Property Cid() As Integer
         Get
             Return _Cid
