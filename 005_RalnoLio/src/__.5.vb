@@ -288,7 +288,7 @@ Partial Public Class 模板
         G.文字 = 内容
         ' The call returns at once without waiting for the read. A new Thread is a foreground
         ' thread by default, so it keeps the process alive until NewLite ends.
-        Dim T As New Threading.Thread(AddressOf G.NewLite)
+        Dim T As New System.Threading.Thread(AddressOf G.NewLite)
         T.Start()
     End Sub
 #End Region
