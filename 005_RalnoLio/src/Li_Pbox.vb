@@ -1,0 +1,226 @@
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Controls.Primitives
+Imports CyvoTo
+Imports Newtonsoft.Json
+
+''' <summary>
+''' A row box over L: 列数 × 行数 DWB cells in Mbox, row-major, so cell i sits at row i \ 列数 and
+''' column i Mod 列数. Each cell's look and content come from 模板.特殊 for its 编号 (页/组/行/列 with 列 = i).
+''' Where 间距 is 0 neighbouring cells share a line: only the first column keeps its left line, and the
+''' top line is kept only in the first inner row of a box flagged 首行, so a Li_Pbox directly below
+''' another one closes the edge the upper one leaves open.
+''' </summary>
+Public Class Li_Pbox
+    Inherits UserControl
+
+    Public Property L As New 模板.行
+    Public Property 版本 As 软件版本 = 0
+    Public Property 右键 As New 右键
+    Public Property 序号 As Integer = 0
+    Public Property 从页 As Integer = 0
+    Public Property 已加载 As Boolean = False
+    ''' <summary>A placeholder row that holds no cells.</summary>
+    Public Property 空值 As Boolean = False
+    Public Event 返回指令(指令 As 模板.单元事件, 内容 As 模板.事件内容)
+
+    Protected Friend Mbox As New UniformGrid
+    Private ReadOnly 框 As New Border With {.Child = Mbox}
+
+    Public Sub New()
+        Content = 框
+    End Sub
+
+    ''' <summary>The outer frame around all cells, drawn in L.外框颜色.</summary>
+    Public Property 界框 As Thickness
+        Get
+            Return 框.BorderThickness
+        End Get
+        Set(value As Thickness)
+            框.BorderThickness = value
+        End Set
+    End Property
+
+    Private ReadOnly Property 单元 As IEnumerable(Of DWB)
+        Get
+            Return Mbox.Children.OfType(Of DWB)()
+        End Get
+    End Property
+
+    Private Function 单元编号(i As Integer) As Long
+        Return New 数据.编号(L.页码, L.组号, L.行号, i).合成
+    End Function
+
+    ''' <summary>
+    ''' Makes exactly 列数 × 行数 cells (all anew when 重建), then styles, fills and sizes them.
+    ''' </summary>
+    Public Sub AddLen(Optional 重建 As Boolean = False, Optional 提示 As String = "")
+        If 重建 Then Mbox.Children.Clear()
+        Dim n As Integer = If(空值, 0, L.列数 * L.行数)
+        Do While Mbox.Children.Count > n
+            Mbox.Children.RemoveAt(Mbox.Children.Count - 1)
+        Loop
+        For i As Integer = Mbox.Children.Count To n - 1
+            Dim W As New DWB
+            AddHandler W.返回指令, AddressOf 接收指令
+            Mbox.Children.Add(W)
+        Next
+        Mbox.Columns = Math.Max(L.列数, 1)
+        Mbox.Rows = Math.Max(L.行数, 1)
+        Dim i2 As Integer = 0
+        For Each W In 单元
+            W.序号 = i2
+            W.M = 模板.特殊(单元编号(i2), L, 提示)
+            W.M.Id = i2
+            W.M.边框 = 边框计算(i2)
+            W.设置全部()
+            i2 += 1
+        Next
+        SetS(False)
+        框.BorderBrush = L.外框颜色
+        已加载 = True
+    End Sub
+
+    Private Function 边框计算(i As Integer) As Thickness
+        Dim k = L.内框
+        If L.间距 <> 0 Then Return k
+        Dim 首列 As Boolean = i Mod Math.Max(L.列数, 1) = 0 AndAlso L.首列
+        Dim 首行 As Boolean = i < L.列数 AndAlso L.首行
+        Return New Thickness(If(首列, k.Left, 0), If(首行, k.Top, 0), k.Right, k.Bottom)
+    End Function
+
+    ''' <summary>Refills every cell's content (and its special-cell settings) from L.</summary>
+    Public Sub SetC(Optional 提示 As String = "")
+        For Each W In 单元
+            Dim S = 模板.特殊(单元编号(W.序号), L, 提示)
+            W.M.卡片 = S.卡片
+            W.M.字样 = S.字样
+            W.M.状态 = S.状态
+            W.M.事件 = S.事件
+            W.M.锁定 = S.锁定
+            W.SetCon(提示)
+        Next
+    End Sub
+
+    ''' <summary>Text style: font, size, 字样, colour and opacity.</summary>
+    Public Sub SetT(Optional 提示 As String = "")
+        For Each W In 单元
+            Dim S = 模板.特殊(单元编号(W.序号), L, 提示)
+            W.M.字体 = S.字体
+            W.M.字号 = S.字号
+            W.M.字样 = S.字样
+            W.M.文字颜色 = S.文字颜色
+            W.M.文字透明 = S.文字透明
+            W.SetT()
+        Next
+    End Sub
+
+    ''' <summary>Frame and grid colours and opacities, then the frame and grid are redrawn.</summary>
+    Public Sub SetBD(Optional 提示 As String = "")
+        For Each W In 单元
+            W.M.线框颜色 = L.线框颜色
+            W.M.线框透明 = L.线框透明度
+            W.M.底格颜色 = L.底格颜色
+            W.M.底格透明 = L.底格透明度
+            W.M.边框 = 边框计算(W.序号)
+            W.SetBD()
+        Next
+        框.BorderBrush = L.外框颜色
+    End Sub
+
+    ''' <summary>The grid pattern of L (or of a special cell) is drawn anew.</summary>
+    Public Sub SetDI()
+        For Each W In 单元
+            W.M.底格 = 模板.特殊(单元编号(W.序号), L).底格
+            W.SetDi(True)
+        Next
+    End Sub
+
+    Public Sub SetDige()
+        SetDI()
+    End Sub
+
+    ''' <summary>Grid colour and opacity only.</summary>
+    Public Sub SetD()
+        For Each W In 单元
+            W.M.底格颜色 = L.底格颜色
+            W.M.底格透明 = L.底格透明度
+            W.SetDcolor()
+        Next
+    End Sub
+
+    ''' <summary>Frame colour and opacity only.</summary>
+    Public Sub SetB()
+        For Each W In 单元
+            W.M.线框颜色 = L.线框颜色
+            W.M.线框透明 = L.线框透明度
+            W.SetBcolor()
+        Next
+    End Sub
+
+    ''' <summary>Cell size from L.尺寸 with 间距/2 around each cell; the box takes the whole grid's size.</summary>
+    Public Sub SetS(Optional 提示 As Boolean = False)
+        For Each W In 单元
+            W.M.尺寸 = L.尺寸
+            W.Width = L.尺寸.Width
+            W.Height = L.尺寸.Height
+            W.Margin = New Thickness(L.间距 / 2)
+        Next
+        Width = (L.尺寸.Width + L.间距) * L.列数 + 框.BorderThickness.Left + 框.BorderThickness.Right
+        Height = (L.尺寸.Height + L.间距) * L.行数 + 框.BorderThickness.Top + 框.BorderThickness.Bottom
+    End Sub
+
+    Public Sub SetWY()
+        For Each W In 单元
+            W.M.位移 = L.位移
+            W.SetWY()
+        Next
+    End Sub
+
+    ''' <summary>After the text changed at 位置 the cards are rebuilt and the cells from there on refilled.</summary>
+    Public Sub 单元赋值(位置 As Object)
+        L.内容转音画("单元赋值")
+        For Each W In 单元.Where(Function(x) x.序号 >= CInt(位置))
+            W.M.卡片 = L.卡片(W.序号)
+            W.SetCon()
+        Next
+    End Sub
+
+    ''' <summary>A card read back (by its 编号) replaces that card of the row and every cell showing it.</summary>
+    Public Sub 单元格赋值(h As Card)
+        Dim 号 As Integer = CType(h, HanYin).编号
+        If 号 >= 0 AndAlso 号 < L.音画.Count Then L.音画(号) = h
+        For Each W In 单元.Where(Function(x) TypeOf x.M.卡片 Is HanYin AndAlso CType(x.M.卡片, HanYin).编号 = 号)
+            W.M.卡片 = h
+            W.SetCon()
+        Next
+    End Sub
+
+    Public Sub 取消多选()
+        For Each W In 单元
+            W.取消多选()
+        Next
+    End Sub
+
+    ''' <summary>Selects one column; 按编号 means 列 is a cell 编号 whose column is taken.</summary>
+    Public Sub 选择整列(列 As Long, Optional 按编号 As Boolean = False)
+        Dim c As Long = If(按编号, New 数据.编号(列).列, 列) Mod Math.Max(L.列数, 1)
+        For Each W In 单元.Where(Function(x) x.序号 Mod L.列数 = c)
+            W.状态选中()
+        Next
+    End Sub
+
+    ''' <summary>Selects the inner row of the cell 编号, when it belongs to this row.</summary>
+    Public Sub 选择整行(编号 As Long)
+        Dim d As New 数据.编号(编号)
+        If d.行 <> L.行号 Then Return
+        For Each W In 单元.Where(Function(x) x.序号 \ L.列数 = d.列 \ L.列数)
+            W.状态选中()
+        Next
+    End Sub
+
+    Private Sub 接收指令(指令 As 模板.单元事件, 内容 As 模板.事件内容)
+        If 指令 = 模板.单元事件.取消多选 Then 内容.信息 = JsonConvert.SerializeObject(L)
+        RaiseEvent 返回指令(指令, 内容)
+    End Sub
+End Class
