@@ -33,10 +33,10 @@ Public Class ColorPick
     End Sub
     Private Sub OneRun()
         中国色 = CyvoTo.颜色.中国.列表
-        Bu = New CyvoTo.Sleep(中国色.Count - 3, 10)
+        Bu = New CyvoTo.Sleep(中国色.Count - 1, 10)
         MainBox.Children.Clear()
 
-        Dim tn As New Threading.Thread(AddressOf Bu.run)
+        Dim tn As New System.Threading.Thread(AddressOf Bu.run)
         tn.Start()
     End Sub
     ''' <summary>

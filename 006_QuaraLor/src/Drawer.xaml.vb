@@ -7,7 +7,7 @@ Partial Public Class Drawer
     ''' Opens the section whose Id is i and collapses the others to 36, animating each from its
     ''' current height.
     ''' </summary>
-    Private Sub DrawerLi_ReSelect(i As Integer)
+    Private Sub DrawerLi_ReSelect(i As Integer) Handles DY.ReSelect, TY.ReSelect, ZH.ReSelect, TP.ReSelect
         For Each it As DrawerLi In Dbox.Children
             If it.Id = i Then
                 it.IsSelect = True
@@ -32,7 +32,7 @@ Partial Public Class Drawer
     ''' r is relative to its section. Adding the section's offset inside the Drawer gives Drawer
     ''' coordinates, and only the section matching Fid raises.
     ''' </summary>
-    Private Sub DrawerLi_ReSenderId(Fid As Integer, id As Integer, r As Rect, img As ImageSource)
+    Private Sub DrawerLi_ReSenderId(Fid As Integer, id As Integer, r As Rect, img As ImageSource) Handles DY.ReSenderId, TY.ReSenderId, ZH.ReSenderId, TP.ReSenderId
         For Each it As DrawerLi In Dbox.Children
             If it.Id = Fid Then
                 Dim tp As Rect = r

@@ -179,7 +179,7 @@ Public Class 加载文件
     ''' <summary>
     ''' Command names come from 按钮组. Paired names share one branch.
     ''' </summary>
-    Private Sub 按钮_返回指令(指令 As String)
+    Private Sub 按钮_返回指令(指令 As String) Handles 按钮.返回指令
         Select Case 指令
             Case "手写汉字", "手写" '手写 结果返回字体 正则通配和手写
                 字形.字体 = 模板.字体库.手输

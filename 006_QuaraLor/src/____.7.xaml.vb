@@ -325,7 +325,7 @@ Public Class 选择输入
     ''' Only the first option decides Z: 0 turns it off and any other value turns it on. An empty
     ''' option list raises no event.
     ''' </summary>
-    Private Sub 选择项_重新选择()
+    Private Sub 选择项_重新选择() Handles 选择项.重新选择
         If 选择项.选项.Count > 0 Then
             If 选择项.选项(0) = 0 Then
                 三.Z = 0

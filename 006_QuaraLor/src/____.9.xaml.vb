@@ -217,7 +217,7 @@ Partial Public Class 预设输入
         End Set
     End Property
     '选择输入框组所选项的变化，若发生变化，则触发值修改
-    Private Sub 选择项_重新选择()
+    Private Sub 选择项_重新选择() Handles 选择项.重新选择
         Trace.WriteLine("选择项_重新选择")
         Dim n As Integer = 选择项.选项(0)
         ' This reports the selected preset's value together with the current text.
@@ -308,7 +308,7 @@ Partial Public Class 预设输入
             End Try
         End If
     End Sub
-    Private Sub 选择项_返回选择(s As String)
+    Private Sub 选择项_返回选择(s As String) Handles 选择项.返回选择
         Select Case s
             Case "自定页", "自定义"
                 Try

@@ -10,7 +10,7 @@ Class 字体选择器 : Inherits WindowBase
     End Sub
 
     Public Event 返回字库(K As 系统字体.字库)
-    Private Sub 选择器_返回字库(K As 系统字体.字库)
+    Private Sub 选择器_返回字库(K As 系统字体.字库) Handles 选择器.返回字库
         ' Raise before closing so handlers receive the choice while this window is still open.
         RaiseEvent 返回字库(K)
         Me.Close()

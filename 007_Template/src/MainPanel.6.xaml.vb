@@ -404,32 +404,33 @@ Partial Public Class MainPanel
         Dim G2 As New GridToBmp
         If id <= 0 Then
             Dim fname As String = AppDomain.CurrentDomain.BaseDirectory & "我的字帖\" & na1
+            G2.RenderVisaulToBitmap(fname & ".png", NewRennovex, Pdpi)
         Else
             G2.RenderVisaulToBitmap(AppDomain.CurrentDomain.BaseDirectory & "我的字帖\" & na1 & ".png ", NewRennovex, Pdpi)
         End If
     End Sub
 #Region "带版权水印的图片文件-电子版-广告板"
-    Public Function SaveMem() As Drawing.Bitmap
+    Public Function SaveMem() As System.Drawing.Bitmap
         Dim G3 As New GridToBmp
         SaveMem = G3.BitmapImage2Bitmap(NewRennovex, Pdpi)
     End Function
 #End Region
 #Region "带版权水印的图片文件-TIF-印刷用图-无版头"
-    Public Function SaveTIFF() As Drawing.Bitmap
+    Public Function SaveTIFF() As System.Drawing.Bitmap
         Dim G3 As New GridToBmp
         SaveTIFF = G3.BitmapImage2TIFF(NewRennovex, Pdpi)
 
     End Function
 #End Region
-    Public Sub SaveMade(ByVal p As String, Optional ByVal typ As CyvoTo.文件.后缀类型 = CyvoTo.文件.后缀类型.jbg, Optional ByVal 模板 As Boolean = True)
-        Dim b2 As Drawing.Bitmap = Me.SaveMem
-        Dim b3 As Drawing.Bitmap = IIf(模板, My.Resources.xinjiaobiao, My.Resources.EZT)
-        Dim graph1 As Drawing.Graphics = Drawing.Graphics.FromImage(b2)
+    Public Sub SaveMade(ByVal p As String, Optional ByVal typ As CyvoTo.文件.后缀类型 = CyvoTo.文件.后缀类型.JPG, Optional ByVal 模板 As Boolean = True)
+        Dim b2 As System.Drawing.Bitmap = Me.SaveMem
+        Dim b3 As System.Drawing.Bitmap = IIf(模板, My.Resources.xinjiaobiao, My.Resources.EZT)
+        Dim graph1 As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(b2)
         graph1.DrawImage(b3, CInt(b2.Width - b3.Width / 2), 0, CInt(b3.Width / 2), CInt(b3.Height / 2))
         graph1.Dispose()
 
         Select Case typ
-            Case CyvoTo.文件.后缀类型.jbg
+            Case CyvoTo.文件.后缀类型.JPG
                 b2.Save(p, System.Drawing.Imaging.ImageFormat.Jpeg)
             Case Else
                 b2.Save(p, System.Drawing.Imaging.ImageFormat.Png)

@@ -12,9 +12,6 @@ Partial Public Class MainPanel
 
     Public Event 返回指令 As 返回指令EventHandler
 
-    Friend WithEvents MainBox As Canvas
-    Friend WithEvents DIVUL As Div_Ul
-
     Private _Sign As 标注
 
     Public Property Sign As 标注

@@ -11,7 +11,6 @@ Partial Public Class MainPanel
     Inherits System.Windows.Controls.UserControl
 
     '静态属性============
-    Public Property Page As String
     ''' <summary>
     ''' None of these properties validate, clamp or raise change notification. They are plain
     ''' CLR properties, so WPF bindings to them are not refreshed when a value changes.
@@ -504,9 +503,5 @@ Partial Public Class MainPanel
     Private _Bcolor As Media.SolidColorBrush
     Private _Gcolor As SolidColorBrush
     Private _Lcolor As SolidColorBrush
-
-    Friend WithEvents NewRennovex As System.Windows.Controls.Grid
-    Friend WithEvents 矢量区 As RalnoLio.矢量图
-    Friend WithEvents DIVBG As RalnoLio.Div_Ul
 
 End Class

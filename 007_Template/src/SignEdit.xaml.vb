@@ -31,6 +31,7 @@ Partial Public Class SignEdit
     Public Enum 文本类型
         标注
         编号
+        标签文本
     End Enum
     Public Property 类型 As 文本类型
         Get
@@ -91,6 +92,17 @@ Partial Public Class SignEdit
             AddHandler l.MouseLeave, AddressOf Label_MouseLeave
             SpStr.Children.Add(l)
         Next
+        ' The rows for colour, angle, size and font start from the label being edited.
+        字色选择.项目名称 = "文字颜色"
+        文字角度.项目名称 = "文字角度"
+        文字角度.最小值 = -180
+        文字角度.最大值 = 180
+        文字角度.选值 = InLa.角度
+        文字字号.项目名称 = "文字字号"
+        文字字号.类型 = QuaraLor.加载文件.返回类型.文本
+        文字字号.仅赋值 = InLa.FontSize
+        文字字体.项目名称 = "文字字体"
+        文字字体.文本 = "系统字体,默认字体"
 
     End Sub
 
@@ -107,7 +119,7 @@ Partial Public Class SignEdit
     End Sub
 
 
-    Private Sub Cp_ReColor(c As CyvoTo.颜色.色彩)
+    Private Sub Cp_ReColor(c As CyvoTo.颜色.色彩) Handles 字色选择.返回颜色
         InLa.FColor = New SolidColorBrush(c.色彩)
         RaiseEvent ReEdit(InLa)
     End Sub
@@ -157,7 +169,14 @@ Partial Public Class SignEdit
     End Sub
 
     Private Sub 文字字号_返回数据(类型 As QuaraLor.加载文件.返回类型, 数据 As String)
+        If Not IsNumeric(数据) Then Return
+        InLa.FontSize = CInt(数据)
+        RaiseEvent ReEdit(InLa)
+    End Sub
 
+    Private Sub 文字角度_返回单值(默认 As Boolean, V As Single) Handles 文字角度.返回单值
+        InLa.角度 = V
+        RaiseEvent ReEdit(InLa)
     End Sub
 
     Private Sub 文字字号_返回操作(类型 As RalnoLio.模板.属性控件类型, 名称 As String, 操作 As RalnoLio.模板.鼠标动作)
@@ -165,7 +184,12 @@ Partial Public Class SignEdit
     End Sub
 
     Private Sub 文字字体_返回数据(类型 As QuaraLor.加载文件.返回类型, 数据 As String)
-
+        ' Fonts arrive as the JSON of a 系统字体.字库.
+        If 类型 <> QuaraLor.加载文件.返回类型.字体 Then Return
+        Dim k = Newtonsoft.Json.JsonConvert.DeserializeObject(Of QuaraLor.系统字体.字库)(数据)
+        If k?.字体 Is Nothing Then Return
+        InLa.FFont = k.字体
+        RaiseEvent ReEdit(InLa)
     End Sub
 
     Private Sub 文字字体_返回操作(类型 As RalnoLio.模板.属性控件类型, 名称 As String, 操作 As RalnoLio.模板.鼠标动作)

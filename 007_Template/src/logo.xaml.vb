@@ -46,7 +46,7 @@ Public Class d
         Set(value As Elogo)
             Dim np As Point
             np = AglinPoint(value.Point, value.Size)
-            MLogo.Img = 提取(value.Img)
+            MLogo.Img = 文件.提取(value.Img)
             MLogo.IsShow = value.IsShow
             MLogo.Point = np
             MLogo.Size = value.Size
@@ -187,7 +187,7 @@ Public Class d
         '令用户无法停止选择状态，仍然可以选择不是文件类型的文件
         MLogo.Img = MLogo.Img.Replace(AppDomain.CurrentDomain.BaseDirectory, "")
         If MLogo.Img <> "" Then
-            Logo.Source = 提取(MLogo.Img)
+            Logo.Source = 文件.提取(MLogo.Img)
             SaveTag(True)
         End If
     End Sub
@@ -291,7 +291,7 @@ Public Class d
     Private Sub L_MouseLeave(sender As Object, e As MouseEventArgs)
         Dim TH As New TimerTh(2000)
         AddHandler TH.StopSleep, AddressOf THH_StopSleep
-        Dim T As New Threading.Thread(AddressOf TH.Sleep)
+        Dim T As New System.Threading.Thread(AddressOf TH.Sleep)
         T.Start()
     End Sub
     Delegate Sub DelHandle()
