@@ -285,20 +285,23 @@ Public Class 替换
     Public Shared Function 相对地址(p As String) As String
         Return 寻址.相对地址(p)
     End Function
-    ''' <summary>The icon font character of a hex code (e.g. "F055"); text that is no code passes unchanged.</summary>
+    ''' <summary>The icon font character of a hex code of 4 to 6 digits (e.g. "F055"); text that is no code passes unchanged.</summary>
     Public Shared Function 图标输入(代码 As String) As String
         Dim n As Integer
-        If Integer.TryParse(代码, Globalization.NumberStyles.AllowHexSpecifier, Nothing, n) AndAlso n <= &H10FFFF AndAlso (n < &HD800 OrElse n > &HDFFF) Then Return Char.ConvertFromUtf32(n)
+        If Len(代码) >= 4 AndAlso Integer.TryParse(代码, Globalization.NumberStyles.AllowHexSpecifier, Nothing, n) AndAlso n <= &H10FFFF AndAlso (n < &HD800 OrElse n > &HDFFF) Then Return Char.ConvertFromUtf32(n)
         Return If(代码, "")
     End Function
-    ''' <summary>An icon given as hex code or as its character: both forms.</summary>
-    Public Class 字图
+    ''' <summary>An icon given as hex code or as its character: the character, its code and the icon font's
+    ''' name; other text stands for itself, with no font.</summary>
+    Public Class 字体图标
         Public Property 图标 As String = ""
         Public Property 文本 As String = ""
+        Public Property 字体 As String = ""
     End Class
-    Public Shared Function 图标(s As String) As 字图
+    Public Shared Function 图标(s As String) As 字体图标
         Dim 字 = 图标输入(s)
-        Return New 字图 With {.图标 = 字, .文本 = If(字 = "" OrElse 字 <> s, UCase(s), Hex(Char.ConvertToUtf32(字, 0)))}
+        Dim 码 = If(字 <> If(s, ""), UCase(s), If(字.Length = 1 AndAlso 字 >= ChrW(&HE000) AndAlso 字 <= ChrW(&HF8FF), Hex(AscW(字)), ""))
+        Return New 字体图标 With {.图标 = 字, .文本 = If(码 = "", 字, 码), .字体 = If(码 = "", "", "FontAwesome")}
     End Function
     ''' <summary>The picture of a file (">>>::" marks the program folder); the placeholder resource when it is missing.</summary>
     Public Shared Function 绝对路径(p As String) As Media.ImageSource
