@@ -197,7 +197,7 @@ Public Class 加载文件
                     MsgBox(ex.Message.ToString)
                 End Try
             Case "加载字体", "加载" '加载文件
-                Dim 路径 As String = 文件.路径(文件夹, 6)
+                Dim 路径 As String = 文件.路径(文件夹, 文件.后缀类型.TTF)
                 ' An empty path means nothing was picked, so 字形 and the text are left as they
                 ' were.
                 If 路径 = "" Then Exit Sub
@@ -214,14 +214,14 @@ Public Class 加载文件
                 FenmetraControls.Msg.Warning("任意字体的笔顺拆解功能暂不对外开放,请耐心等待。", 200, Nothing, 12)
             ' Stroke-order files are loaded and reported as the 字体 type.
             Case "加载笔顺"
-                Dim 路径 As String = 文件.路径(文件夹, 7)
+                Dim 路径 As String = 文件.路径(文件夹, 文件.后缀类型.BLI)
                 If 路径 = "" Then Exit Sub
                 字形.名称 = 文件.名称(路径)
                 字形.字体 = 模板.字库.其他(路径)
                 输入.Text = 字形.名称
                 RaiseEvent 返回数据(返回类型.字体, JsonConvert.SerializeObject(字形))
             Case "加载图片", "加载图源"
-                Dim 路径 As String = 文件.路径(文件夹, 9)
+                Dim 路径 As String = 文件.路径(文件夹, 文件.后缀类型.图片)
                 If 路径 = "" Then Exit Sub
                 RaiseEvent 返回数据(返回类型.图片, 路径)
             Case "矢量图源"

@@ -43,7 +43,7 @@ Public Class 滑块选项
         End Set
     End Property
 
-    Dim 计时 As New 计数器
+    Dim 计时 As New CyvoTo.计数器
     Dim _类型 As 滑块类型 = 滑块类型.单值
     Property 类型 As 滑块类型
         Get

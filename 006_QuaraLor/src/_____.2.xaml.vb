@@ -195,7 +195,7 @@ Public Class 图形采集器
     Private Sub PathShow(ByVal p As String)
         Dim K As String = p
         ' The path text is encrypted before being written into the PNG at NSL.地址.
-        Dim os As String = New MyDes().encrypt(K, MyDes.编码类型.系统内置1)
+        Dim os As String = New MyDes().encrypt(K, MyDes.编码类型.默认)
         Trace.WriteLine(p)
         EXIF.Img.写PNG(NSL.地址, os)
     End Sub
