@@ -10,9 +10,10 @@ Public Class FenmetraTests
 
     <Fact>
     Public Sub TextThatIsNoCodePassesUnchanged()
-        ' A glyph already turned, an icon name, an empty value and a surrogate half are no codes.
+        ' A glyph already turned, an icon name, a short word, an empty value and a surrogate half are no codes.
         Assert.Equal(ChrW(&HF30F), FenmetraControls.Main.图标输入(ChrW(&HF30F)))
         Assert.Equal("文件夹", FenmetraControls.Main.图标输入("文件夹"))
+        Assert.Equal("Add", FenmetraControls.Main.图标输入("Add"))
         Assert.Equal("", FenmetraControls.Main.图标输入(""))
         Assert.Equal("D800", FenmetraControls.Main.图标输入("D800"))
     End Sub
