@@ -55,7 +55,7 @@ Public Class ScrollBox
     Dim _Path As List(Of Hanzi)
     Dim _Weiyi As Thickness = New Thickness(0, 0, 0, 0)
     Dim _LTG As Point = New Point(0, 0)
-    Dim _Bli As List(Of Bgpic) = New List(Of Bgpic)
+    Dim _Bli As List(Of RalnoLio.Bgpic) = New List(Of RalnoLio.Bgpic)
     Dim TimerOut As Integer = 1000
     Dim _Ptyp As String
     ''' <summary>
@@ -802,11 +802,11 @@ Public Class ScrollBox
             MsgBox("ex.Message.ToString===" & ex.ToString)
         End Try
     End Sub
-    Public Property Bli() As List(Of Bgpic)
+    Public Property Bli() As List(Of RalnoLio.Bgpic)
         Get
             Return _Bli
         End Get
-        Set(ByVal value As List(Of Bgpic))
+        Set(ByVal value As List(Of RalnoLio.Bgpic))
             _Bli = value
         End Set
     End Property
