@@ -186,7 +186,8 @@ Public Class MainWindow
             Case 单元事件.组词选择
                 Call New 组词选择器().ShowDialog()
             Case 单元事件.造句输入
-                Call New 造句输入器 With {.编号 = 内容.编号}.ShowDialog()
+                Dim Z As New 造句输入器 With {.编号 = 内容.编号}
+                Z.ShowDialog()
             Case 单元事件.流文输入
                 Dim L As New 流文设置器
                 AddHandler L.返回指令, AddressOf 执行指令
@@ -262,7 +263,9 @@ Public Class MainWindow
                 AddHandler w.ReAction, Sub(a) If a = "WxClose" Then 接口.GetUid()
                 w.ShowDialog()
             Case "UpLog" : Call New UpLog().ShowDialog()
-            Case "Donate" : Call New donate With {.版本 = Box.版本}.ShowDialog()
+            Case "Donate"
+                Dim d As New donate With {.版本 = Box.版本}
+                d.ShowDialog()
         End Select
     End Sub
 End Class
