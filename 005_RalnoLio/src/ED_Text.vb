@@ -1,0 +1,81 @@
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Input
+Imports CyvoTo
+Imports Newtonsoft.Json
+
+''' <summary>
+''' A text element of the page (控件类型 文本): the 文本框 of 文 with a drag layer over it. It is placed at
+''' 文.坐标 and sized 文.尺寸; a drag moves it and a right click hands its data out through 控件更新.
+''' </summary>
+Public Class ED_Text
+    Inherits 文本框
+
+    Public Property 参 As New 模板.行
+    Public Event 控件更新(指令 As 模板.操作类型, C As 模板.控件)
+    Private WithEvents DG As New ED_Drag
+
+    Public Sub New()
+        CType(Content, Grid).Children.Add(DG)
+    End Sub
+
+    Public Property 类型 As DragZoom
+        Get
+            Return DG.Dv.类型
+        End Get
+        Set(value As DragZoom)
+            DG.Dv.类型 = value
+        End Set
+    End Property
+
+    ''' <summary>Builds the text (the 序号-th piece of its page text) and lays it out.</summary>
+    Public Sub 加载(提示 As String, 序号 As Integer)
+        Me.序号 = 序号
+        输入()
+        赋值()
+        更新(提示)
+    End Sub
+
+    ''' <summary>Resizes the element while it is drawn out; 拖动 shows the drag layer around it.</summary>
+    Public Sub 绘制(S As Size, 拖动 As Boolean)
+        文.尺寸 = S
+        赋值()
+        If 拖动 Then
+            DG.Dv.尺寸 = New Size(S.Width, S.Height)
+            DG.ShowMe()
+        End If
+        更新("绘制")
+    End Sub
+
+    ''' <summary>Places and sizes the element from 文.</summary>
+    Public Sub 赋值()
+        Canvas.SetLeft(Me, 文.坐标.X)
+        Canvas.SetTop(Me, 文.坐标.Y)
+        If 文.尺寸.Width > 0 Then Width = 文.尺寸.Width
+        If 文.尺寸.Height > 0 Then Height = 文.尺寸.Height
+        Visibility = If(文.可见, Visibility.Visible, Visibility.Collapsed)
+    End Sub
+
+    Private Function 控件() As 模板.控件
+        Return New 模板.控件 With {.编号 = 文.编号, .类型 = 模板.控件类型.文本, .数据 = JsonConvert.SerializeObject(文)}
+    End Function
+
+    Private Sub DG_返回位移(P As Point) Handles DG.返回位移
+        文.坐标 = New Point(Canvas.GetLeft(Me) + P.X, Canvas.GetTop(Me) + P.Y)
+        赋值()
+        RaiseEvent 控件更新(模板.操作类型.坐标, 控件())
+    End Sub
+
+    Private Sub ED_Text_MouseEnter(sender As Object, e As MouseEventArgs) Handles Me.MouseEnter
+        DG.Dv.尺寸 = RenderSize
+        DG.ShowMe()
+    End Sub
+
+    Private Sub ED_Text_MouseLeave(sender As Object, e As MouseEventArgs) Handles Me.MouseLeave
+        DG.HideMe()
+    End Sub
+
+    Private Sub ED_Text_PreviewMouseRightButtonDown(sender As Object, e As MouseButtonEventArgs) Handles Me.PreviewMouseRightButtonDown
+        RaiseEvent 控件更新(模板.操作类型.属性, 控件())
+    End Sub
+End Class
