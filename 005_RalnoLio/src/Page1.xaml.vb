@@ -7,7 +7,7 @@ Imports CyvoTo.HanYin
 ''' Code-behind for Page1.xaml, which declares no content.
 ''' </summary>
 Public Class Page1
-    Inherits Page
+    Inherits System.Windows.Controls.Page
     Sub New()
         InitializeComponent()
         ' 在 InitializeComponent() 调用之后添加任何初始化。
