@@ -28,10 +28,10 @@ Public Class PageOld
     Property Fsize As Double = 50
     Property Content As String = "白日依山尽黄河入海流欲穷千里目更上一层楼"
     ''' <summary>
-    ''' Every new PageOld loads this font file from the application base directory, so the file must
-    ''' ship there.
+    ''' Every new PageOld loads this font file from the application base directory; without it the
+    ''' system's 楷体 stands in.
     ''' </summary>
-    Property Font As FontFamily = Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\硬楷.TTF")(0)
+    Property Font As FontFamily = If(Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\硬楷.TTF").FirstOrDefault(), New FontFamily("楷体"))
     Property Padding As Thickness
     Property CardLi As List(Of Card) = New List(Of Card)
 End Class

@@ -353,6 +353,7 @@ Public Class 颜色
 
 
         Public Shared 银白 As Color = C2Rgb("#e9e7ef")
+        Public Shared 银灰 As Color = C2Rgb("#918072")
         Public Shared 铅白 As Color = C2Rgb("#f0f0f4")
         Public Shared 霜色 As Color = C2Rgb("#e9f1f6")
         Public Shared 雪白 As Color = C2Rgb("#f0fcff")
