@@ -8,8 +8,7 @@ Class MainWindow
     Private WithEvents Pwin As New PrintWindow
 
     Private Sub MainWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        ' This edition has no templates: the grid decides how many characters a sheet holds.
-        AppGlobals.NewP.Type = "Auto"
+        ' This edition has no templates: the grid decides how many characters a sheet holds (Auto).
         Pages.AddGp(New Template.MainPanel With {.Ptype = "Auto", .底格 = Pages.Dige, .书写 = Pages.Shuxie}, 1)
         Pages.ModiPageSize()
         Pages.ModiTool()
