@@ -1,4 +1,4 @@
-Module Comm
+Public Module Comm
     Public IsEveing As Boolean = False
     ''' <summary>
     ''' Module fields initialise on first use of Comm, so a failure here or at 99 surfaces then as a

@@ -313,13 +313,13 @@ Partial Public Class InPage
         Dim s = 文件.后缀(Path)
         Dim bh = 文件.名称(Path)
         Select Case s
-            Case 文件.后缀类型.图片JPG
+            Case 文件.后缀类型.JPG
                 Dim s1 = EXIF.Img.extractComment(Path)
                 str = New MyDes().decrypt(s1, 0)
-            Case 文件.后缀类型.文字TXT
+            Case 文件.后缀类型.TXT
                 str = 文件.读取(Path)
                 str = 替换.删除回车(str)
-            Case 文件.后缀类型.图片PNG
+            Case 文件.后缀类型.PNG
                 str = 数据.密文.提取(EXIF.Img.读PNG(Path))
             Case Else : Return
         End Select
@@ -373,7 +373,7 @@ Partial Public Class InPage
             file = New Ford().GetAs(AppDomain.CurrentDomain.BaseDirectory + 文件夹, "模板 (*.jpg)|*.jpg|模板文件 (*.png)|*.png")
             If file <> "" Then
                 Select Case 文件.后缀(file)
-                    Case 文件.后缀类型.图片PNG
+                    Case 文件.后缀类型.PNG
                         str = EXIF.Img.读PNG(file)
                         str = str.Replace("(", "")
                         Mu.地址 = file

@@ -15,7 +15,7 @@ Imports RalnoLio.模板
 Public Class SignLi
 
 #Region "成员"
-    Public Property 版本 As 软件版本 = 软件版本.测试版
+    Public Property 版本 As 软件版本 = 软件版本.内测版
     Public Property 动作 As 鼠标动作 = 鼠标动作.双击打开
     Public Property 指令 As 单元事件 = 单元事件.左键单击
     Public Property 总页 As Integer = 1
