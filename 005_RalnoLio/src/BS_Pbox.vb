@@ -115,6 +115,39 @@ Public Class BS_Pbox
         Next
     End Sub
 
+    ''' <summary>Text style of the strokes from B.</summary>
+    Public Sub SetT()
+        For Each W In 单元
+            W.M.字样 = B.字样
+            W.M.字号 = B.字号
+            If B.文字颜色 IsNot Nothing Then W.M.文字颜色 = B.文字颜色
+            W.M.文字透明 = B.文字透明度
+            W.SetT()
+        Next
+    End Sub
+
+    ''' <summary>Grid colour and opacity only.</summary>
+    Public Sub SetD()
+        For Each W In 单元
+            If B.底格颜色 IsNot Nothing Then W.M.底格颜色 = B.底格颜色
+            W.M.底格透明 = B.底格透明度
+            W.SetDcolor()
+        Next
+    End Sub
+
+    ''' <summary>Frame colour and opacity only.</summary>
+    Public Sub SetB()
+        For Each W In 单元
+            If B.线框颜色 IsNot Nothing Then W.M.线框颜色 = B.线框颜色
+            W.M.线框透明 = B.线框透明度
+            W.SetBcolor()
+        Next
+    End Sub
+
+    Public Sub SetDI()
+        SetDige()
+    End Sub
+
     Public Sub SetDige()
         For Each W In 单元
             W.M.底格 = B.底格

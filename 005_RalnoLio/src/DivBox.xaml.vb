@@ -65,7 +65,7 @@ Public Class DivBox
         RaiseEvent ReSenderId(k.行.Id, "BS", New Rect(k.行.坐标, k.RenderSize), k.行.角度)
     End Sub
     Private Sub 文本_MouseEnter(sender As Object, e As MouseEventArgs)
-        Dim k As Tbox = sender
+        Dim k As ED_Text = sender
     End Sub
     Private Sub 单元_MouseEnter(sender As Object, e As MouseEventArgs)
         Dim k As ED_DWB = sender

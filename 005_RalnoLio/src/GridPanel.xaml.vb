@@ -40,7 +40,7 @@ Public Class GridPanel : Inherits UserControl : Implements ICloneable
         Set(ByVal value As FontFamily)
             _FontF = value
             '设置所有控件的字体
-            For Each ind As StrBox In MainGrid.Children
+            For Each ind As CharBox In MainGrid.Children
                 ind.FontFamily = value
             Next
             ' Title and footer fonts follow _FontF, hence SetTag.
@@ -57,7 +57,7 @@ Public Class GridPanel : Inherits UserControl : Implements ICloneable
             _Csize = value
             ' Cell size changes the free space around the block, so titles are laid out again
             ' afterwards.
-            For Each ind As StrBox In MainGrid.Children
+            For Each ind As CharBox In MainGrid.Children
                 ind.Width = value.Width
                 ind.Height = value.Height
             Next
@@ -73,7 +73,7 @@ Public Class GridPanel : Inherits UserControl : Implements ICloneable
     Public Property Weiyi As Thickness '文字微调
         Set(ByVal value As Thickness)
             _Weiyi = value
-            For Each ind As StrBox In MainGrid.Children
+            For Each ind As CharBox In MainGrid.Children
                 ind.Weiyi = value
             Next
         End Set
@@ -218,7 +218,7 @@ Public Class GridPanel : Inherits UserControl : Implements ICloneable
     Public Property Fsize As Double
         Set(ByVal value As Double)
             _Fsize = value
-            For Each ind As StrBox In MainGrid.Children
+            For Each ind As CharBox In MainGrid.Children
                 ind.FontSize = value
             Next
         End Set
@@ -243,7 +243,7 @@ Public Class GridPanel : Inherits UserControl : Implements ICloneable
             Dim de As New DoEvents
             AddHandler de.ReEv, AddressOf DoE_ReEv
 
-            For Each ind As StrBox In MainGrid.Children
+            For Each ind As CharBox In MainGrid.Children
                 ind.Kongxin = Kongxinzi.KxLine
                 ind.Foreground = Kongxinzi.Foreground
                 de.DoEvents(True)
@@ -315,7 +315,7 @@ Public Class GridPanel : Inherits UserControl : Implements ICloneable
 
         For i As Integer = 0 To _XyNum.Ynum - 1
             For j As Integer = 0 To _XyNum.Xnum - 1
-                Dim tx = New StrBox
+                Dim tx = New CharBox
                 tx.Width = _Csize.Width
                 tx.Height = _Csize.Height
                 tx.FontFamily = _FontF
@@ -353,7 +353,7 @@ Public Class GridPanel : Inherits UserControl : Implements ICloneable
     Public Sub SetTxt(str As String)
         Neixian.BorderThickness = DigeGrid.Waixian
         '设置要书写的文字
-        For Each ind As StrBox In MainGrid.Children
+        For Each ind As CharBox In MainGrid.Children
 
             Try
                 Dim c As Integer = 0
@@ -396,7 +396,7 @@ Public Class GridPanel : Inherits UserControl : Implements ICloneable
     Public Sub SetDigeOP(v As Integer)
         ' Dop is only recorded inside the loop, so on a grid with no cells the value is not
         ' kept for later Init calls.
-        For Each ind As StrBox In MainGrid.Children
+        For Each ind As CharBox In MainGrid.Children
             Try
                 Dop = v
                 ind.Dige = v / 100
@@ -411,7 +411,7 @@ Public Class GridPanel : Inherits UserControl : Implements ICloneable
 
     Public Sub SetWenziOP(v As Integer)
         ' Wop is only stored when there is at least one cell.
-        For Each ind As StrBox In MainGrid.Children
+        For Each ind As CharBox In MainGrid.Children
             Try
                 Wop = v
                 ind.WenziOp = v / 100
@@ -468,7 +468,7 @@ Public Class GridPanel : Inherits UserControl : Implements ICloneable
         End If
         For i As Integer = 0 To Xy.Ynum - 1
             For j As Integer = 0 To Xy.Xnum - 1
-                Dim box = New StrBox With {
+                Dim box = New CharBox With {
                   .Width = Cs.Width,
                   .Height = Cs.Height,
                   .FontFamily = Ff,

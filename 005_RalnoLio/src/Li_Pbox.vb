@@ -24,6 +24,13 @@ Public Class Li_Pbox
     Public Property 空值 As Boolean = False
     Public Event 返回指令(指令 As 模板.单元事件, 内容 As 模板.事件内容)
 
+    ''' <summary>The box's number among its siblings: its row's Id.</summary>
+    Public ReadOnly Property 编号 As Long
+        Get
+            Return L.Id
+        End Get
+    End Property
+
     Protected Friend Mbox As New UniformGrid
     Private ReadOnly 框 As New Border With {.Child = Mbox}
 

@@ -125,13 +125,27 @@ Public Class PY_Pbox
         字.SetDcolor()
     End Sub
 
-    ''' <summary>Redraws the grid pattern of the character cell.</summary>
+    ''' <summary>Frame lines and grid of the card after its 边框 or 底格 changed.</summary>
     Public Sub SetBI()
+        SetB()
+        字.SetBD()
+    End Sub
+
+    ''' <summary>Redraws the grid pattern of the character cell.</summary>
+    Public Sub SetDI()
         字.SetDi(True)
     End Sub
 
     Public Sub SetHDI()
-        SetBI()
+        SetDI()
+    End Sub
+
+    Public Sub SetDC()
+        SetD()
+    End Sub
+
+    Public Sub SetBC()
+        SetB()
     End Sub
 
     Public Sub SetWY()

@@ -165,7 +165,7 @@ Public Class 生字卡
                 bihua.B.字号 = 22
                 bihua.L.列数 = 11
                 bihua.L.行数 = 3
-                bihua.B.尺寸 = Csize
+                bihua.L.尺寸 = Csize
                 bihua.Dige = "方格"
                 bihua.L.底格透明度 = 0
                 bihua.setLen()

@@ -15,6 +15,7 @@ Public Class q
     Public Property B As New 模板.笔顺
     Public Property 字条 As New 模板.生字条
     Public Property 总宽 As Double = 0
+    Public Event 返回指令(指令 As 模板.单元事件, 内容 As 模板.事件内容)
 
     Private ReadOnly 盒 As New StackPanel With {.Orientation = Orientation.Horizontal}
     Private ReadOnly 音格 As New List(Of DWB)
@@ -23,6 +24,11 @@ Public Class q
 
     Public Sub New()
         Content = 盒
+        AddHandler 笔顺.返回指令, AddressOf 接收指令
+    End Sub
+
+    Private Sub 接收指令(指令 As 模板.单元事件, 内容 As 模板.事件内容)
+        RaiseEvent 返回指令(指令, 内容)
     End Sub
 
     Public Sub setLen()
@@ -30,6 +36,7 @@ Public Class q
         音格.Clear()
         If Type = "生字条" Then
             条 = New 生字条 With {.字条 = 字条, .B = B}
+            AddHandler 条.返回指令, AddressOf 接收指令
             If 总宽 > 0 Then 条.Width = 总宽
             盒.Children.Add(条)
             Return
@@ -41,6 +48,7 @@ Public Class q
                 .字样 = If(i = 0, 模板.实心字样.实心字, 模板.实心字样.空白字), .文字颜色 = L.文字颜色, .文字透明 = L.文字透明度,
                 .线框颜色 = L.线框颜色, .线框透明 = L.线框透明度, .底格透明 = L.底格透明度,
                 .边框 = New Thickness(If(i = 0, L.内框.Left, 0), L.内框.Top, L.内框.Right, L.内框.Bottom)}
+            AddHandler W.返回指令, AddressOf 接收指令
             音格.Add(W)
             盒.Children.Add(W)
             W.设置全部()
