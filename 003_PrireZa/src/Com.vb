@@ -26,7 +26,8 @@ Module Com
     Public MyElite As String = "CyvoTo.dll|RalnoLio.dll|FenmetraControls.dll|" & AppDomain.CurrentDomain.FriendlyName
     Public StarPath = ""
     Public uInfo As New CyvoTo.User
-    Public MyFooter As New CyvoTo.Footers
+    ' The footer the 注脚 window (008's sign) edits, so Sig_ReFoot pushes what was typed.
+    Public MyFooter As CyvoTo.Footers = AlvaTo.Comm.MyFooter
 #End Region
 #Region "常用纸张"
     ''' <summary>
