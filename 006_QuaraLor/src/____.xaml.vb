@@ -24,7 +24,7 @@ Partial Public Class 二维输入
     Public Event 返回三维(值 As 三维)
     Public Property 有返回 As Boolean = True
     Public Property 比例 As Double = 1
-    Public Property 输入类型 As 输入类型 = 输入类型.自然
+    Public Property 输入类型 As 输入类型 = 输入类型.数字
     Public Property Xname As String
         Get
             Return ControlAttachProperty.GetLabel(参数X)
@@ -265,12 +265,12 @@ Partial Public Class 二维输入
                 Case 输入类型.整数
                     参数X.Text = CInt(参数X.Text)
 
-                Case 输入类型.自然
+                Case 输入类型.数字
                     If 转数字(参数X.Text) < 0 Then
                         参数X.Text = 0
                     End If
 
-                Case 输入类型.正值
+                Case 输入类型.正数
                     If 转数字(参数X.Text) < 1 Then
                         参数X.Text = 1
                     End If
@@ -309,13 +309,13 @@ Partial Public Class 二维输入
                 Case 输入类型.整数
                     参数Y.Text = CInt(参数Y.Text)
 
-                Case 输入类型.自然
+                Case 输入类型.数字
 
                     If 转数字(参数Y.Text) < 0 Then
                         参数Y.Text = 0
                     End If
 
-                Case 输入类型.正值
+                Case 输入类型.正数
                     If 转数字(参数Y.Text) < 1 Then
                         参数Y.Text = 1
                     End If
@@ -391,11 +391,11 @@ Partial Public Class 二维输入
                     Dim 取数 As Integer = 转数字(参数X.Text)
                     参数X.Text = IIf(e.Delta > 0, 取数 + 1, 取数 - 1)
 
-                Case 输入类型.自然
+                Case 输入类型.数字
                     Dim 取数 As Integer = 转数字(参数X.Text)
                     参数X.Text = IIf(e.Delta > 0, 取数 + 1, IIf(取数 > 0, 取数 - 1, 取数))
 
-                Case 输入类型.正值
+                Case 输入类型.正数
                     Dim 取数 As Integer = 转数字(参数X.Text)
                     参数X.Text = IIf(e.Delta > 0, 取数 + 1, IIf(取数 > 0, 取数 - 1, 取数))
             End Select
@@ -418,13 +418,13 @@ Partial Public Class 二维输入
                     参数Y.Text = IIf(e.Delta > 0, 取数 + 1, 取数 - 1)
 
 
-                Case 输入类型.自然
+                Case 输入类型.数字
 
                     Dim 取数 As Integer = 转数字(参数Y.Text)
                     参数Y.Text = IIf(e.Delta > 0, 取数 + 1, IIf(取数 > 0, 取数 - 1, 取数))
 
 
-                Case 输入类型.正值
+                Case 输入类型.正数
 
                     Dim 取数 As Integer = 转数字(参数Y.Text)
                     参数Y.Text = IIf(e.Delta > 0, 取数 + 1, IIf(取数 > 0, 取数 - 1, 取数))

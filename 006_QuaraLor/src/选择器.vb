@@ -51,11 +51,11 @@ Public Class 特殊字符选择
         WindowStartupLocation = WindowStartupLocation.CenterScreen
         Dim wp As New WrapPanel With {.Margin = New Thickness(5)}
         For Each c In 符号
-            Dim l As New Label With {.Content = c.ToString, .Width = 42, .Height = 42, .FontSize = 22, .Margin = New Thickness(1),
+            Dim l As New System.Windows.Controls.Label With {.Content = c.ToString, .Width = 42, .Height = 42, .FontSize = 22, .Margin = New Thickness(1),
                 .BorderThickness = New Thickness(1), .BorderBrush = Brushes.LightGray,
                 .HorizontalContentAlignment = HorizontalAlignment.Center, .VerticalContentAlignment = VerticalAlignment.Center}
             AddHandler l.MouseDoubleClick, Sub(s, e)
-                                               RaiseEvent 返回符号(CStr(CType(s, Label).Content))
+                                               RaiseEvent 返回符号(CStr(CType(s, System.Windows.Controls.Label).Content))
                                                Close()
                                            End Sub
             wp.Children.Add(l)

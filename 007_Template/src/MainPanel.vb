@@ -135,8 +135,12 @@ Partial Public Class MainPanel
                             GwZ += TagList(i).Length
                         Next
                     Case 模板.分页类型.空格分页
+                        ' Each word's characters become cards, numbered on across the words.
                         TagList = 替换.空格分词(内容)
-                        TagList.ForEach(Sub(行) 字符串入字卡(行))
+                        CardLi.LI.Clear()
+                        For i As Integer = 0 To TagList.Count - 1
+                            替换.字符串入字卡(CardLi.LI, TagList(i), i, CardLi.LI.Count)
+                        Next
                     Case Else
                         ' Len and 提取 are 1-based here, so i runs from 1 to the length and
                         ' takes one character at a time.

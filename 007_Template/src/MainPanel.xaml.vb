@@ -6,7 +6,6 @@ Imports RalnoLio.模板
 ''' <summary>
 ''' MainPanel.xaml 的交互逻辑
 ''' </summary>
-<Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Public Class MainPanel
     Inherits System.Windows.Controls.UserControl
 
