@@ -128,10 +128,16 @@ Public Class Wbox
         End Get
         Set(value As Double)
             _KLine = value
-            笔层.StrokeThickness = value * 1024 / Math.Max(If(Double.IsNaN(Width), ActualWidth, Width), 1)
+            定线宽()
         End Set
     End Property
     Private _KLine As Double = 0
+
+    ''' <summary>The layer is 1024 units across whatever the cell's width, so the outline is scaled back.</summary>
+    Private Sub 定线宽() Handles Me.SizeChanged
+        Dim 宽 As Double = If(ActualWidth > 0, ActualWidth, If(Double.IsNaN(Width) OrElse Width <= 0, 1024, Width))
+        笔层.StrokeThickness = _KLine * 1024 / 宽
+    End Sub
     Public Property Fill As Brush
         Get
             Return 笔层.Fill
