@@ -89,7 +89,7 @@ Public Class Api
     Private Sub post_ReLock(ByVal s As String)
         Try
             Dim i As Integer = Int(s)
-            Dim p1 As Integer = Unix.Unix
+            Dim p1 As Integer = Unix.Unix(0)
             If i < p1 Then
                 RaiseEvent ReLock(False)
             Else

@@ -43,7 +43,7 @@ Partial Public Class InPage
         GSty.Pid = s
         GSty.Typ = typ
         GSty.Name = n
-        Threading.ThreadPool.QueueUserWorkItem(AddressOf GSty.getTe)
+        System.Threading.ThreadPool.QueueUserWorkItem(AddressOf GSty.getTe)
     End Sub
 
 

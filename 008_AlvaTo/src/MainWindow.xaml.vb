@@ -1,3 +1,4 @@
+Imports System.Windows.Media
 Imports CyvoTo
 Imports RalnoLio
 Imports RalnoLio.模板

@@ -38,7 +38,7 @@ Public Class MoveCtl
     End Property
     Private Sub MoveRun()
         AddHandler Runth.OneTime, AddressOf Runth_OneTime
-        Call New Threading.Thread(AddressOf Runth.Run).Start()
+        Call New System.Threading.Thread(AddressOf Runth.Run).Start()
     End Sub
 
     Private Sub Runth_OneTime(b As Boolean)

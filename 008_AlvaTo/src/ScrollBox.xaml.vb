@@ -620,7 +620,7 @@ Public Class ScrollBox
     Private MPdf As New CyvoTo.FENMETRA_PDF
     Private PDF24 As New CyvoTo.PDF2024
     Private MLi As New List(Of CyvoTo.Pimg)
-    Private ILi As New List(Of Drawing.Bitmap)
+    Private ILi As New List(Of System.Drawing.Bitmap)
     Private Mp As New Template.MainPanel
     Private NowPath As String = Format(Now, "yyyyMMddHHmmss")
     Private SaveAll As Boolean = False

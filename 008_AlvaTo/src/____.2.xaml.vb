@@ -318,7 +318,7 @@ Public Class 全局属性
 			Select Case 类型
 				Case 加载文件.返回类型.字体
 					If 指令("文字字体") Then
-						Dim tb As 字库 = JsonConvert.DeserializeObject(Of 字库)(数据)
+						Dim tb As 系统字体.字库 = JsonConvert.DeserializeObject(Of 系统字体.字库)(数据)
 						行.字体 = tb.字体
 						返回("文字字体_返回数据", 操作对象.表格样式)
 					End If
@@ -592,7 +592,7 @@ Public Class 全局属性
 		CZ.数据 = 数据
 		CZ.目标 = 目标
 		QQ.CZ = CZ
-		Dim T As New Threading.Thread(AddressOf QQ.执行)
+		Dim T As New System.Threading.Thread(AddressOf QQ.执行)
 		T.Start()
 	End Sub
 

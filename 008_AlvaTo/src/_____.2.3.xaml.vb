@@ -25,7 +25,7 @@ Partial Public Class 字体选择器
         Try
             MyFlib.Clear()
             Fbox.Children.Clear()
-            For Each fontfamily In Fonts.SystemFontFamilies
+            For Each fontfamily As FontFamily In Fonts.SystemFontFamilies
                 Dim dic As LanguageSpecificStringDictionary = fontfamily.FamilyNames
                 ' Only fonts that carry a zh-cn family name are listed. That name becomes both the
                 ' caption and MyFlib's Name.

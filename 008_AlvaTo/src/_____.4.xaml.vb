@@ -44,7 +44,7 @@ Public Class 部首选择器
         TS.已加载 = 已加载
         TS.库 = 库
         TS.类 = 类
-        Dim T1 As New Threading.Thread(AddressOf TS.加载部首)
+        Dim T1 As New System.Threading.Thread(AddressOf TS.加载部首)
         T1.Start()
         已加载 = True
     End Sub

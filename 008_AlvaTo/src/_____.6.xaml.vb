@@ -28,7 +28,7 @@ Public Class 图像列表器
 
     Public Property 背透 As Integer = 50
 
-    Public Property BgList As New List(Of Bgpic)
+    Public Property BgList As New List(Of RalnoLio.Bgpic)
 
     ''' <summary>
     ''' The list is rebuilt on each activation, so changes to BgList show when the window is shown
@@ -90,7 +90,7 @@ Public Class 图像列表器
             Case 单元事件.删除图片
                 Try
                     Dim del As 模板.图片 = JsonConvert.DeserializeObject(Of 模板.图片)(内容.信息)
-                    Dim bg As Bgpic = del.转PAGEPIC
+                    Dim bg As RalnoLio.Bgpic = del.转PAGEPIC
                     ' Matches on Name and removes only the first match. With no match, the owner
                     ' is not told.
                     Dim n = BgList.FindIndex(Function(x) x.Name = bg.Name)

@@ -402,7 +402,7 @@ Public Class 文字格设置器
                 ' Only system fonts apply, sent as 字库 JSON. A parse failure is written to
                 ' Trace, and the old font stays.
                 Case 返回类型.系统
-                    Dim V As 字库 = JsonConvert.DeserializeObject(Of 字库)(数据)
+                    Dim V As 系统字体.字库 = JsonConvert.DeserializeObject(Of 系统字体.字库)(数据)
                     行.字体 = V.字体
                     RaiseEvent 返回数据(行, 4)
                 Case 1

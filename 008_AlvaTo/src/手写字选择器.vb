@@ -1,3 +1,5 @@
+Imports System.Windows.Media
+Imports System.Windows.Media.Imaging
 Imports System.ComponentModel
 Imports CyvoTo
 Imports RalnoLio.模板

@@ -1,3 +1,4 @@
+Imports System.Windows.Media
 Imports RalnoLio.模板
 
 ''' <summary>
