@@ -281,6 +281,7 @@ Partial Public Class 模板
             水平
             垂直
             对角
+            两向 = 对角
         End Enum
 
         ''' <summary>
@@ -291,6 +292,9 @@ Partial Public Class 模板
             全显
             平铺
             拉伸
+            原尺寸 = 无
+            自适应 = 全显
+            展开 = 拉伸
         End Enum
 
         ''' <summary>

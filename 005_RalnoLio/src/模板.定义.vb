@@ -184,6 +184,10 @@ Partial Public Class 模板
                 格(C.编号).汉字 = C.汉字
                 格(C.编号).解析 = C.解析
             End Sub
+            ''' <summary>One card per character of 文字, in order.</summary>
+            Public Sub 文字转字卡()
+                字卡 = 文字.Select(Function(c, i) New Card With {.编号 = i, .汉字 = c.ToString}).ToList()
+            End Sub
             Public Sub 字卡赋值(C As Card, 列 As Integer)
                 格(列)
                 字卡(列) = C
