@@ -63,6 +63,8 @@ Public Class 笔势字
     End Enum
     ''' <summary>One motion: its anchor points and how its dots are drawn.</summary>
     Public Class 笔势
+        ''' <summary>Identifies the motion within its list; taken from the clock when it is made.</summary>
+        Public Property 编号 As Long = Unix.Ms(0)
         Public Property Points As New List(Of System.Windows.Point)
         ''' <summary>Least gap between dots.</summary>
         Public Property 密度 As Single = 5

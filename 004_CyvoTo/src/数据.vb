@@ -79,14 +79,30 @@ Public Class 数据
     End Function
 
     ''' <summary>What an input box accepts: 数字 whole numbers from 0, 双向 the same stepped both ways,
-    ''' 可负 any whole number, 正数 from 1.</summary>
+    ''' 可负 any whole number, 正数 from 1, 整数 text rounded to a whole number, 滑块 a slider's value,
+    ''' 无 and 闲置 no stepping.</summary>
     Public Enum 输入类型
         文本 = 0
         数字 = 1
         双向 = 2
         可负 = 3
         正数 = 4
+        整数 = 5
+        滑块 = 6
+        无 = 7
+        闲置 = 8
     End Enum
+
+    ''' <summary>A value shown after its label (e.g. "X:" and 12).</summary>
+    Public Class 列表
+        Public Property 前缀 As String = ""
+        Public Property 数值 As Double
+    End Class
+    ''' <summary>One choice of a list box: its number and its text.</summary>
+    Public Class 列表项
+        Public Property ID As Integer
+        Public Property Info As String = ""
+    End Class
 
     ''' <summary>A character and the number of its stroke picture.</summary>
     Public Class 对应
@@ -117,6 +133,11 @@ Public Class 数据
         ''' <summary>An offset given in a frame turned by 角度 degrees (clockwise on screen), in the unturned frame.</summary>
         Public Shared Function 转坐标(p As Point, 角度 As Double) As Point
             Return New Point(p.X * Triangle.Cos(角度) - p.Y * Triangle.Sin(角度), p.X * Triangle.Sin(角度) + p.Y * Triangle.Cos(角度))
+        End Function
+        ''' <summary>The point written as "x,y" (or "x y"); (0, 0) for anything else.</summary>
+        Public Shared Function 转坐标(s As String) As Point
+            Dim a = Split(替换.连续空格(Trim(Replace(s, ",", " "))), " ")
+            Return New Point(替换.转浮点(a(0)), If(a.Length > 1, 替换.转浮点(a(1)), 0))
         End Function
         Public Shared Function 增加(p As Point, 偏移 As Point) As Point
             Return New Point(p.X + 偏移.X, p.Y + 偏移.Y)
@@ -180,9 +201,9 @@ Public Class 数据
     End Class
 
     Public Class 边界
-        ''' <summary>The thickness with each side rounded to a whole number.</summary>
-        Public Shared Function 转整数(t As Thickness) As Thickness
-            Return New Thickness(Math.Round(t.Left), Math.Round(t.Top), Math.Round(t.Right), Math.Round(t.Bottom))
+        ''' <summary>The width of a uniform thickness (its left side), as a whole number.</summary>
+        Public Shared Function 转整数(t As Thickness) As Integer
+            Return CInt(t.Left)
         End Function
     End Class
 
