@@ -201,6 +201,26 @@ Public Class MainWindow
                 Dim D As New 底格设计器
                 AddHandler D.返回指令, AddressOf 执行指令
                 D.ShowDialog()
+            Case 单元事件.部首选字
+                Dim B As New bushou With {.页码 = 内容.编号, .版本 = Box.版本}
+                AddHandler B.返回指令, AddressOf 执行指令
+                B.ShowDialog()
+            Case 单元事件.整体输入, 单元事件.部分输入
+                Dim W As New 文字输入窗口 With {.事件 = 指令, .整文 = Box.Content, .标记 = 内容.编号}
+                AddHandler W.返回指令, AddressOf 执行指令
+                AddHandler W.ReCon, Sub(id, con)
+                                        Box.Content = con
+                                        Box.SetCon()
+                                    End Sub
+                W.ShowDialog()
+            Case 单元事件.选择拼音
+                Dim Y As New 拼音选择器
+                Y.SetCard(Newtonsoft.Json.JsonConvert.DeserializeObject(Of HanYin)(内容.信息))
+                Y.ShowDialog()
+            Case 单元事件.图片单元
+                Dim T As New 图片设置器 With {.版本 = Box.版本, .页码 = 当前}
+                AddHandler T.返回指令, AddressOf 执行指令
+                T.ShowDialog()
             Case 单元事件.基础版, 单元事件.升级闲置版
                 Dim d As New donate With {.Title = "版本介绍", .版本 = Box.版本, .Type = donate.类型.升级}
                 d.ShowDialog()
