@@ -17,7 +17,22 @@ Public Class Page
         不重复加载
     End Enum
 
+    ''' <summary>Which table fields the table setter lets the user edit; 等比 hides its keep-ratio switch.</summary>
+    Public Class 参配项
+        Public Property 内行 As Boolean = True
+        Public Property 外行 As Boolean = True
+        Public Property 总行 As Boolean = True
+        Public Property 内列 As Boolean = True
+        Public Property 外列 As Boolean = True
+        Public Property 总列 As Boolean = True
+        Public Property 格长 As Boolean = True
+        Public Property 格宽 As Boolean = True
+        Public Property 外框 As Boolean = True
+        Public Property 等比 As Boolean = False
+    End Class
+
     Public Shadows Property LTG As New Point(0, 0)
+    Public Property 参配 As New 参配项
     Public Property Pic As New List(Of Bgpic)
     Public Property Cli As New CardLI
     Public Property Sign As New 标注
