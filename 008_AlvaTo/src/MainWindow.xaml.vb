@@ -19,6 +19,8 @@ Public Class MainWindow
     Private WithEvents 取色 As New Cpick
     Private WithEvents 新对齐 As New NewAlign
     Private WithEvents 手选 As New 手写字选择器
+    Private WithEvents 背景 As New BgPic
+    Private WithEvents 标注 As New sign
     Private 页 As New RalnoLio.Page
     Private 当前 As Integer = 1
 
@@ -35,6 +37,11 @@ Public Class MainWindow
                               Box.uInfo = U
                               Box.版本 = U.Vtype
                               导出.版本 = U.Vtype
+                              ' A newer version on the server starts the updater, and this program ends.
+                              If U.MyVer > Para.MyVer Then
+                                  Process.Start(AppDomain.CurrentDomain.BaseDirectory & Para.Upexe)
+                                  Application.Current.Shutdown()
+                              End If
                           End Sub)
     End Sub
 
@@ -241,6 +248,14 @@ Public Class MainWindow
         Box.ModiFont()
     End Sub
 
+    Private Sub 背景_ReBG(bl As List(Of RalnoLio.Bgpic)) Handles 背景.ReBG
+        Box.页参.Pic = bl
+    End Sub
+
+    Private Sub 标注_ReFoot(Act As String) Handles 标注.ReFoot
+        Box.ModiLogo()
+    End Sub
+
     Private Sub 对齐_MoveVal(typ As String, xy As Point) Handles 对齐.MoveVal
         If typ = "TXT" Then
             Box.文字坐标(xy)
@@ -254,6 +269,11 @@ Public Class MainWindow
     Private Sub ReSelect(S As String)
         If Galleries.Visibility = Visibility.Visible OrElse S = "Enable" OrElse S = "Lock" Then Return
         Select Case S
+            Case "弹出文字编辑窗口" : 执行指令(单元事件.整体输入, New 事件内容(0))
+            Case "弹出背景编辑窗口"
+                背景.BgLi = Box.页参.Pic
+                背景.ShowDialog()
+            Case "弹出注脚设置窗口" : 标注.ShowDialog()
             Case "A3", "A4"
                 Box.页参.Paper = S
                 Box.Page = S
