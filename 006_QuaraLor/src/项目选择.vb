@@ -77,6 +77,18 @@ Public Class 项目选择
             Next
         End Set
     End Property
+    ''' <summary>
+    ''' Shows a rule object's flags: an option is on when the Boolean named by its command (or by its
+    ''' command and 同步) is True.
+    ''' </summary>
+    Public WriteOnly Property 规则 As Object
+        Set(value As Object)
+            For j = 0 To 按钮.Count - 1
+                Dim p = If(value.GetType.GetProperty(命令(j)), value.GetType.GetProperty(命令(j) & "同步"))
+                按钮(j).IsChecked = p IsNot Nothing AndAlso p.GetValue(value) = True
+            Next
+        End Set
+    End Property
     ''' <summary>Turns on the positions of a comma list (negative ones are skipped), the others off.</summary>
     Public Sub 选项(s As String)
         Dim on_ = Split(s, ",").Where(Function(x) IsNumeric(x)).Select(Function(x) CInt(x)).ToList
