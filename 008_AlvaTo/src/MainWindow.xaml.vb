@@ -231,6 +231,7 @@ Public Class MainWindow
             Case 单元事件.基础版, 单元事件.升级闲置版
                 Dim d As New donate With {.Title = "版本介绍", .版本 = Box.版本, .Type = donate.类型.升级}
                 d.ShowDialog()
+            Case Else : 执行更多(指令, 内容)
         End Select
     End Sub
 
@@ -253,7 +254,9 @@ Public Class MainWindow
     End Sub
 
     Private Sub 标注_ReFoot(Act As String) Handles 标注.ReFoot
-        Box.ModiLogo()
+        If Act = "ELogo" Then Box.ModiLogo() : Return
+        Dim M = TryCast(Box.FindName("P1"), Template.MainPanel)
+        If M IsNot Nothing Then M.SetSign()
     End Sub
 
     Private Sub 对齐_MoveVal(typ As String, xy As Point) Handles 对齐.MoveVal

@@ -102,7 +102,7 @@ Partial Public Class 模块属性
 	End Sub
 	Private Sub 单元间距_返回数据(ByVal 类型 As 加载文件.返回类型, ByVal 数据 As String)
 		Select Case 类型
-			Case 加载文件.返回类型.文本数据
+			Case 加载文件.返回类型.文本
 				行.间距 = 替换.转数字(数据)
 				返回("单元间距_返回数据")
 		End Select
@@ -295,7 +295,7 @@ Partial Public Class 模块属性
 	End Sub
 	Private Sub 文字字号_返回数据(类型 As 加载文件.返回类型, 数据 As String)
 		Select Case 类型
-			Case 加载文件.返回类型.文本数据
+			Case 加载文件.返回类型.文本
 				行.字号 = 替换.转数字(数据)
 				返回("文字字号_返回数据")
 		End Select
@@ -357,7 +357,7 @@ Partial Public Class 模块属性
 	Private Sub 文字字体_返回数据(类型 As 加载文件.返回类型, 数据 As String)
 		Try
 			Select Case 类型
-				Case 加载文件.返回类型.文件路径
+				Case 加载文件.返回类型.字体
 					Dim 字库 As 系统字体.字库 = JsonConvert.DeserializeObject(Of 系统字体.字库)(数据)
 					行.字体 = 字库.字体
 					返回("文字字体_返回数据")
@@ -488,7 +488,7 @@ Partial Public Class 模块属性
 	End Sub
 	Private Sub 控件关联_返回数据(类型 As 加载文件.返回类型, 数据 As String)
 		Select Case 类型
-			Case 加载文件.返回类型.按钮点击
+			Case 加载文件.返回类型.指令
 				Select Case 数据
 					Case "添加关联"
 						RaiseEvent 返回指令("添加关联", 行.编号)
@@ -652,7 +652,7 @@ Partial Public Class 模块属性
 
 	Private Sub 单页字数_返回数据(类型 As 加载文件.返回类型, 数据 As String)
 		Select Case 类型
-			Case 加载文件.返回类型.文本数据
+			Case 加载文件.返回类型.文本
 				行.长度 = 替换.转数字(数据)
 				RaiseEvent 返回数据(行, 操作对象.其他, "单页字数")
 		End Select
@@ -669,7 +669,7 @@ Partial Public Class 模块属性
 	End Sub
 	Private Sub 文本长度_返回数据(类型 As 加载文件.返回类型, 数据 As String)
 		Select Case 类型
-			Case 加载文件.返回类型.文本数据
+			Case 加载文件.返回类型.文本
 				行.长度 = 替换.转数字(数据)
 				RaiseEvent 返回数据(行, 操作对象.其他, "单页字数")
 		End Select

@@ -86,7 +86,7 @@ Public Class 全局属性
 	Private Sub 单元间距_返回数据(类型 As 加载文件.返回类型, 数据 As String)
 		If 指令("单元间距") Then
 			Select Case 类型
-				Case 加载文件.返回类型.数据
+				Case 加载文件.返回类型.文本
 					行.间距 = CyvoTo.替换.转数字(数据)
 			End Select
 			返回("单元间距_返回数据", 操作对象.表格样式)
@@ -264,7 +264,7 @@ Public Class 全局属性
 	''' </summary>
 	Private Sub 文字字号_返回数据(类型 As 加载文件.返回类型, 数据 As String)
 		Select Case 类型
-			Case 加载文件.返回类型.数据
+			Case 加载文件.返回类型.文本
 				行.字号 = CyvoTo.替换.转数字(数据)
 				RaiseEvent 返回数据(行, 操作对象.单元内容, "文字字号")
 		End Select

@@ -220,7 +220,7 @@ Partial Public Class 图元属性
 
     Private Sub 控件关联_返回数据(类型 As 加载文件.返回类型, 数据 As String)
         Select Case 类型
-            Case 加载文件.返回类型.属性
+            Case 加载文件.返回类型.指令
                 Select Case 数据
                     Case "添加关联" : RaiseEvent 返回指令("添加关联", 元.编号)
                     Case "控件关联"

@@ -37,9 +37,9 @@ Public Class 图片属性
         图片选择.默认 = 读取图源()      '用于设置图片库
         位置.参数 = 图.坐标.ToString    '设置位置
         单元尺寸.有返回 = False         '不进行返回设置
-        单元尺寸.三相 = New CyvoTo.维度.三维(图.尺寸.Width, 图.尺寸.Height, Microsoft.VisualBasic.IIf(图.全幅, QuaraLor.二维输入.长宽比.自动, 0)) '设置宽高
+        单元尺寸.三相 = New CyvoTo.维度.三维(图.尺寸.Width, 图.尺寸.Height, Microsoft.VisualBasic.IIf(图.全幅, QuaraLor.二维输入.长宽比.极值, 0)) '设置宽高
         单元尺寸.比例 = 图.比例
-        单元尺寸.默认 = Microsoft.VisualBasic.IIf(图.全幅, QuaraLor.二维输入.长宽比.自动, 0)
+        单元尺寸.默认 = Microsoft.VisualBasic.IIf(图.全幅, QuaraLor.二维输入.长宽比.极值, 0)
         图片布局.默认 = 图.布局
         图片形式.默认 = Microsoft.VisualBasic.IIf(图.背景, 0, 1)        '设置图片形式
         图片镜像.默认 = CC_浏览行为
@@ -110,9 +110,9 @@ Public Class 图片属性
             ' Auto marks the picture full-width. 定义 restores the image's own ratio on the size
             ' control.
             Select Case 值.Z      '设置真实高比
-                Case QuaraLor.二维输入.长宽比.自动
+                Case QuaraLor.二维输入.长宽比.极值
                     图.全幅 = True
-                Case QuaraLor.二维输入.长宽比.定义
+                Case QuaraLor.二维输入.长宽比.等比
                     图.全幅 = False
                     单元尺寸.比例 = 图.比例
                 Case Else
@@ -274,7 +274,7 @@ Public Class 图片属性
     ''' </summary>
     Private Sub 控件关联_返回数据(类型 As QuaraLor.加载文件.返回类型, 数据 As String)
         Select Case 类型
-            Case QuaraLor.加载文件.返回类型.单图
+            Case QuaraLor.加载文件.返回类型.指令
                 Select Case 数据
                     Case "添加关联"
                         RaiseEvent 返回指令("添加关联", 图.编号)

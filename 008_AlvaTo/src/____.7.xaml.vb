@@ -419,7 +419,7 @@ Partial Public Class 文字属性
 
     Private Sub 控件关联_返回数据(类型 As QuaraLor.加载文件.返回类型, 数据 As String)
         Select Case 类型
-            Case QuaraLor.加载文件.返回类型.点击按钮
+            Case QuaraLor.加载文件.返回类型.指令
                 Select Case 数据
                     Case "添加关联"
                         RaiseEvent 返回指令("添加关联", 文.编号)

@@ -94,7 +94,7 @@ Public Class 矢画图属性
     Private Sub 图片选择_返回数据(类型 As 加载文件.返回类型, 数据 As String)
         Trace.WriteLine("图片选择_返回数据>>>>>>" & 类型.ToString)
         Select Case 类型
-            Case 加载文件.返回类型.选择
+            Case 加载文件.返回类型.图片
                 Select Case 元.扩展.模式
                     Case 页码扩展.内容模式.独自
                         Dim p As New RalnoLio.模板.页码扩展.补充页
@@ -105,7 +105,7 @@ Public Class 矢画图属性
                         元.首项.原图.图片 = 数据 : 元.首项.原图.数据 = ""
                 End Select
                 返回("图片选择_返回数据")
-            Case 加载文件.返回类型.加载
+            Case 加载文件.返回类型.矢量
                 Select Case 元.扩展.模式
                     Case 页码扩展.内容模式.独自
                         ' In 独自 mode 加载 does not change anything. If 该页 has no image it only shows
@@ -309,7 +309,7 @@ Public Class 矢画图属性
     ''' </summary>
     Private Sub 控件关联_返回数据(类型 As 加载文件.返回类型, 数据 As String)
         Select Case 类型
-            Case 加载文件.返回类型.返回显示
+            Case 加载文件.返回类型.指令
                 Select Case 数据
                     Case "添加关联"
                         RaiseEvent 返回指令("添加关联", 元.编号)

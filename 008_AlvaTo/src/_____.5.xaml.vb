@@ -88,7 +88,7 @@ Public Class 文字格属性
 
   Private Sub 单元间距_返回数据(类型 As 加载文件.返回类型, 数据 As String)
     Select Case 类型
-      Case 加载文件.返回类型.间距
+      Case 加载文件.返回类型.文本
         行.间距 = 转数字(数据)
         返回("单元间距_返回数据")
     End Select
@@ -226,7 +226,7 @@ Public Class 文字格属性
 
   Private Sub 文字字号_返回数据(类型 As 加载文件.返回类型, 数据 As String)
     Select Case 类型
-      Case 加载文件.返回类型.间距
+      Case 加载文件.返回类型.文本
         行.字号 = 转数字(数据)
         返回("文字字号")
     End Select
@@ -431,14 +431,14 @@ Public Class 文字格属性
 
   Private Sub 单元行距_返回数据(类型 As 加载文件.返回类型, 数据 As String)
     Select Case 类型
-      Case 加载文件.返回类型.间距
+      Case 加载文件.返回类型.文本
         行.行距 = 转数字(数据)
         返回("单元行距_返回数据")
     End Select
   End Sub
   Private Sub 控件关联_返回数据(类型 As 加载文件.返回类型, 数据 As String)
     Select Case 类型
-      Case 加载文件.返回类型.设置
+      Case 加载文件.返回类型.指令
         Select Case 数据
           Case "添加关联" : RaiseEvent 返回指令("添加关联", 行.编号)
             Exit Select
@@ -598,7 +598,7 @@ Public Class 文字格属性
 
   Private Sub 横向校正_返回数据(类型 As 加载文件.返回类型, 数据 As String)
     Select Case 类型
-      Case 加载文件.返回类型.间距
+      Case 加载文件.返回类型.文本
         行.位移 = New Thickness(转数字(数据) / 行.尺寸.Width, 行.位移.Top, 0, 0)
         返回("横向校正")
     End Select
@@ -606,7 +606,7 @@ Public Class 文字格属性
 
   Private Sub 纵向矫正_返回数据(类型 As 加载文件.返回类型, 数据 As String)
     Select Case 类型
-      Case 加载文件.返回类型.间距
+      Case 加载文件.返回类型.文本
         行.位移 = New Thickness(行.位移.Left, 转数字(数据) / 行.尺寸.Height, 0, 0)
         返回("纵向矫正")
     End Select
@@ -614,7 +614,7 @@ Public Class 文字格属性
 
   Private Sub 跨行显示_返回数据(类型 As 加载文件.返回类型, 数据 As String)
     Select Case 类型
-      Case 加载文件.返回类型.间距
+      Case 加载文件.返回类型.文本
         行.跨行 = 转数字(数据)
         返回("跨行显示")
     End Select
@@ -622,7 +622,7 @@ Public Class 文字格属性
 
   Private Sub 按行分组_返回数据(类型 As 加载文件.返回类型, 数据 As String)
     Select Case 类型
-      Case 加载文件.返回类型.间距
+      Case 加载文件.返回类型.文本
         行.内行 = 转数字(数据)
         返回("按行分组")
     End Select
@@ -630,7 +630,7 @@ Public Class 文字格属性
 
   Private Sub 按列分组_返回数据(类型 As 加载文件.返回类型, 数据 As String)
     Select Case 类型
-      Case 加载文件.返回类型.间距
+      Case 加载文件.返回类型.文本
         行.内列 = 转数字(数据)
         返回("按列分组")
     End Select
@@ -638,7 +638,7 @@ Public Class 文字格属性
 
   Private Sub 跨列显示_返回数据(类型 As 加载文件.返回类型, 数据 As String)
     Select Case 类型
-      Case 加载文件.返回类型.间距
+      Case 加载文件.返回类型.文本
         行.跨列 = 转数字(数据)
         返回("跨列显示")
     End Select

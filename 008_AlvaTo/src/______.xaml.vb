@@ -93,7 +93,7 @@ Public Class 文字格设置器
             Case 1
             Case 2
             ' Only numeric returns change the spacing. Other return types are ignored.
-            Case 返回类型.数字
+            Case 返回类型.文本
                 行.间距 = CyvoTo.替换.转数字(数据)
                 RaiseEvent 返回数据(行, 1)
             Case Else
@@ -346,7 +346,7 @@ Public Class 文字格设置器
             Case 0
             Case 1
             Case 2
-            Case 返回类型.数字
+            Case 返回类型.文本
                 行.字号 = CyvoTo.替换.转数字(数据)
                 RaiseEvent 返回数据(行, 4)
             Case Else
@@ -401,7 +401,7 @@ Public Class 文字格设置器
             Select Case 类型
                 ' Only system fonts apply, sent as 字库 JSON. A parse failure is written to
                 ' Trace, and the old font stays.
-                Case 返回类型.系统
+                Case 返回类型.字体
                     Dim V As 系统字体.字库 = JsonConvert.DeserializeObject(Of 系统字体.字库)(数据)
                     行.字体 = V.字体
                     RaiseEvent 返回数据(行, 4)
