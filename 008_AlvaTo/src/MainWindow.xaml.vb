@@ -23,6 +23,7 @@ Public Class MainWindow
     Private WithEvents 标注 As New sign
     Private 页 As New RalnoLio.Page
     Private 当前 As Integer = 1
+    Private 过期 As Boolean = False
 
     Private Sub MainWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' The start's checks: user id, expiry and, through the agent id, the file check.
@@ -35,8 +36,9 @@ Public Class MainWindow
     Private Sub 接口_ReUid(U As User) Handles 接口.ReUid
         Dispatcher.Invoke(Sub()
                               Box.uInfo = U
-                              Box.版本 = U.Vtype
-                              导出.版本 = U.Vtype
+                              ' Once the expiry check has failed, only the base edition applies.
+                              Box.版本 = If(过期, 软件版本.基础版, U.Vtype)
+                              导出.版本 = Box.版本
                               ' A newer version on the server starts the updater, and this program ends.
                               If U.MyVer > Para.MyVer Then
                                   Process.Start(AppDomain.CurrentDomain.BaseDirectory & Para.Upexe)
@@ -45,8 +47,15 @@ Public Class MainWindow
                           End Sub)
     End Sub
 
+    ''' <summary>An expired licence falls back to the base edition for the rest of the run.</summary>
     Private Sub 接口_ReLock(R As Boolean) Handles 接口.ReLock
-        If Not R Then Dispatcher.Invoke(Sub() Tip.Text = "授权已过期")
+        If R Then Return
+        过期 = True
+        Dispatcher.Invoke(Sub()
+                              Box.版本 = 软件版本.基础版
+                              导出.版本 = 软件版本.基础版
+                              Tip.Text = "授权已过期"
+                          End Sub)
     End Sub
 
     Private Sub 代理_ReProXY(s As String) Handles 代理.ReProXY

@@ -127,7 +127,7 @@ Inherits FenmetraControls.WindowBase
         Try
             ' Any conversion failure is caught and only logged, leaving the selection as it was.
             Dim a = CInt(PrintDpi.SelectedValue)
-            ' 600, 900 and 1200 are all blocked unless 版本 is 机构.
+            ' 600, 900 and 1200 are all blocked unless 版本 is 机构版.
             If a >= 600 And 版本 <> 软件版本.机构版 Then
                 FenmetraControls.Msg.Warning("您当前选择的是" & IIf(a = 600, "高清(600 DPI)", IIf(a = 900, "超清(900 DPI)", "超高清(1200 DPI)")) & ",该选项仅支持机构版用户 " & vbCrLf & "系统将默认为你选择高清选项,谢谢合作")
                 ' Index 4 is the 300 entry in the order SetQli builds, so reordering that list
