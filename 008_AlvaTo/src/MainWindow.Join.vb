@@ -22,7 +22,9 @@ Partial Public Class MainWindow
                 AddHandler T.返回指令, AddressOf 执行指令
                 T.ShowDialog()
             Case 单元事件.添加笔, 单元事件.添加部首
-                Dim L As New 笔画录入器 With {.关闭 = True, .标记号 = 内容.编号, .信息 = 内容.信息}
+                ' The entry stores strokes under Fonts\笔画区 and radicals under Fonts\部首区.
+                Dim L As New 笔画录入器 With {.关闭 = True, .标记号 = 内容.编号, .信息 = 内容.信息,
+                    .事件 = If(指令 = 单元事件.添加笔, 单元事件.笔画录入, 单元事件.部首录入)}
                 AddHandler L.返回指令, AddressOf 执行指令
                 L.ShowDialog()
             Case 单元事件.显示二值化图片, 单元事件.再次提示, 单元事件.非机构版
