@@ -3,8 +3,8 @@ Imports Newtonsoft.Json
 
 ''' <summary>
 ''' The rest of the main window's commands: the picture list the picture setter asks for when it
-''' closes, the picture a new list entry brings, the stroke and radical entry the pickers ask for,
-''' and the upgrade question the pickers ask where the edition lacks a feature.
+''' closes, the picture a new list entry brings, the stroke and radical entry and the grid designer
+''' the pickers ask for, and the upgrade question the pickers ask where the edition lacks a feature.
 ''' </summary>
 Partial Public Class MainWindow
 
@@ -27,6 +27,12 @@ Partial Public Class MainWindow
                     .事件 = If(指令 = 单元事件.添加笔, 单元事件.笔画录入, 单元事件.部首录入)}
                 AddHandler L.返回指令, AddressOf 执行指令
                 L.ShowDialog()
+            Case 单元事件.编辑单字
+                ' The grid picker's add tile asks for a new grid, which the grid designer makes.
+                执行指令(单元事件.自制底格, 内容)
+            Case 单元事件.选择笔画
+                ' A stroke cell of its own content picks its stroke like any other stroke cell.
+                执行指令(单元事件.笔画选择, 内容)
             Case 单元事件.显示二值化图片, 单元事件.再次提示, 单元事件.非机构版
                 ' The pickers send the upgrade question itself; the feature stays closed either way.
                 If FenmetraControls.Msg.询问(内容.信息) Then 执行指令(单元事件.升级闲置版, 内容)
