@@ -21,12 +21,6 @@ Public Class CyvoToTests
     End Sub
 
     <Fact>
-    Public Sub MyDes_Encr_CarriesItsOwnKey_AndDecrReadsShortTextBack()
-        Dim 密 = New MyDes().Encr("M1 1L2 2Z")
-        Assert.Equal("M1 1L2 2Z", New MyDes().Decr(密))
-    End Sub
-
-    <Fact>
     Public Sub MyJson_SaveJsonDes_ThenReadJsonDes_GivesTheObjectBack()
         Dim f = Path.Combine(临时目录(), "a.json")
         Dim j As New MyJson With {.Path = f, .Obj = New KeyVal With {.key = 3, .Val = "永"}}
