@@ -237,6 +237,10 @@ Public Class MainWindow
                 Dim T As New 图片设置器 With {.版本 = Box.版本, .页码 = 当前}
                 AddHandler T.返回指令, AddressOf 执行指令
                 T.ShowDialog()
+            Case 单元事件.图片设置
+                If 页面板() IsNot Nothing Then 页面板().修图片(Newtonsoft.Json.JsonConvert.DeserializeObject(Of 模板.图片)(内容.信息), 操作对象.主要对象)
+            Case 单元事件.模件
+                If 页面板() IsNot Nothing Then 页面板().添加模块(内容.信息)
             Case 单元事件.基础版, 单元事件.升级闲置版
                 Dim d As New donate With {.Title = "版本介绍", .版本 = Box.版本, .Type = donate.类型.升级}
                 d.ShowDialog()
@@ -262,10 +266,14 @@ Public Class MainWindow
         Box.页参.Pic = bl
     End Sub
 
+    ''' <summary>The page panel the page view holds (registered as "P1").</summary>
+    Private Function 页面板() As Template.MainPanel
+        Return TryCast(Box.FindName("P1"), Template.MainPanel)
+    End Function
+
     Private Sub 标注_ReFoot(Act As String) Handles 标注.ReFoot
         If Act = "ELogo" Then Box.ModiLogo() : Return
-        Dim M = TryCast(Box.FindName("P1"), Template.MainPanel)
-        If M IsNot Nothing Then M.SetSign()
+        If 页面板() IsNot Nothing Then 页面板().SetSign()
     End Sub
 
     Private Sub 对齐_MoveVal(typ As String, xy As Point) Handles 对齐.MoveVal
