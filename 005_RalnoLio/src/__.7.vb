@@ -8,11 +8,11 @@ Partial Public Class 模板
     Partial Public Class 笔顺
         Inherits 基件
         Property 框距 As Thickness
-        Property 文字透明度 As Double
-        Property 底字透明度 As Double
-        Property 底格透明度 As Double
-        Property 线框透明度 As Double
-        Property 外框透明度 As Double
+        Property 文字透明度 As Double = 100
+        Property 底字透明度 As Double = 100
+        Property 底格透明度 As Double = 100
+        Property 线框透明度 As Double = 100
+        Property 外框透明度 As Double = 100
         Property 例字颜色 As SolidColorBrush
         Property 文字颜色 As SolidColorBrush
         Property 底字颜色 As SolidColorBrush
@@ -26,8 +26,8 @@ Partial Public Class 模板
         Property 补位 As Integer
         Property 可调 As String
         Property 位移 As Thickness
-        Property 附加 As List(Of 附加内容)
-        Property 特殊格 As List(Of 特格)
+        Property 附加 As New List(Of 附加内容)
+        Property 特殊格 As New List(Of 特格)
         Property 鼠标 As 鼠标动作
         Property 事件 As 单元事件
 
