@@ -255,10 +255,3 @@ Public Class UpDown
         Next
     End Sub
 End Class
-
-Namespace Global
-    ''' <summary>The flat button as the page lists name it, outside any namespace.</summary>
-    Public Class FBtn
-        Inherits FenmetraControls.FButton
-    End Class
-End Namespace
