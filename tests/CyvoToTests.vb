@@ -118,6 +118,14 @@ Public Class CyvoToTests
     End Sub
 
     <Fact>
+    Public Sub 矩形_区域_OfARectTurnedAQuarter_SwapsItsSides()
+        Dim r = 矩形.区域(New Windows.Rect(0, 0, 4, 2), 90)
+        Assert.Equal(2, r.Width, 6)
+        Assert.Equal(4, r.Height, 6)
+        Assert.Equal(-1, r.X, 6)
+    End Sub
+
+    <Fact>
     Public Sub 按序号_TextParts_AreFilledAndReadPerPart()
         Dim s = 替换.按序号填充文本("", 2, "天地")
         Assert.Equal("ϟϟ天地", s)
