@@ -254,8 +254,17 @@ Partial Public Class MainPanel
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A picker's card for card I of the list: it takes that place (placed by 字序, as
+    ''' 替换.更新卡片 does) and the cells that show card I are drawn again. Any other I (a cell
+    ''' past the text) changes nothing.
+    ''' </summary>
     Public Sub 更新卡片(I As Long, C As CyvoTo.Card)
-
+        If I < 0 OrElse I >= CardLi.LI.Count Then Return
+        C.编号 = I
+        C.字序 = I
+        CyvoTo.替换.更新卡片(CardLi.LI, C)
+        Set_Card(C, Dbconn.读取状态.初始化)
     End Sub
     Public Sub 删除标注(L As RalnoLio.Label)
         Try

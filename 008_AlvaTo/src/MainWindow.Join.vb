@@ -1,14 +1,18 @@
+Imports CyvoTo
 Imports RalnoLio.模板
 Imports Newtonsoft.Json
 
 ''' <summary>
 ''' The rest of the main window's commands: the picture list the picture setter asks for when it
 ''' closes, the picture a new list entry brings, the stroke and radical entry and the grid designer
-''' the pickers ask for, and the upgrade question the pickers ask where the edition lacks a feature.
+''' the pickers ask for, the upgrade question the pickers ask where the edition lacks a feature, and
+''' the cell pickers' replies, which go back to the page's card of the cell.
 ''' </summary>
 Partial Public Class MainWindow
 
     Private WithEvents 图像列表 As New 图像列表器
+    ''' <summary>The page's card whose cell asked the handwriting picker.</summary>
+    Private 手写卡 As New Card
 
     Private Sub 执行更多(指令 As 单元事件, 内容 As 事件内容)
         Select Case 指令
@@ -36,7 +40,43 @@ Partial Public Class MainWindow
             Case 单元事件.显示二值化图片, 单元事件.再次提示, 单元事件.非机构版
                 ' The pickers send the upgrade question itself; the feature stays closed either way.
                 If FenmetraControls.Msg.询问(内容.信息) Then 执行指令(单元事件.升级闲置版, 内容)
+            Case 单元事件.字根选择
+                ' 部首选择器 replies with the card it was given, its 部首 picked.
+                回卡(JsonConvert.DeserializeObject(Of Card)(内容.信息))
+            Case 单元事件.拼音, 单元事件.图片内容, 单元事件.清理控笔
+                ' 拼音组合器 (reading), 控笔选择器 (character) and 区块设置器 (block saved) reply with the cell.
+                回卡(单元卡(内容))
+            Case 单元事件.手写字体
+                手写卡.手写 = JsonConvert.DeserializeObject(Of Card)(内容.信息).手写
+                回卡(手写卡)
+            Case 单元事件.文素转换
+                页面板()?.新解析(单元于(内容).卡片)
+            Case 单元事件.笔势的选用
+                页面板()?.新笔势(单元于(内容).卡片)
         End Select
+    End Sub
+
+    ''' <summary>The cell a cell command carries in 信息 (a blank one where it carries none).</summary>
+    Private Function 单元于(内容 As 事件内容) As 单元
+        Return If(JsonConvert.DeserializeObject(Of 单元)(内容.信息), New 单元)
+    End Function
+
+    ''' <summary>The card of the cell a command carries, numbered as the page's card it shows (文号).</summary>
+    Private Function 单元卡(内容 As 事件内容) As Card
+        Dim U = 单元于(内容)
+        If U.卡片.编号 < 0 Then U.卡片.编号 = U.文号
+        Return U.卡片
+    End Function
+
+    ''' <summary>The page's card a cell command is about: that of the cell it carries, else card 编号.</summary>
+    Private Function 页卡(内容 As 事件内容) As Card
+        Dim I As Long = If(内容.信息 = "", 内容.编号, 单元卡(内容).编号)
+        Return If(页面板()?.CardLi.LI.Find(Function(x) x.编号 = I), New Card)
+    End Function
+
+    ''' <summary>A picker's card goes back to the page's card of its 编号, and its cells are drawn again.</summary>
+    Private Sub 回卡(C As Card)
+        页面板()?.更新卡片(C.编号, C)
     End Sub
 
     Private Sub 图像列表_返回指令(指令 As 单元事件, 内容 As 事件内容) Handles 图像列表.返回指令

@@ -170,9 +170,10 @@ Public Class MainWindow
             Case 单元事件.多图生成 : Box.打印输出(打印休眠.任务类型.生成印刷, 内容)
             Case 单元事件.手写选择
                 手选.大编号 = 内容.编号
+                手写卡 = 页卡(内容)
                 手选.ShowDialog()
             Case 单元事件.部首选择, 单元事件.笔画选择
-                Dim S As New 部首选择器 With {.关闭 = True, .版本 = Box.版本, .编号 = 内容.编号, .标记号 = 内容.编号, .信息 = 内容.信息}
+                Dim S As New 部首选择器 With {.关闭 = True, .版本 = Box.版本, .编号 = 内容.编号, .标记号 = 内容.编号, .信息 = 内容.信息, .卡片 = 页卡(内容)}
                 AddHandler S.返回指令, AddressOf 执行指令
                 If 指令 = 单元事件.笔画选择 Then S.SetBi() Else S.SetBu()
                 S.ShowDialog()
@@ -181,29 +182,45 @@ Public Class MainWindow
                 AddHandler K.返回指令, AddressOf 执行指令
                 K.ShowDialog()
             Case 单元事件.拼音选择
-                Dim P As New 拼音组合器 With {.编号 = 内容.编号}
+                Dim P As New 拼音组合器 With {.编号 = 页卡(内容).编号, .单元 = 单元于(内容), .作用 = 拼音组合器.事件类型.更新卡片}
                 AddHandler P.返回指令, AddressOf 执行指令
                 P.ShowDialog()
             Case 单元事件.解析设置
                 Dim J As New 解析设置器 With {.关闭 = True, .编号 = 内容.编号}
                 AddHandler J.返回指令, AddressOf 执行指令
+                ' The analysis is drawn on the cell's character and goes back to its card.
+                Dim U = 单元于(内容)
+                J.解.单元.状态 = U.状态
+                J.解.单元.字体 = U.字体
+                J.解.单元.编号 = U.编号
+                J.解.单元.卡片.编号 = 页卡(内容).编号
+                J.新字(U.卡片.汉字)
                 J.ShowDialog()
             Case 单元事件.笔势设置
                 Dim B As New 笔势设置器 With {.来源编号 = 内容.编号, .软件版本 = Box.版本}
+                B.数据.状态 = 单元于(内容).状态
+                B.数据.卡片 = 单元于(内容).卡片
+                B.数据.卡片.编号 = 页卡(内容).编号
                 AddHandler B.返回指令, AddressOf 执行指令
                 B.ShowDialog()
             Case 单元事件.区块设置
-                Dim Q As New 区块设置器 With {.编号 = 内容.编号}
+                Dim Q As New 区块设置器 With {.编号 = 内容.编号, .单元 = 单元于(内容)}
                 AddHandler Q.返回指令, AddressOf 执行指令
+                Q.SetNew()
                 Q.ShowDialog()
             Case 单元事件.结构选择
-                Dim G As New 结构选择器 With {.编号 = 内容.编号}
-                AddHandler G.返回指令, AddressOf 执行指令
+                ' Its reply comes back as 结构选择 itself, so it goes to the page, not here.
+                Dim K = 页卡(内容)
+                Dim G As New 结构选择器 With {.卡片 = K, .编号 = K.编号}
+                AddHandler G.返回指令, Sub(z, c) 回卡(Newtonsoft.Json.JsonConvert.DeserializeObject(Of Card)(c.信息))
                 G.ShowDialog()
             Case 单元事件.组词选择
-                Call New 组词选择器().ShowDialog()
+                Dim C As New 组词选择器 With {.卡 = 页卡(内容)}
+                AddHandler C.ReCard, AddressOf 回卡
+                C.ShowDialog()
             Case 单元事件.造句输入
-                Dim Z As New 造句输入器 With {.编号 = 内容.编号}
+                Dim Z As New 造句输入器 With {.编号 = 内容.编号, .卡 = 页卡(内容)}
+                AddHandler Z.ReCard, Sub(c, i, x) 回卡(c)
                 Z.ShowDialog()
             Case 单元事件.流文输入
                 Dim L As New 流文设置器
@@ -231,7 +248,8 @@ Public Class MainWindow
                 W.ShowDialog()
             Case 单元事件.选择拼音
                 Dim Y As New 拼音选择器
-                Y.SetCard(Newtonsoft.Json.JsonConvert.DeserializeObject(Of HanYin)(内容.信息))
+                Y.SetCard(Newtonsoft.Json.JsonConvert.DeserializeObject(Of Card)(内容.信息))
+                AddHandler Y.ReCard, AddressOf 回卡
                 Y.ShowDialog()
             Case 单元事件.图片单元
                 Dim T As New 图片设置器 With {.版本 = Box.版本, .页码 = 当前}

@@ -7,7 +7,8 @@ Imports RalnoLio.模板
 ''' <summary>
 ''' Picks one of the handwritten forms of a character (the PNGs under Fonts\手写字\&lt;字&gt;, each
 ''' holding its encrypted strokes). 大编号 is the address 替换.手写入址 gives for the cell and the
-''' character; the choice goes back through 返回指令 (手写字体) as the JSON of a 手写字.
+''' character; the choice goes back through 返回指令 (手写字体) as the JSON of a card holding that
+''' 手写字, as its callers read it.
 ''' </summary>
 Public Class 手写字选择器
     Inherits MoluControls.WindowBase
@@ -62,7 +63,7 @@ Public Class 手写字选择器
         Dim F As String = CType(sender, Button).Tag
         Dim W As New 手写字 With {.图像 = F, .矢量 = 寻址.手写.详情(F, 汉字)}
         Hide()
-        RaiseEvent 返回指令(单元事件.手写字体, New 事件内容 With {.编号 = 大编号, .信息 = Newtonsoft.Json.JsonConvert.SerializeObject(W)})
+        RaiseEvent 返回指令(单元事件.手写字体, New 事件内容 With {.编号 = 大编号, .信息 = Newtonsoft.Json.JsonConvert.SerializeObject(New Card With {.汉字 = 汉字, .手写 = W})})
     End Sub
 
     Private Sub 手写字选择器_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
