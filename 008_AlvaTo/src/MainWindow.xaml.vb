@@ -40,7 +40,7 @@ Public Class MainWindow
                               Box.版本 = If(过期, 软件版本.基础版, U.Vtype)
                               导出.版本 = Box.版本
                               ' A newer version on the server starts the updater, and this program ends.
-                              If U.MyVer > Para.MyVer Then
+                              If U.MyVer > Para.MyVer AndAlso IO.File.Exists(AppDomain.CurrentDomain.BaseDirectory & Para.Upexe) Then
                                   Process.Start(AppDomain.CurrentDomain.BaseDirectory & Para.Upexe)
                                   Application.Current.Shutdown()
                               End If
@@ -282,6 +282,7 @@ Public Class MainWindow
 
     Private Sub 背景_ReBG(bl As List(Of RalnoLio.Bgpic)) Handles 背景.ReBG
         Box.页参.Pic = bl
+        If 页面板() IsNot Nothing Then 页面板().Bli = bl : 页面板().ModiBg()
     End Sub
 
     ''' <summary>The page panel the page view holds (registered as "P1").</summary>
