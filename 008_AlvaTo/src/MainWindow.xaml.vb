@@ -256,9 +256,9 @@ Public Class MainWindow
                 AddHandler T.返回指令, AddressOf 执行指令
                 T.ShowDialog()
             Case 单元事件.图片设置
-                If 页面板() IsNot Nothing Then 页面板().修图片(Newtonsoft.Json.JsonConvert.DeserializeObject(Of 模板.图片)(内容.信息), 操作对象.主要对象)
+                页面板()?.修图片(Newtonsoft.Json.JsonConvert.DeserializeObject(Of 模板.图片)(内容.信息), 操作对象.主要对象)
             Case 单元事件.模件
-                If 页面板() IsNot Nothing Then 页面板().添加模块(内容.信息)
+                页面板()?.添加模块(内容.信息)
             Case 单元事件.基础版, 单元事件.升级闲置版
                 Dim d As New donate With {.Title = "版本介绍", .版本 = Box.版本, .Type = donate.类型.升级}
                 d.ShowDialog()
@@ -282,7 +282,8 @@ Public Class MainWindow
 
     Private Sub 背景_ReBG(bl As List(Of RalnoLio.Bgpic)) Handles 背景.ReBG
         Box.页参.Pic = bl
-        If 页面板() IsNot Nothing Then 页面板().Bli = bl : 页面板().ModiBg()
+        Dim 面板 = 页面板()
+        If 面板 IsNot Nothing Then 面板.Bli = bl : 面板.ModiBg()
     End Sub
 
     ''' <summary>The page panel the page view holds (registered as "P1").</summary>
@@ -292,7 +293,7 @@ Public Class MainWindow
 
     Private Sub 标注_ReFoot(Act As String) Handles 标注.ReFoot
         If Act = "ELogo" Then Box.ModiLogo() : Return
-        If 页面板() IsNot Nothing Then 页面板().SetSign()
+        页面板()?.SetSign()
     End Sub
 
     Private Sub 对齐_MoveVal(typ As String, xy As Point) Handles 对齐.MoveVal
