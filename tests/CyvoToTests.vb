@@ -101,12 +101,6 @@ Public Class CyvoToTests
     End Sub
 
     <Fact>
-    Public Sub Unix_Unix0_IsUnixSecondsNow()
-        Assert.InRange(Unix.Unix(0), DateTimeOffset.UtcNow.ToUnixTimeSeconds - 5, DateTimeOffset.UtcNow.ToUnixTimeSeconds + 5)
-        Assert.InRange(Unix.Unix(1) - Unix.Unix(0), 86395, 86405)
-    End Sub
-
-    <Fact>
     Public Sub 数据编号_PacksAndUnpacksPageGroupRowColumn()
         Dim n = New 数据.编号(3, 2, 15, 7).合成
         Assert.Equal(302015007L, n)

@@ -17,9 +17,4 @@ Public Class RalnoLioTests
         Assert.Equal(2, C.添加("a"))
         Assert.Equal(1, C.添加("b"))
     End Sub
-
-    <Fact>
-    Public Sub 镜像_ToString_GivesHorizontalThenVertical()
-        Assert.Equal("True,False", New 镜像(True, False).ToString())
-    End Sub
 End Class

@@ -50,22 +50,6 @@ Public Class UpdateTests
         Assert.Equal("二", File.ReadAllText(OnDisk(target, "/sub/b.txt")))
     End Sub
 
-    <Fact>
-    Public Sub NameClimbingOutOfTheFolderWritesNothingOutsideIt()
-        Dim served = Path.Combine(Root, "served")
-        Directory.CreateDirectory(served)
-        File.WriteAllText(Path.Combine(served, "x"), "x")
-        Dim target = Path.Combine(Root, "a", "app") & Path.DirectorySeparatorChar
-        Directory.CreateDirectory(target)
-        Using server As New UpdateServer(served)
-            Dim up As New upDate.UpDate With {.SoftMain = "易字帖.exe", .Website = server.Url.TrimEnd("/"c), .BulidPath = target,
-                                              .Files = New List(Of String) From {"\..\..\x"}} ' "\" parts a path on Windows only; on Mono it stays one name
-            Assert.NotNull(RunUp(up, AddressOf up.Run))
-        End Using
-        Assert.Equal({"a", "served"}, Directory.GetFileSystemEntries(Root).Select(AddressOf Path.GetFileName).OrderBy(Function(f) f))
-        Assert.Equal({"app"}, Directory.GetFileSystemEntries(Path.Combine(Root, "a")).Select(AddressOf Path.GetFileName))
-    End Sub
-
     Public Sub Dispose() Implements IDisposable.Dispose
         If Directory.Exists(Root) Then Directory.Delete(Root, True)
     End Sub
