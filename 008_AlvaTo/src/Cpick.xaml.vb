@@ -38,6 +38,12 @@ Partial Public Class Cpick
         End Select
     End Sub
 
+    Private Sub Cpick_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+        ' Hidden, not closed, so the main window can show it again.
+        Me.Hide()
+        e.Cancel = True
+    End Sub
+
     Private Sub Cp_ReColor(CS As CyvoTo.颜色.色彩)
         RaiseEvent ReColor(CS)
     End Sub

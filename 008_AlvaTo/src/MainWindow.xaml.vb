@@ -17,7 +17,6 @@ Public Class MainWindow
     Private WithEvents 字体 As New FontsLib
     Private WithEvents 对齐 As New Align
     Private WithEvents 取色 As New Cpick
-    Private WithEvents 新对齐 As New NewAlign
     Private WithEvents 手选 As New 手写字选择器
     Private WithEvents 背景 As New BgPic
     Private WithEvents 标注 As New sign
@@ -70,7 +69,7 @@ Public Class MainWindow
         End If
         页 = P
         Galleries.Visibility = Visibility.Collapsed
-        PageBar.新建 = "撤销新建"
+        PageBar.新建 = "新建"
         Box.页参 = P
         Box.Ptyp = IIf(P.Type = "", "Auto", P.Type)
         Box.Page = P.Paper
@@ -83,6 +82,9 @@ Public Class MainWindow
             .Tool = P.Tool, .sNum = P.Snum, .内容 = Box.Content}
         Box.AddGp(M, 1)
         M.ModiAll()
+        ' The alignment window starts from the panel's grid and text offsets.
+        对齐.DFXY_GRID = M.表格偏移
+        对齐.DFXY_TXT = New Point(M.Weiyi.Left, M.Weiyi.Top)
         当前 = 1
         Box.Pnum = Math.Max(1, CInt(Math.Ceiling(Len(Box.Content) / P.Snum)))
         PageBar.当前页 = 当前
@@ -163,7 +165,7 @@ Public Class MainWindow
             Case 单元事件.文件保存
                 Dim D As New Microsoft.Win32.SaveFileDialog With {.Filter = "字帖 (*.png)|*.png", .InitialDirectory = AppDomain.CurrentDomain.BaseDirectory}
                 If D.ShowDialog() = True Then Box.saveMade(D.FileName)
-            Case 单元事件.设置对齐窗口 : 新对齐.Show()
+            Case 单元事件.设置对齐窗口 : 对齐.Show()
             Case 单元事件.文本图像生成 : 导出.Show()
             Case 单元事件.导出图片 : Box.打印输出(打印休眠.任务类型.生成图片, 内容)
             Case 单元事件.导出清单PDF : Box.打印输出(打印休眠.任务类型.生成文档, 内容)
@@ -281,9 +283,12 @@ Public Class MainWindow
     End Sub
 
     Private Sub 背景_ReBG(bl As List(Of RalnoLio.Bgpic)) Handles 背景.ReBG
-        Box.页参.Pic = bl
-        Dim 面板 = 页面板()
-        If 面板 IsNot Nothing Then 面板.Bli = bl : 面板.ModiBg()
+        ' The size/opacity/rotate steps come from BgPic's timer thread.
+        Dispatcher.Invoke(Sub()
+                              Box.页参.Pic = bl
+                              Dim 面板 = 页面板()
+                              If 面板 IsNot Nothing Then 面板.Bli = bl : 面板.ModiBg()
+                          End Sub)
     End Sub
 
     ''' <summary>The page panel the page view holds (registered as "P1").</summary>
@@ -297,12 +302,15 @@ Public Class MainWindow
     End Sub
 
     Private Sub 对齐_MoveVal(typ As String, xy As Point) Handles 对齐.MoveVal
-        If typ = "TXT" Then
-            Box.文字坐标(xy)
-        Else
-            Box.页参.LTG = xy
-            Box.ModiLTG()
-        End If
+        ' The arrow steps come from MoveCtl's timer thread.
+        Dispatcher.Invoke(Sub()
+                              If typ = "TXT" Then
+                                  Box.文字坐标(xy)
+                              Else
+                                  Box.页参.LTG = xy
+                                  Box.ModiLTG()
+                              End If
+                          End Sub)
     End Sub
 
     ''' <summary>The option strips: paper, orientation, pen, grid and glyph style.</summary>
@@ -337,7 +345,11 @@ Public Class MainWindow
 
     Private Sub MainWindow_PowerEve(s As String) Handles Me.PowerEve
         Select Case s
-            Case "CopyR" : Call New CopyRight().ShowDialog()
+            Case "CopyR"
+                ' Declining the terms ends the program, as at the start.
+                Dim c As New CopyRight
+                AddHandler c.ReAction, Sub(a) If a = "END" Then c.Close() : Application.Current.Shutdown()
+                c.ShowDialog()
             Case "Weixin"
                 Dim w As New Weixin
                 ' Binding may change the user, so the id is fetched again when the window closes.
