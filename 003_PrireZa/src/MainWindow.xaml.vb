@@ -65,8 +65,6 @@ Public Class MainWindow
         p.字样 = [Enum].Parse(GetType(RalnoLio.模板.实心字样), Com.NewP.Ziyang)
             p.字号 = Com.NewP.Fsize
         p.单元尺寸 = Com.NewP.Csize
-        ' An empty type is an automatic sheet, also for the page view and its grid count.
-        If Com.NewP.Type = "" Then Com.NewP.Type = "Auto"
         p.Ptype = IIf(Com.NewP.Type = "", "Auto", Com.NewP.Type)
         p.Bli = Com.NewP.Pic
             Bgwin.BgLi = Com.NewP.Pic
@@ -799,8 +797,8 @@ End If
                 w.ShowDialog
             Case "Weixin"
                 Dim w As New Weixin
-                ' Closing this window refreshes the user info.
-                AddHandler w.Closed, AddressOf Weixin_Closed
+                ' Closing this window refreshes the user info: it hides itself and raises "WxClose".
+                AddHandler w.ReAction, AddressOf Weixin_Closed
                 w.ShowDialog
             Case "UpLog"
                 Dim w As New UpLog
@@ -811,7 +809,7 @@ End If
                 End Select
     End Sub
 
-    Private Sub Weixin_Closed(sender As Object, e As EventArgs)
-        GetUid
+    Private Sub Weixin_Closed(a As String)
+        If a = "WxClose" Then GetUid
     End Sub
 End Class

@@ -149,7 +149,8 @@ Public Class BgPic
     End Sub
     Private Sub MoveRun()
         AddHandler Runth.OneTime, AddressOf Runth_OneTime
-        Dim th As New System.Threading.Thread(AddressOf Runth.Run)
+        ' A background thread, so the never-ending timer loop doesn't keep the process alive after Shutdown.
+        Dim th As New System.Threading.Thread(AddressOf Runth.Run) With {.IsBackground = True}
         th.Start()
     End Sub
     ''' <summary>

@@ -38,7 +38,8 @@ Public Class MoveCtl
     End Property
     Private Sub MoveRun()
         AddHandler Runth.OneTime, AddressOf Runth_OneTime
-        Call New System.Threading.Thread(AddressOf Runth.Run).Start()
+        ' A background thread, so the never-ending timer loop doesn't keep the process alive after Shutdown.
+        Call New System.Threading.Thread(AddressOf Runth.Run) With {.IsBackground = True}.Start()
     End Sub
 
     Private Sub Runth_OneTime(b As Boolean)
