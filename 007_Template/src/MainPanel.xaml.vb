@@ -232,7 +232,7 @@ Partial Public Class MainPanel
         End Set
     End Property
 
-    Private _特殊格 As List(Of RalnoLio.模板.特格)
+    Private _特殊格 As New List(Of RalnoLio.模板.特格)
     Public Property 特殊格() As List(Of RalnoLio.模板.特格)
         Get
             Return _特殊格
@@ -435,7 +435,7 @@ Partial Public Class MainPanel
         End Set
     End Property
 
-    Private _模组 As RalnoLio.模板
+    Private _模组 As New RalnoLio.模板
     Public Property 模组() As RalnoLio.模板
         Get
             Return _模组

@@ -80,9 +80,16 @@ Public Class MainWindow
         Box.Content = IIf(P.Content = "", " ", P.Content)
         Dim M As New Template.MainPanel With {.Sty = P.Style, .Page = P.Paper, .Fx = P.Pfx, .Ptype = Box.Ptyp,
             .XYnum = P.XYN, .底格 = P.Dige, .书写 = P.Shuxie, .字体 = P.Font, .字号 = P.Fsize, .单元尺寸 = P.Csize,
-            .Tool = P.Tool, .sNum = P.Snum, .内容 = Box.Content}
+            .Tool = P.Tool, .sNum = P.Snum, .分页 = P.Fenye, .内容 = Box.Content,
+            .模组 = P.模组, .Sign = P.Sign, .表格偏移 = P.LTG, .Weiyi = P.Padding, .字样 = RalnoLio.模板.字样转换(P.Ziyang),
+            .外行 = P.外行, .外列 = P.外列, .内行 = P.内行, .内列 = P.内列, .行距 = P.行距, .组距 = P.Zuju, .间距 = P.JianJu,
+            .框距 = P.KuangJu, .外框 = P.外框, .内框 = P.内框, .补位 = P.补位, .长度 = P.长度, .重复 = P.重复, .元素 = P.元素,
+            .事件 = P.事件, .TeShuGe = P.TeShuGe, .ChuanTou = P.ChuanTou, .ChaiBI = P.ChaiBi, .字条 = P.生字条, .矢量 = P.矢量区,
+            .菜单 = P.菜单, .Bli = P.Pic, .TColor = P.Tcolor, .文字透明 = P.Wop, .底格透明 = P.Dop, .边框透明 = P.Gop}
         Box.AddGp(M, 1)
         M.ModiAll()
+        M.ModiBg()
+        M.Footer = Comm.MyFooter
         当前 = 1
         Box.Pnum = Math.Max(1, CInt(Math.Ceiling(Len(Box.Content) / P.Snum)))
         PageBar.当前页 = 当前
@@ -293,7 +300,8 @@ Public Class MainWindow
 
     Private Sub 标注_ReFoot(Act As String) Handles 标注.ReFoot
         If Act = "ELogo" Then Box.ModiLogo() : Return
-        页面板()?.SetSign()
+        Dim 面板 = 页面板()
+        If 面板 IsNot Nothing Then 面板.Footer = Comm.MyFooter
     End Sub
 
     Private Sub 对齐_MoveVal(typ As String, xy As Point) Handles 对齐.MoveVal
