@@ -8,14 +8,16 @@ Imports RalnoLio
 ' What the earlier editions (001, 003) hand the page and this panel holds under no other name.
 Partial Public Class MainPanel
     ''' <summary>
-    ''' The header, site and page-number texts become the three labels PrimTag lays out, and Sign
-    ''' takes them.
+    ''' The header, site and page-number texts become the three labels PrimTag lays out, the
+    ''' sub-header and footer two more centred under the header and at the foot, and Sign takes them.
     ''' </summary>
     Public WriteOnly Property Footer As Footers
         Set(value As Footers)
             Dim tags = PrimTag()
-            Dim fs = {value.MainHeader, value.PageUrl, value.PageCoder}
-            For i = 0 To 2
+            tags.Add(New RalnoLio.Label With {.Id = 3, .FontSize = 14, .FFont = 字体, .Point = New Point((Width - value.SuboHeader.Text.Length * 14) / 2, 60)})
+            tags.Add(New RalnoLio.Label With {.Id = 4, .FontSize = 14, .FFont = 字体, .Point = New Point((Width - value.PageFooter.Text.Length * 14) / 2, Height - 100)})
+            Dim fs = {value.MainHeader, value.PageUrl, value.PageCoder, value.SuboHeader, value.PageFooter}
+            For i = 0 To 4
                 tags(i).Show = fs(i).IsShow
                 tags(i).BackCon = fs(i).Text
                 If tags(i).Type <> "RpStr" Then tags(i).Content = fs(i).Text
@@ -43,17 +45,21 @@ Partial Public Class MainPanel
     Public Property Bli As New List(Of Bgpic)
 
     ''' <summary>
-    ''' Draws the shown pictures of Bli, whose files exist, under the layout box.
+    ''' Draws the shown pictures of Bli, whose files exist, under the layout box, as the background
+    ''' window writes them: at XY, Size times the picture's own size, a path under the program
+    ''' folder stored as ">>>::…".
     ''' </summary>
     Public Sub ModiBg()
         背景图.Children.Clear()
         For Each b In Bli
-            If Not b.Show OrElse Not IO.File.Exists(b.Path) Then Continue For
-            Dim img As New Image With {.Source = New BitmapImage(New Uri(IO.Path.GetFullPath(b.Path))), .Stretch = Stretch.Fill,
-                .Width = b.Size.Width, .Height = b.Size.Height, .Opacity = b.Opc,
-                .RenderTransform = New RotateTransform(b.Ran, b.Size.Width / 2, b.Size.Height / 2)}
-            Canvas.SetLeft(img, b.坐标.X)
-            Canvas.SetTop(img, b.坐标.Y)
+            Dim f = b.Path.Replace(">>>::", AppDomain.CurrentDomain.BaseDirectory)
+            If Not b.Show OrElse Not IO.File.Exists(f) Then Continue For
+            Dim bmp As New BitmapImage(New Uri(IO.Path.GetFullPath(f)))
+            Dim w = bmp.Width * b.Size.Width, h = bmp.Height * b.Size.Height
+            Dim img As New Image With {.Source = bmp, .Stretch = Stretch.Fill, .Width = w, .Height = h, .Opacity = b.Opc,
+                .RenderTransform = New RotateTransform(b.Ran, w / 2, h / 2)}
+            Canvas.SetLeft(img, b.XY.X)
+            Canvas.SetTop(img, b.XY.Y)
             背景图.Children.Add(img)
         Next
     End Sub
