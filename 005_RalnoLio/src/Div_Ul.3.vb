@@ -11,7 +11,8 @@ Partial Public Class Div_Ul
     Public Delegate Sub 操作EventHandler(指令 As 模板.操作类型, 控件 As 模板.控件)
     Public Delegate Sub 返回指令EventHandler(指令 As 模板.单元事件, 内容 As 模板.事件内容)
 
-    ''' <summary>Which pictures a layer shows: all, only the foreground ones, or only the background ones.</summary>
+    ''' <summary>Which pictures a layer shows: all, only the foreground ones, or only the background ones.
+    ''' A background layer places nothing but its pictures.</summary>
     Public Enum 类型
         全部
         前端
@@ -81,6 +82,7 @@ Partial Public Class Div_Ul
 
     Private Sub 放置(C As 模板.控件)
         Dim E As Object
+        If 类 = 类型.背景 AndAlso C.类型 <> 模板.控件类型.图片 AndAlso C.类型 <> 模板.控件类型.SignImg Then Return
         Select Case C.类型
             Case 模板.控件类型.表格
                 Dim T As New ED_LIP With {.版本 = 版本, .行 = JsonConvert.DeserializeObject(Of 模板.行)(C.数据)}
