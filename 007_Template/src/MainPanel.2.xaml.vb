@@ -395,6 +395,9 @@ Partial Public Class MainPanel
     Public Sub ModiXY()
         Try
             Select Case Ptype
+                Case "Auto"
+                    ' The Auto page is redrawn in place with the new rows and columns.
+                    ModiMain()
                 Case "Rows"
                 Case "Drag"
                     ' Only Drag overwrites XYnum, and it uses the panel size rather than the
@@ -493,6 +496,7 @@ Partial Public Class MainPanel
                         item.行.字号 = 字号
                         item.行.字体 = 字体
                         item.行.元素 = 元素
+                        item.行.字样 = 字样
                         item.SetTxt(False)
                     Next
                 Case "Rows"

@@ -115,11 +115,13 @@ Partial Public Class MainPanel
 
 #Region "修改多个属性"
     ''' <summary>
-    ''' Only the Drag layout gets a new grid style. Other layouts are left unchanged.
+    ''' The Drag layout gets the new grid style, the Auto page is redrawn in place. Other layouts
+    ''' are left unchanged.
     ''' </summary>
     Public Sub ModiDige(Optional 强刷 As Boolean = False)
         Try
             Dim pp = Ptype
+            If pp = "Auto" Then ModiMain()
             If pp = "Drag" Then
                 For Each p As RalnoLio.DragBox In MainBox.Children
                     ' 线格 is split by writing direction. For example, 线格 with 横向书写 gives 横线, 线格
@@ -136,8 +138,9 @@ Partial Public Class MainPanel
     Public Sub ModiShuxie()
         Try
             Dim pp = Ptype
-            ' Div and Auto boxes do not take a writing direction.
-            If pp = "Div" OrElse pp = "Auto" Then Return
+            ' Div boxes do not take a writing direction; the Auto page is redrawn in place.
+            If pp = "Div" Then Return
+            If pp = "Auto" Then ModiMain() : Return
             If pp = "Drag" Then
                 For Each p As RalnoLio.DragBox In MainBox.Children
                     p.Shuxie = 书写
@@ -167,13 +170,14 @@ Partial Public Class MainPanel
 
 
     ''' <summary>
-    ''' This pushes the typeface to the active layout's boxes. Rows and Baxing return without
-    ''' changing anything.
+    ''' This pushes the typeface to the active layout's boxes; the Auto page is redrawn in place.
+    ''' Rows and Baxing return without changing anything.
     ''' </summary>
     Public Sub ModiShiti()
         Try
 
             Dim pp = Ptype
+            If pp = "Auto" Then ModiMain() : Return
             If pp = "Drag" Then
                 For Each p As RalnoLio.DragBox In MainBox.Children
                     p.Shiti = 字样

@@ -126,9 +126,11 @@ Partial Public Class MainPanel
     End Sub
     Public Sub ModiObj()
         Try
-            ' Only Drag and PinYin boxes get the two opacities. The vector area below is repainted
-            ' for every Ptype.
+            ' Only Drag and PinYin boxes get the two opacities, the Auto page is redrawn in place.
+            ' The vector area below is repainted for every Ptype.
             Select Case Ptype
+                Case "Auto"
+                    ModiMain()
                 Case "Drag"
                     For Each C As DragBox In MainBox.Children
                         C.Dop = 底格透明
@@ -393,23 +395,15 @@ Partial Public Class MainPanel
     End Sub
     Public Sub ModiWeiyi()
         Try
-            Select Case Ptype
-                Case "Auto"
-
-                Case "Baxing"
-
-                Case "Drag"
-
-                Case "Rows"
-
-            End Select
-
+            文字坐标(New Point(Weiyi.Left, Weiyi.Top))
         Catch ex As Exception
             Trace.WriteLine(ex.ToString)
         End Try
     End Sub
     Public Sub 文字坐标(p As Point)
         Try
+            ' Kept as Weiyi too, so ModiMain's redraw keeps the offset.
+            Weiyi = New Thickness(p.X, p.Y, -p.X, -p.Y)
             Select Case Ptype
                 Case "Auto"
                     For Each C As AutoBox In MainBox.Children

@@ -26,8 +26,7 @@ Partial Public Class MainPanel
 
             Select Case Ptype
                 Case "Auto"
-                    For Each i As AutoBox In MainBox.Children
-                    Next
+                    ModiMain()
                 Case "Baxing"
                     For Each i As FixBox In MainBox.Children
                         Canvas.SetLeft(i, 表格偏移.X)
@@ -105,7 +104,7 @@ Partial Public Class MainPanel
                         End If
                         Obj.行.重复 = 重复
 
-                        Obj.行.页码 = 1
+                        Obj.行.页码 = 当前页
                         Obj.版本 = 版本
                         Obj.行.排列 = 变换.书写替换(书写)
                         Obj.行.字样 = 字样
@@ -131,7 +130,6 @@ Partial Public Class MainPanel
                         Obj.行.间距 = 间距
                         Obj.行.行距 = 行距
                         Obj.行.跨行 = 跨行
-                        Obj.行.底格 = New DLineS With {.Name = 底格}
                         Obj.行.位移 = Weiyi
                         Obj.SetLi()
 

@@ -494,13 +494,14 @@ Partial Public Class MainPanel
     '设计控件属性=========
     ''' <summary>
     ''' These backing fields have no public accessors here, so they keep their default values of
-    ''' 0, Nothing or an empty Size until something in this class sets them.
+    ''' 0, Nothing or an empty Size until something in this class sets them; the frame, line and
+    ''' sample-text brushes start black, as a row's do, so ModiMain does not blank them.
     ''' </summary>
     Private _Psize As System.Windows.Size
     Private _Fx As String
     Private _Tool As String
-    Private _Bcolor As Media.SolidColorBrush
-    Private _Gcolor As SolidColorBrush
-    Private _Lcolor As SolidColorBrush
+    Private _Bcolor As Media.SolidColorBrush = CyvoTo.颜色.黑色笔刷
+    Private _Gcolor As SolidColorBrush = CyvoTo.颜色.黑色笔刷
+    Private _Lcolor As SolidColorBrush = CyvoTo.颜色.黑色笔刷
 
 End Class

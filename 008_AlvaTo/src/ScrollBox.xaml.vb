@@ -326,6 +326,7 @@ Public Class ScrollBox
                     p.单元尺寸 = 页参.Csize
                     p.字号 = 页参.Fsize
                     p.字体 = 页参.Font
+                    p.ModiAll()
                 End If
             Next
         Catch ex As Exception
