@@ -9,7 +9,7 @@ Class MainWindow
 
     Private Sub MainWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' This edition has no templates: the grid decides how many characters a sheet holds (Auto).
-        Pages.AddGp(New Template.MainPanel With {.Ptype = "Auto", .底格 = Pages.Dige, .书写 = Pages.Shuxie}, 1)
+        Pages.AddGp(New Template.MainPanel With {.Ptype = "Auto", .底格 = Pages.Dige, .书写 = Pages.Shuxie, .可调 = "-1", .Pdpi = 200}, 1)
         Pages.ModiPageSize()
         Pages.ModiTool()
     End Sub

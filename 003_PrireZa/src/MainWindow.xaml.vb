@@ -57,6 +57,8 @@ Public Class MainWindow
             p.表格偏移 = Com.NewP.LTG
         p.书写 = com.NewP.Shuxie
             p.字体 = Com.NewP.Font
+            p.可调 = "-1"
+            p.Pdpi = 200
 
             p.Weiyi = com.NewP.Padding
             ' p.Input is never empty: empty content becomes a single space. Com.NewP.Content

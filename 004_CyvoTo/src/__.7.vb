@@ -204,7 +204,7 @@ Public Class 打印休眠
 
     Public Sub 运行()
         ' Both ends are inclusive, and 重复刷新 = 0 still sends one page-turn per page. 打印预览 gets no
-        ' save step and no closing event, and 生成印刷 gets no closing event.
+        ' save step and no closing event.
         For I As Integer = 页码 To 总页
             For II As Integer = 0 To 重复刷新
                 RaiseEvent 返回任务(I, 分辨率, 操作状态.翻页)
@@ -224,7 +224,7 @@ Public Class 打印休眠
             System.Threading.Thread.Sleep(保存间隔)
         Next
         Select Case 任务
-            Case 任务类型.生成图片 : RaiseEvent 返回任务(0, 分辨率, 操作状态.完成)
+            Case 任务类型.生成图片, 任务类型.生成印刷 : RaiseEvent 返回任务(0, 分辨率, 操作状态.完成)
             Case 任务类型.生成文档 : RaiseEvent 返回任务(0, 分辨率, 操作状态.合成PDF)
             Case 任务类型.直接打印 : RaiseEvent 返回任务(0, 分辨率, 操作状态.打印)
         End Select

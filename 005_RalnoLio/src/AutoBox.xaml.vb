@@ -89,6 +89,8 @@ Public Class AutoBox
             LI.L.特殊格.Clear()
         End If
         LI.SetC("")
+        ' The page is filled: the host may now save it (as GridBox reports its page).
+        RaiseEvent RePnum(行.页码)
     End Sub
     Public Sub Set_Card(h As CyvoTo.Card)
         LI.单元格赋值(h)

@@ -130,7 +130,15 @@ Public Class GridToBmp
     End Function
     Public Function BitmapImage2TIFF(vsual As Grid, dpi As Integer) As System.Drawing.Bitmap
         Try
-            Dim renderBitmap As RenderTargetBitmap = New RenderTargetBitmap(CInt(vsual.ActualWidth * dpi / getLogPiex()), CInt(vsual.ActualHeight * dpi / getLogPiex()), dpi, dpi, PixelFormats.Cmyk32)
+            ' RenderTargetBitmap draws only in Pbgra32; the page is kept as a TIFF frame.
+            Dim renderBitmap As RenderTargetBitmap = New RenderTargetBitmap(CInt(vsual.ActualWidth * dpi / getLogPiex()), CInt(vsual.ActualHeight * dpi / getLogPiex()), dpi, dpi, PixelFormats.Pbgra32)
+            renderBitmap.Render(vsual)
+            Dim encoder As BitmapEncoder = New TiffBitmapEncoder()
+            encoder.Frames.Add(BitmapFrame.Create(renderBitmap))
+            Using ms As MemoryStream = New MemoryStream()
+                encoder.Save(ms)
+                Return New System.Drawing.Bitmap(New Bitmap(ms))
+            End Using
         Catch ex As Exception
             Trace.WriteLine(ex.ToString())
         End Try

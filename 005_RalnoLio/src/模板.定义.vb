@@ -1039,14 +1039,22 @@ Partial Public Class 模板
     End Enum
 
     ''' <summary>
-    ''' The card of cell 列 of row M: its own card while the row has one, the row's cards again from the
-    ''' start when the row repeats (循环), else an empty card.
+    ''' The card of cell 列 of row M, counted from the row's 起点: its own card while the row has one, the
+    ''' row's cards again from the start when the row repeats (循环), else an empty card. In 分页 mode
+    ''' page 页码 goes on past the pages before it, as 行.内部总页 counts them: one character a page for
+    ''' 循环, one a row (列数 cells, 行数 when written in columns) for 单行, else one a cell.
     ''' </summary>
     Public Shared Function 单元内容(列 As Long, M As 行, Optional 提示 As String = "") As Card
         Dim n = M.音画.Count
-        If 列 < n Then Return M.音画(列)
-        If n > 0 AndAlso M.重复 = 重复类型.循环 Then Return M.音画(列 Mod n)
-        Return New Card With {.编号 = 列}
+        Dim 页 As Long = IIf(M.扩展.模式 = 页码扩展.内容模式.分页, Math.Max(M.页码, 1) - 1, 0)
+        Dim 段 As Long = Math.Max(If(M.排列 = 流式排列.左右上下, M.列数, M.行数), 1)
+        Dim i As Long = 页 * Math.Max(M.列数 * M.行数, 1) + 列
+        If M.重复 = 重复类型.单行 Then i \= 段
+        If M.重复 = 重复类型.循环 AndAlso M.扩展.模式 = 页码扩展.内容模式.分页 Then i = 页
+        i += M.起点
+        If i < n Then Return M.音画(i)
+        If n > 0 AndAlso M.重复 = 重复类型.循环 Then Return M.音画(i Mod n)
+        Return New Card With {.编号 = i}
     End Function
 
     ''' <summary>

@@ -25,6 +25,7 @@ Partial Public Class MainPanel
                     Obj.行.元素 = Me.元素
                     Obj.行.内容 = Me.内容
                     Obj.行.页码 = 1
+                    Obj.行.扩展.模式 = 模板.页码扩展.内容模式.分页
                     Obj.版本 = Me.版本
                     Obj.行.排列 = 变换.书写替换(Me.书写)
                     Obj.行.字样 = Me.字样

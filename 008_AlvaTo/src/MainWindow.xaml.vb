@@ -82,6 +82,7 @@ Public Class MainWindow
             .XYnum = P.XYN, .底格 = P.Dige, .书写 = P.Shuxie, .字体 = P.Font, .字号 = P.Fsize, .单元尺寸 = P.Csize,
             .Tool = P.Tool, .sNum = P.Snum, .内容 = Box.Content}
         Box.AddGp(M, 1)
+        M.可调 = "-1"
         M.ModiAll()
         当前 = 1
         Box.Pnum = Math.Max(1, CInt(Math.Ceiling(Len(Box.Content) / P.Snum)))
@@ -243,6 +244,8 @@ Public Class MainWindow
                 AddHandler W.返回指令, AddressOf 执行指令
                 AddHandler W.ReCon, Sub(id, con)
                                         Box.Content = con
+                                        Box.Pnum = Math.Max(1, CInt(Math.Ceiling(Len(Box.Content) / Box.Snum)))
+                                        PageBar.总页数 = Box.Pnum
                                         Box.SetCon()
                                     End Sub
                 W.ShowDialog()

@@ -744,10 +744,11 @@ Public Class ScrollBox
                 Case CyvoTo.打印休眠.操作状态.存TIFF
                     Dim 提示 As String = "正在生成第" & P + 1 & "页"
                     RaiseEvent RePrint("SavePdf", 提示)
-                    Mp.SaveTIFF()
                     ' SelPath tracks the last file written, and SavePic shows that path when the
                     ' job completes.
                     SelPath = ThePath & "\" & P + 1 & ".tiff"
+                    Call New CyvoTo.Ford().BulidMoreFord(ThePath)
+                    Mp.SaveTIFF().Save(SelPath, System.Drawing.Imaging.ImageFormat.Tiff)
                 Case CyvoTo.打印休眠.操作状态.存图片
                     Dim 提示 As String = "正在生成第" & P + 1 & "页"
                     RaiseEvent RePrint("SavePdf", 提示)
