@@ -79,4 +79,13 @@ Public Class CyvoToPiecesTests
             Directory.Delete(目录, True)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub 打印休眠_生成印刷_SavesEachPageAsTiffThenCloses()
+        Dim P As New 打印休眠 With {.任务 = 打印休眠.任务类型.生成印刷, .总页 = 1, .翻页间隔 = 0, .保存间隔 = 0}
+        Dim 步 As New List(Of 打印休眠.操作状态)
+        AddHandler P.返回任务, Sub(页, d, r) 步.Add(r)
+        P.运行()
+        Assert.Equal("翻页,存TIFF,翻页,存TIFF,完成", String.Join(",", 步))
+    End Sub
 End Class
