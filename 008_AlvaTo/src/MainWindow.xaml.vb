@@ -244,7 +244,7 @@ Public Class MainWindow
                 AddHandler W.返回指令, AddressOf 执行指令
                 AddHandler W.ReCon, Sub(id, con)
                                         Box.Content = con
-                                        Box.Pnum = Math.Max(1, CInt(Math.Ceiling(Len(Box.Content) / Box.Snum)))
+                                        Box.Pnum = Math.Max(1, CInt(Math.Ceiling(Len(Box.Content) / Box.页参.Snum)))
                                         PageBar.总页数 = Box.Pnum
                                         Box.SetCon()
                                     End Sub
