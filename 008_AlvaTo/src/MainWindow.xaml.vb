@@ -86,6 +86,7 @@ Public Class MainWindow
             .事件 = P.事件, .TeShuGe = P.TeShuGe, .ChuanTou = P.ChuanTou, .ChaiBI = P.ChaiBi, .字条 = P.生字条, .矢量 = P.矢量区,
             .菜单 = P.菜单, .Bli = P.Pic, .TColor = P.Tcolor, .文字透明 = P.Wop, .底格透明 = P.Dop, .边框透明 = P.Gop}
         Box.AddGp(M, 1)
+        M.可调 = "-1"
         M.ModiAll()
         M.ModiBg()
         M.Footer = Comm.MyFooter
@@ -252,6 +253,8 @@ Public Class MainWindow
                 AddHandler W.返回指令, AddressOf 执行指令
                 AddHandler W.ReCon, Sub(id, con)
                                         Box.Content = con
+                                        Box.Pnum = Math.Max(1, CInt(Math.Ceiling(Len(Box.Content) / Box.页参.Snum)))
+                                        PageBar.总页数 = Box.Pnum
                                         Box.SetCon()
                                     End Sub
                 W.ShowDialog()
