@@ -151,4 +151,9 @@ Public Class CyvoToTests
         Dim l = 文件.获取所有文件(d, 文件.后缀类型.图片).Select(Function(f) f.Name).OrderBy(Function(x) x)
         Assert.Equal({"a.png", "b.JPG"}, l)
     End Sub
+    <Fact>
+    Public Sub 手写入址_OfACellOnPage3_KeepsTheCharacterAboveTheCellNumber()
+        Dim 址 = 替换.手写入址(New 数据.编号(3, 1, 2, 5).合成, "永", 0)
+        Assert.Equal("永", 替换.INT转汉字(CInt(址 \ 100000000000000L), 0, 0))
+    End Sub
 End Class

@@ -60,9 +60,10 @@ Public Class 替换
     Public Shared Function 真随机(最大 As Integer, 最小 As Integer) As Integer
         Return New RealRand().Next(Math.Min(最大, 最小), Math.Max(最大, 最小) + 1)
     End Function
-    ''' <summary>The handwriting address of a cell's character: its code × 10^9 + 编号 × 1000 + 字序.</summary>
+    ''' <summary>The handwriting address of a cell's character: its code × 10^14 + 编号 × 1000 + 字序, so a cell's
+    ''' composite 编号 (page × 10^8 + …) stays below the character.</summary>
     Public Shared Function 手写入址(编号 As Long, 汉字 As String, 字序 As Integer) As Long
-        Return 汉字转INT(汉字) * 1000000000L + 编号 * 1000L + 字序
+        Return 汉字转INT(汉字) * 100000000000000L + 编号 * 1000L + 字序
     End Function
 #End Region
 

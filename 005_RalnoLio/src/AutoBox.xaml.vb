@@ -31,6 +31,7 @@ Public Class AutoBox
     Public Sub SetLi()
         Try
             LI.版本 = 软件版本.非机构版
+            LI.双击 = AddressOf DWB_PreviewMouseDoubleClick
             LI.L = 行
 
             LI.AddLen(False, "")
@@ -111,6 +112,7 @@ Public Class AutoBox
 #Region " 拖动、指令"
     Private Sub DWB_PreviewMouseDoubleClick(sender As Object, e As MouseButtonEventArgs)
         Dim sb As DWB = sender
+        sb.M.事件 = sb.获取事件()
         Dim id = sb.M.编号
 
         Dim con As New 事件内容

@@ -23,6 +23,8 @@ Public Class Li_Pbox
     ''' <summary>A placeholder row that holds no cells.</summary>
     Public Property 空值 As Boolean = False
     Public Event 返回指令(指令 As 模板.单元事件, 内容 As 模板.事件内容)
+    ''' <summary>A host's own handler of a cell's double-click (AutoBox's); where none is set, 单元指令 raises the cell's command.</summary>
+    Public Property 双击 As MouseButtonEventHandler
 
     ''' <summary>The box's number among its siblings: its row's Id.</summary>
     Public ReadOnly Property 编号 As Long
@@ -70,6 +72,7 @@ Public Class Li_Pbox
         For i As Integer = Mbox.Children.Count To n - 1
             Dim W As New DWB
             AddHandler W.返回指令, AddressOf 接收指令
+            AddHandler W.PreviewMouseDoubleClick, AddressOf 单元双击
             Mbox.Children.Add(W)
         Next
         Mbox.Columns = Math.Max(L.列数, 1)
@@ -86,6 +89,38 @@ Public Class Li_Pbox
         SetS(False)
         框.BorderBrush = L.外框颜色
         已加载 = True
+    End Sub
+
+    ''' <summary>
+    ''' A cell's double-click as AutoBox.DWB_PreviewMouseDoubleClick turns it into the cell's command
+    ''' (DWB.获取事件): 单元输入 edits the cell in place, 解析设置 raises the upgrade question where 版本 is
+    ''' not 非机构版, 手写选择 carries the handwriting address, the others the cell's 文号; 信息 is the cell.
+    ''' </summary>
+    Friend Shared Sub 单元指令(sender As Object, 版本 As 软件版本, 返回 As Action(Of 模板.单元事件, 模板.事件内容))
+        Dim sb As DWB = sender
+        sb.M.事件 = sb.获取事件()
+        Dim con As New 模板.事件内容
+        Select Case sb.M.事件
+            Case 模板.单元事件.手写选择
+                con.编号 = 替换.手写入址(CInt(sb.M.编号), CType(sb.M.卡片, HanYin).汉字, 0)
+            Case 模板.单元事件.单元输入
+                sb.单元输入()
+                Return
+            Case 模板.单元事件.解析设置
+                con.编号 = sb.M.编号
+                If 版本 <> 软件版本.非机构版 Then
+                    返回(模板.单元事件.非机构版, New 模板.事件内容 With {.编号 = sb.M.编号, .信息 = "非专业版用户暂时无法进行字帖多样化个性设置" & vbCrLf & "是否需要现在升级到专业版权限？"})
+                    Return
+                End If
+            Case Else
+                con.编号 = sb.M.文号
+        End Select
+        con.信息 = JsonConvert.SerializeObject(sb.M)
+        返回(sb.M.事件, con)
+    End Sub
+
+    Private Sub 单元双击(sender As Object, e As MouseButtonEventArgs)
+        If 双击 IsNot Nothing Then 双击.Invoke(sender, e) Else 单元指令(sender, 版本, Sub(z, n) RaiseEvent 返回指令(z, n))
     End Sub
 
     Private Function 边框计算(i As Integer) As Thickness

@@ -36,6 +36,7 @@ Public Class PY_Pbox
         盒.Children.Add(字)
         Content = 盒
         AddHandler 字.返回指令, Sub(指令, 内容) RaiseEvent 返回指令(指令, 内容)
+        AddHandler 字.PreviewMouseDoubleClick, Sub(s, e) Li_Pbox.单元指令(s, 版本, Sub(z, n) RaiseEvent 返回指令(z, n))
     End Sub
 
     Public Property FontF As FontFamily

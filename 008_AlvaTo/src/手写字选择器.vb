@@ -41,7 +41,7 @@ Public Class 手写字选择器
 
     Private ReadOnly Property 汉字 As String
         Get
-            Return 替换.INT转汉字(CInt(大编号 \ 1000000000L), 0, 0)
+            Return 替换.INT转汉字(CInt(大编号 \ 100000000000000L), 0, 0)
         End Get
     End Property
 
