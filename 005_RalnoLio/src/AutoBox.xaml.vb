@@ -112,7 +112,8 @@ Public Class AutoBox
 #Region " 拖动、指令"
     Private Sub DWB_PreviewMouseDoubleClick(sender As Object, e As MouseButtonEventArgs)
         Dim sb As DWB = sender
-        sb.M.事件 = sb.获取事件()
+        ' A row's own command stays; the generic one (整体输入) is named from the cell's content.
+        If sb.M.事件 = 单元事件.无 OrElse sb.M.事件 = 单元事件.整体输入 Then sb.M.事件 = sb.获取事件()
         Dim id = sb.M.编号
 
         Dim con As New 事件内容

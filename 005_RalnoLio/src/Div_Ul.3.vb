@@ -333,9 +333,13 @@ Partial Public Class Div_Ul
         M.控件库.Add(New 模板.控件 With {.类型 = 模板.控件类型.模组, .编号 = A.编号, .数据 = 数据, .Z序 = 1})
         加载控件("编辑模块")
     End Sub
-    ''' <summary>Adds a saved module (its JSON) to the page as one 模组 element.</summary>
+    ''' <summary>Adds a placed module to the page as one 模组 element: 数据 is the page view's 模件, whose 数据
+    ''' is the module's JSON and whose 坐标 is where it was dropped.</summary>
     Public Sub 添加模块(数据 As String)
-        Dim A As 模块 = JsonConvert.DeserializeObject(Of 模块)(数据)
+        Dim W = JObject.Parse(数据)
+        Dim A As 模块 = JsonConvert.DeserializeObject(Of 模块)(CStr(W("数据")))
+        A.坐标 = W("坐标").ToObject(Of Point)()
+        数据 = JsonConvert.SerializeObject(A)
         M.控件库.Add(New 模板.控件 With {.类型 = 模板.控件类型.模组, .编号 = A.编号, .数据 = 数据, .Z序 = M.控件库.Count + 1})
         加载控件("添加模块")
     End Sub

@@ -98,7 +98,8 @@ Public Class Li_Pbox
     ''' </summary>
     Friend Shared Sub 单元指令(sender As Object, 版本 As 软件版本, 返回 As Action(Of 模板.单元事件, 模板.事件内容))
         Dim sb As DWB = sender
-        sb.M.事件 = sb.获取事件()
+        ' A row's own command stays; the generic one (整体输入) is named from the cell's content.
+        If sb.M.事件 = 模板.单元事件.无 OrElse sb.M.事件 = 模板.单元事件.整体输入 Then sb.M.事件 = sb.获取事件()
         Dim con As New 模板.事件内容
         Select Case sb.M.事件
             Case 模板.单元事件.手写选择

@@ -137,7 +137,7 @@ Public Class 识字卡
         Return W
     End Function
     ''' <summary>
-    ''' Only 部首 sends the serialized card; the other rows send just the card number.
+    ''' Every row sends the card's number and the card as a cell (卡.转单元), whose 卡片 names the page's card.
     ''' </summary>
     Private Sub Label_PreviewMouseDoubleClick(sender As Object, e As MouseButtonEventArgs)
         Dim h As String = CType(sender, 文本框).Name
@@ -148,11 +148,11 @@ Public Class 识字卡
             Case "部首"
                 RaiseEvent 返回指令(单元事件.部首选择, U)
             Case "笔画"
-                RaiseEvent 返回指令(单元事件.笔画选择, New 事件内容(卡.编号))
+                RaiseEvent 返回指令(单元事件.笔画选择, U)
             Case "组词"
-                RaiseEvent 返回指令(单元事件.组词选择, New 事件内容(卡.编号))
+                RaiseEvent 返回指令(单元事件.组词选择, U)
             Case "结构"
-                RaiseEvent 返回指令(单元事件.结构选择, New 事件内容(卡.编号))
+                RaiseEvent 返回指令(单元事件.结构选择, U)
         End Select
     End Sub
 

@@ -24,6 +24,7 @@ Partial Public Class MainWindow
             Case 单元事件.添加图片
                 Dim T As New 图片设置器 With {.版本 = Box.版本, .页码 = 当前, .图 = JsonConvert.DeserializeObject(Of 图片)(内容.信息)}
                 AddHandler T.返回指令, AddressOf 执行指令
+                T.加载()
                 T.ShowDialog()
             Case 单元事件.添加笔, 单元事件.添加部首
                 ' The entry stores strokes under Fonts\笔画区 and radicals under Fonts\部首区.
@@ -35,16 +36,26 @@ Partial Public Class MainWindow
                 ' The grid picker's add tile asks for a new grid, which the grid designer makes.
                 执行指令(单元事件.自制底格, 内容)
             Case 单元事件.选择笔画
-                ' A stroke cell of its own content picks its stroke like any other stroke cell.
-                执行指令(单元事件.笔画选择, 内容)
+                ' A stroke cell of its own content (独立内容) takes the picked stroke into its special
+                ' cell, not into the page's card.
+                Dim U = 单元于(内容)
+                Dim S As New 部首选择器 With {.关闭 = True, .版本 = Box.版本, .编号 = 内容.编号, .标记号 = 内容.编号, .信息 = 内容.信息, .卡片 = U.卡片}
+                AddHandler S.返回指令, Sub(z, c)
+                                          If z <> 单元事件.字根选择 Then 执行指令(z, c) : Return
+                                          特格于(U.编号).文字 = JsonConvert.DeserializeObject(Of Card)(c.信息).汉字
+                                          页面板()?.ModiEli("选择笔画")
+                                      End Sub
+                S.SetBi()
+                S.ShowDialog()
             Case 单元事件.显示二值化图片, 单元事件.再次提示, 单元事件.非机构版
                 ' The pickers send the upgrade question itself; the feature stays closed either way.
                 If FenmetraControls.Msg.询问(内容.信息) Then 执行指令(单元事件.升级闲置版, 内容)
             Case 单元事件.字根选择
                 ' 部首选择器 replies with the card it was given, its 部首 picked.
                 回卡(JsonConvert.DeserializeObject(Of Card)(内容.信息))
-            Case 单元事件.拼音, 单元事件.图片内容, 单元事件.清理控笔
-                ' 拼音组合器 (reading), 控笔选择器 (character) and 区块设置器 (block saved) reply with the cell.
+            Case 单元事件.拼音, 单元事件.图片内容, 单元事件.清理控笔, 单元事件.单元输入
+                ' 拼音组合器 (reading), 控笔选择器 (character), 区块设置器 (block saved) and a cell edited in
+                ' place (单元输入) reply with the cell.
                 回卡(单元卡(内容))
             Case 单元事件.手写字体
                 手写卡.手写 = JsonConvert.DeserializeObject(Of Card)(内容.信息).手写
@@ -53,8 +64,51 @@ Partial Public Class MainWindow
                 页面板()?.新解析(单元于(内容).卡片)
             Case 单元事件.笔势的选用
                 页面板()?.新笔势(单元于(内容).卡片)
+            Case 单元事件.内容更新选中单元
+                ' DigeSel's grid goes to the special cell of the cell it was opened for.
+                特格于(内容.编号).格子 = JsonConvert.DeserializeObject(Of 行)(内容.信息).底格.Name
+                页面板()?.ModiEli("内容更新选中单元")
+            Case 单元事件.一览全部
+                ' bushou's radicals and their characters fill the page's drag boxes.
+                页面板()?.AddDrag(JsonConvert.DeserializeObject(Of CardLI)(内容.信息))
+            Case 单元事件.流文格式
+                ' A flow text takes its spacing from the special cell of its 编号 (FixBox.特殊格设置).
+                特格于(内容.编号).字距 = JsonConvert.DeserializeObject(Of FenmetraControls.流文本.流文)(内容.信息).字距
+                页面板()?.ModiEli("流文格式")
+            Case 单元事件.删除图片
+                ' The picture list sends what is left of the page's pictures.
+                背景_ReBG(JsonConvert.DeserializeObject(Of List(Of RalnoLio.Bgpic))(内容.信息))
+            Case 单元事件.背布透明
+                页面板()?.ModiBGOP(内容.编号)
+            Case 单元事件.添加文字
+                ' 控笔选择器's add tile: a new pen-control picture is made under Fonts\控笔区.
+                Call New QuaraLor.图形采集器().ShowDialog()
+            Case 单元事件.笔画录入, 单元事件.部首录入
+                ' The entry, once closed, goes back to the picker of the cell it was opened for.
+                执行指令(If(指令 = 单元事件.笔画录入, 单元事件.笔画选择, 单元事件.部首选择), 内容)
+            Case 单元事件.绑定图形
+                ' A grid made in the grid designer becomes the page's grid.
+                Box.页参.Dige = 内容.信息
+                Box.Dige = 内容.信息
+                Box.ModiDige(True)
+            Case 单元事件.更改字帖
+                Box.Content = 内容.信息
+                Box.SetCon()
         End Select
     End Sub
+
+    ''' <summary>The page's special cell of 编号; a new one goes first, so it wins over one it overlaps.</summary>
+    Private Function 特格于(编号 As Long) As 特格
+        Dim 面板 = 页面板()
+        If 面板 Is Nothing Then Return New 特格
+        If 面板.特殊格 Is Nothing Then 面板.特殊格 = New List(Of 特格)
+        Dim T = 面板.特殊格.Find(Function(x) x.编号 = 编号)
+        If T Is Nothing Then
+            T = New 特格 With {.编号 = 编号}
+            面板.特殊格.Insert(0, T)
+        End If
+        Return T
+    End Function
 
     ''' <summary>The cell a cell command carries in 信息 (a blank one where it carries none).</summary>
     Private Function 单元于(内容 As 事件内容) As 单元
@@ -80,6 +134,20 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub 图像列表_返回指令(指令 As 单元事件, 内容 As 事件内容) Handles 图像列表.返回指令
+        执行指令(指令, 内容)
+    End Sub
+
+    ''' <summary>The page's element list (操作技巧) in the layer panel, kept to the page panel's 模组.</summary>
+    Private WithEvents 图层 As New 操作技巧
+
+    Private Sub Box_返回操作(指令 As 操作类型, 控件 As 控件) Handles Box.返回操作
+        Dim 面板 = 页面板()
+        If 面板 Is Nothing Then Return
+        If 图层.Parent Is Nothing Then Layers.Children.Add(图层)
+        图层.刷新列表(面板.模组, 控件.编号)
+    End Sub
+
+    Private Sub 图层_返回指令(指令 As 单元事件, 内容 As 事件内容) Handles 图层.返回指令
         执行指令(指令, 内容)
     End Sub
 End Class

@@ -223,11 +223,12 @@ Public Class MainWindow
                 AddHandler Z.ReCard, Sub(c, i, x) 回卡(c)
                 Z.ShowDialog()
             Case 单元事件.流文输入
-                Dim L As New 流文设置器
+                Dim L As New 流文设置器 With {.流 = Newtonsoft.Json.JsonConvert.DeserializeObject(Of FenmetraControls.流文本.流文)(内容.信息)}
                 AddHandler L.返回指令, AddressOf 执行指令
                 L.ShowDialog()
             Case 单元事件.更多底格
-                Dim D As New DigeSel With {.版本 = Box.版本, .标记号 = 内容.编号}
+                Dim D As New DigeSel With {.版本 = Box.版本, .标记号 = 内容.编号, .编号 = 内容.编号,
+                    .L = If(Newtonsoft.Json.JsonConvert.DeserializeObject(Of 行)(内容.信息), New 行)}
                 AddHandler D.返回指令, AddressOf 执行指令
                 D.ShowDialog()
             Case 单元事件.自制底格
@@ -239,7 +240,16 @@ Public Class MainWindow
                 AddHandler B.返回指令, AddressOf 执行指令
                 B.ShowDialog()
             Case 单元事件.整体输入, 单元事件.部分输入
-                Dim W As New 文字输入窗口 With {.事件 = 指令, .整文 = Box.Content, .标记 = 内容.编号}
+                Dim W As New 文字输入窗口 With {.事件 = 指令, .整文 = Box.Content, .标记 = 内容.编号, .内容 = Box.Content}
+                If 指令 = 单元事件.部分输入 Then
+                    ' A part (the row's 外行 lines of 长度 from 起点, 0-based) goes through the window's
+                    ' 改字 path, which sends the whole text back with that part replaced (更改字帖).
+                    Dim R = Newtonsoft.Json.JsonConvert.DeserializeObject(Of 多行)(内容.信息)
+                    W.事件 = 单元事件.改字
+                    W.起点 = R.起点 + 1
+                    W.长度 = R.外行 * R.长度
+                    W.内容 = 替换.提取(Box.Content, W.起点, W.长度)
+                End If
                 AddHandler W.返回指令, AddressOf 执行指令
                 AddHandler W.ReCon, Sub(id, con)
                                         Box.Content = con
@@ -256,7 +266,11 @@ Public Class MainWindow
                 AddHandler T.返回指令, AddressOf 执行指令
                 T.ShowDialog()
             Case 单元事件.图片设置
-                页面板()?.修图片(Newtonsoft.Json.JsonConvert.DeserializeObject(Of 模板.图片)(内容.信息), 操作对象.主要对象)
+                Dim 图 = Newtonsoft.Json.JsonConvert.DeserializeObject(Of 模板.图片)(内容.信息)
+                ' The page's picture list keeps the picture: a new one is added, an edited one replaced.
+                Dim n = Box.页参.Pic.FindIndex(Function(x) x.Name = 图.转PAGEPIC.Name)
+                If n >= 0 Then Box.页参.Pic(n) = 图.转PAGEPIC Else Box.页参.Pic.Add(图.转PAGEPIC)
+                页面板()?.修图片(图, 操作对象.主要对象)
             Case 单元事件.模件
                 页面板()?.添加模块(内容.信息)
             Case 单元事件.基础版, 单元事件.升级闲置版

@@ -886,8 +886,8 @@ Public Class ScrollBox
 
     Private Sub ScrollBox_SizeChanged(sender As Object, e As SizeChangedEventArgs) Handles Me.SizeChanged
         ' MoBox is stretched to the control so it can catch mouse input anywhere in view.
-        MoBox.Width = Me.Width
-        MoBox.Height = Me.Height
+        MoBox.Width = e.NewSize.Width
+        MoBox.Height = e.NewSize.Height
 
     End Sub
 

@@ -55,7 +55,7 @@ Public Class 部首类
         End If
 
         If 支持手写 = True Then 
-            If 类 = 模板.内容类型.部首集 Or 类 =  内容类型.偏旁集 Then '添加手写部首
+            If 类 = 模板.内容类型.部首集 Or 类 =  内容类型.偏旁集 Or 类 = 内容类型.部首 Then '添加手写部首
                 Dim 提取位置 As String 
                 Dim JF As New CyvoTo.Ford
                 '//字体集搜索
@@ -98,9 +98,9 @@ Public Class 部首类
                 Next
 
             End If
-            If 类 = 模板.内容类型.部首集 Or 类 = 内容类型.偏旁集 Then '添加手写部首
+            If 类 = 模板.内容类型.部首集 Or 类 = 内容类型.偏旁集 Or 类 = 内容类型.部首 Or 类 = 内容类型.单笔拆解 Then '添加手写部首
                 ' Id 10000 marks the trailing icon cell, which is always raised after every
-                ' radical cell.
+                ' radical (or stroke) cell.
                 Dim M As New 单元 With {.Id = 10000, .尺寸 = New Size(45, 45)}
                 With M
                     .底格 = New DLineS With {.Name = "方格"}

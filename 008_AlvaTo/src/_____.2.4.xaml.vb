@@ -74,6 +74,7 @@ Public Class 控笔选择器
         Bt.SetCon("")
         Bt.SetSize(False)
         Bt.SetBD()
+        WpBox.Children.Add(Bt)
     End Sub
     ''' <summary>
     ''' Hiding instead of closing keeps the built tiles and the set properties for the next showing.

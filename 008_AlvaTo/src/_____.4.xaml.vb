@@ -42,6 +42,7 @@ Public Class 部首选择器
         AddHandler TS.返回部首, AddressOf 加载部首
         ' Passes the flag as it was before this call, so the first load sees False.
         TS.已加载 = 已加载
+        TS.支持手写 = True
         TS.库 = 库
         TS.类 = 类
         Dim T1 As New System.Threading.Thread(AddressOf TS.加载部首)
@@ -64,8 +65,12 @@ Public Class 部首选择器
     Private Sub 添加部首(M As 单元)
         Dim S As New DWB
         If M.Id = 10000 Then
-            ' This cell reacts to a mouse-up, so a single click opens it.
-            AddHandler S.PreviewMouseUp, AddressOf 添部首_PreviewMouseDoubleClick
+            ' This cell reacts to a mouse-up, so a single click opens it: the stroke entry for strokes, else the radical entry.
+            If 类 = 内容类型.单笔拆解 Then
+                AddHandler S.PreviewMouseUp, AddressOf 添_PreviewMouseDoubleClick
+            Else
+                AddHandler S.PreviewMouseUp, AddressOf 添部首_PreviewMouseDoubleClick
+            End If
             S.提示 = "点击进入手写部首采集窗口"
             手写部首库.Add(S)
         Else
@@ -86,9 +91,10 @@ Public Class 部首选择器
         Dim D As DWB = TryCast(sender, DWB)
         Dim I As New CyvoTo.数据.编号
         Dim A As 事件内容 = New RalnoLio.模板.事件内容
-        ' Only the radical is copied onto the current card; both cards must be HanYin or the cast
-        ' throws.
+        ' The radical is copied onto the current card, and a stroke also as its character, which
+        ' stroke cells draw; both cards must be HanYin or the cast throws.
         CType(卡片, HanYin).部首 = CType(D.M.卡片, HanYin).部首
+        If 类 = 内容类型.单笔拆解 Then CType(卡片, HanYin).汉字 = CType(D.M.卡片, HanYin).汉字
         A.信息 = JsonConvert.SerializeObject(卡片)
         A.编号 = 编号
         A.序号 = 序号
