@@ -45,7 +45,7 @@ Public Class 图像列表器
         Sli.Clear()
         For i = 0 To BgList.Count - 1
             If BgList(i).背景 = 背景 Then
-                Dim xp As New SignLi With {.图片 = BgList(i).转模板图片, .类型 = SignLi.类别.图片, .Height = 40}
+                Dim xp As New SignLi With {.图片 = BgList(i).转模板图片, .编号 = i, .类型 = SignLi.类别.图片, .Height = 40}
                 AddHandler xp.返回指令, AddressOf 列表指令
                 xp.版本 = 版本
                 xp.总页 = 总页
@@ -106,6 +106,13 @@ Public Class 图像列表器
                 Catch ex As Exception
                     Trace.WriteLine(ex.ToString)
                 End Try
+            Case 单元事件.图片设置
+                ' A row's edit goes to the owner as the picture it shows.
+                RaiseEvent 返回指令(指令, 内容)
+            Case 单元事件.实时流值接入
+                ' A row's eye shows or hides its picture (编号 is its place in BgList).
+                BgList(内容.编号).Show = JsonConvert.DeserializeObject(Of RalnoLio.Label)(内容.信息).Show
+                RaiseEvent 返回指令(单元事件.图片设置, New 事件内容 With {.信息 = JsonConvert.SerializeObject(BgList(内容.编号).转模板图片)})
         End Select
     End Sub
 
