@@ -147,7 +147,20 @@ Partial Public Class MainWindow
         图层.刷新列表(面板.模组, 控件.编号)
     End Sub
 
+    ''' <summary>A row's command acts on the page's element of the row's 编号, as the module designer's list does on its page.</summary>
     Private Sub 图层_返回指令(指令 As 单元事件, 内容 As 事件内容) Handles 图层.返回指令
-        执行指令(指令, 内容)
+        Dim 面板 = 页面板()
+        If 面板 Is Nothing Then Return
+        Dim A = JsonConvert.DeserializeObject(Of 控件行.单行)(内容.信息)
+        Select Case 指令
+            Case 单元事件.删除控件 : 面板.删除控件(A.编号, A.类型)
+            Case 单元事件.控件锁定状态变化 : 面板.控件锁定(A.编号, A.锁定)
+            Case 单元事件.控件状态变化 : 面板.控件隐藏(A.编号, A.隐藏)
+            Case 单元事件.控件改名 : 面板.改名(A.编号, A.自定义)
+            Case 单元事件.控件置顶 : 面板.置顶(A.编号)
+            Case 单元事件.控件置底 : 面板.置底(A.编号)
+            Case 单元事件.控件上移 : 面板.上移(A.编号)
+            Case 单元事件.控件下移 : 面板.下移(A.编号)
+        End Select
     End Sub
 End Class
