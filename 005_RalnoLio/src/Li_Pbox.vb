@@ -103,7 +103,7 @@ Public Class Li_Pbox
         Dim con As New 模板.事件内容
         Select Case sb.M.事件
             Case 模板.单元事件.手写选择
-                con.编号 = 替换.手写入址(CInt(sb.M.编号), CType(sb.M.卡片, HanYin).汉字, 0)
+                con.编号 = 替换.手写入址(sb.M.编号, CType(sb.M.卡片, HanYin).汉字, 0)
             Case 模板.单元事件.单元输入
                 sb.单元输入()
                 Return
