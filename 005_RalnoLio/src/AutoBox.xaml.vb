@@ -179,10 +179,10 @@ Public Class AutoBox
         DG.Dv.类型 = DragZoom.仅拖动
     End Sub
 
-    Private Sub DG_ReDv(V As ED_Drag.Dvalue, 提示 As String)
+    Private Sub DG_ReDv(V As ED_Drag.Dvalue, 提示 As String) Handles DG.ReDv
 
     End Sub
-    Private Sub DG_返回位移(P As Point)
+    Private Sub DG_返回位移(P As Point) Handles DG.返回位移
         ' The drag delta is converted by 行.角度 before it is added to the canvas position.
         P = 数据.坐标.转坐标(P, 行.角度)
         Canvas.SetLeft(Me, Canvas.GetLeft(Me) + P.X)
@@ -192,7 +192,7 @@ Public Class AutoBox
         ' left.
         DG.左侧露出 = IIf(行.坐标.X > 35, False, True)
     End Sub
-    Private Sub DG_指令(C As 操作类型)
+    Private Sub DG_指令(C As 操作类型) Handles DG.指令
         Select Case C
             Case (操作类型.属性)
                 返回属性()

@@ -480,7 +480,7 @@ Public Class ED_BSP
 
     End Sub
 
-    Private Sub DG_返回位移(P As Point)
+    Private Sub DG_返回位移(P As Point) Handles DG.返回位移
         ' While Alt, Ctrl or Shift is held, every reported displacement also raises 复制.
         If Keyboard.IsKeyDown(Key.LeftAlt) Or Keyboard.IsKeyDown(Key.LeftCtrl) Or Keyboard.IsKeyDown(Key.LeftShift) Then
             Dim K As New 模板.控件 With {

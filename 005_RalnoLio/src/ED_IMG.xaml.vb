@@ -210,7 +210,7 @@ Public Class ED_IMG
     End Function
 
 
-    Private Sub DG_ReDv(ByVal V As ED_Drag.Dvalue, 提示 As String)
+    Private Sub DG_ReDv(ByVal V As ED_Drag.Dvalue, 提示 As String) Handles DG.ReDv
         Trace.WriteLine("DG_ReDv:::::" & 提示)
         Dim SZ As New Size(V.尺寸.Width - 10, V.尺寸.Height - 10)
         绘制(SZ)
@@ -319,7 +319,7 @@ Public Class ED_IMG
         Canvas.SetTop(DG, -10)
     End Sub
 
-    Private Sub DG_指令(C As 模板.操作类型)
+    Private Sub DG_指令(C As 模板.操作类型) Handles DG.指令
         Select Case C
             Case 模板.操作类型.属性
                 Dim CT As New 模板.控件
@@ -420,7 +420,7 @@ Public Class ED_IMG
         e.Handled = True
     End Sub
 
-    Private Sub DG_返回位移(ByVal P As Point)
+    Private Sub DG_返回位移(ByVal P As Point) Handles DG.返回位移
         Trace.WriteLine("DG_返回位移:::::::::::")
         ' This raises 复制 on every move report while a modifier is held, carrying 图 as it was
         ' before this step. Left Shift also limits the move below to X.

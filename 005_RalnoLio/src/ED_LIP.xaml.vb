@@ -180,7 +180,7 @@ Public Class ED_LIP
     End Sub
 
 
-    Private Sub DG_ReDv(V As ED_Drag.Dvalue, 提示 As String)
+    Private Sub DG_ReDv(V As ED_Drag.Dvalue, 提示 As String) Handles DG.ReDv
         If 行.为模 Then
             行.边界.值 = 属性.边界值(Me, 行.坐标, 行.长宽(参.尺寸), 10, "")
         End If
@@ -429,7 +429,7 @@ Public Class ED_LIP
     End Sub
 
 
-    Private Sub DG_返回位移(P As System.Windows.Point)
+    Private Sub DG_返回位移(P As System.Windows.Point) Handles DG.返回位移
         ' Alt or either Shift raises a copy with 编号 0. 行 is serialized before the move, so the
         ' copy carries the position from before the drag.
         If Keyboard.IsKeyDown(Key.LeftAlt) Or Keyboard.IsKeyDown(Key.RightShift) Or Keyboard.IsKeyDown(Key.LeftShift) Then

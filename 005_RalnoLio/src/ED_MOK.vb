@@ -24,6 +24,7 @@ Public Class ED_MOK
         盒.Children.Add(页)
         盒.Children.Add(DG)
         Content = 盒
+        DG.提示 = "EDMOK"
         AddHandler 页.返回指令, Sub(指令, 内容) RaiseEvent 返回指令(指令, 内容)
     End Sub
 
@@ -66,6 +67,26 @@ Public Class ED_MOK
         M.坐标 = M.参.坐标
         刷新控件(M.编号)
         RaiseEvent 控件更新(模板.操作类型.坐标, 控件())
+    End Sub
+
+    Private Sub DG_ReDv(V As ED_Drag.Dvalue, 提示 As String) Handles DG.ReDv
+        M.参.列数 = V.尺寸.Width
+        M.参.行数 = V.尺寸.Height
+        Width = M.参.列数
+        Height = M.参.行数
+        RaiseEvent 控件更新(模板.操作类型.属性, 控件())
+    End Sub
+
+    Private Sub DG_指令(C As 模板.操作类型) Handles DG.指令
+        Select Case C
+            Case 模板.操作类型.锁定
+                If DG.Dv.锁定 Then RaiseEvent 返回指令(模板.单元事件.显示提示, New 模板.事件内容 With {.编号 = 0, .信息 = "当前元素已锁定,无法进行鼠标操作"})
+                Dim u = New 模板.控件 With {.锁定 = DG.Dv.锁定, .编号 = M.编号, .数据 = ""}
+                RaiseEvent 返回指令(模板.单元事件.锁定控件, New 模板.事件内容(u.编号) With {.信息 = JsonConvert.SerializeObject(u)})
+            Case 模板.操作类型.拖动
+            Case Else
+                RaiseEvent 控件更新(C, 控件())
+        End Select
     End Sub
 
     Private Sub ED_MOK_MouseEnter(sender As Object, e As MouseEventArgs) Handles Me.MouseEnter

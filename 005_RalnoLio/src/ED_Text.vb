@@ -6,7 +6,8 @@ Imports Newtonsoft.Json
 
 ''' <summary>
 ''' A text element of the page (控件类型 文本): the 文本框 of 文 with a drag layer over it. It is placed at
-''' 文.坐标 and sized 文.尺寸; a drag moves it and a right click hands its data out through 控件更新.
+''' 文.坐标 and sized 文.尺寸; a drag moves it, the frame's handles resize it, its buttons (delete, lock,
+''' z-order, properties) and a right click hand its data out through 控件更新.
 ''' </summary>
 Public Class ED_Text
     Inherits 文本框
@@ -31,7 +32,6 @@ Public Class ED_Text
     ''' <summary>Builds the text (the 序号-th piece of its page text) and lays it out.</summary>
     Public Sub 加载(提示 As String, 序号 As Integer)
         Me.序号 = 序号
-        输入()
         赋值()
         更新(提示)
     End Sub
@@ -47,8 +47,9 @@ Public Class ED_Text
         更新("绘制")
     End Sub
 
-    ''' <summary>Places and sizes the element from 文.</summary>
+    ''' <summary>Builds the text of 文 anew, then places and sizes the element from 文.</summary>
     Public Sub 赋值()
+        输入()
         Canvas.SetLeft(Me, 文.坐标.X)
         Canvas.SetTop(Me, 文.坐标.Y)
         If 文.尺寸.Width > 0 Then Width = 文.尺寸.Width
@@ -64,6 +65,23 @@ Public Class ED_Text
         文.坐标 = New Point(Canvas.GetLeft(Me) + P.X, Canvas.GetTop(Me) + P.Y)
         赋值()
         RaiseEvent 控件更新(模板.操作类型.坐标, 控件())
+    End Sub
+
+    Private Sub DG_ReDv(V As ED_Drag.Dvalue, 提示 As String) Handles DG.ReDv
+        绘制(V.尺寸, False)
+        RaiseEvent 控件更新(模板.操作类型.属性, 控件())
+    End Sub
+
+    Private Sub DG_指令(C As 模板.操作类型) Handles DG.指令
+        Select Case C
+            Case 模板.操作类型.锁定
+                If DG.Dv.锁定 Then 发出指令(模板.单元事件.显示提示, New 模板.事件内容 With {.编号 = 0, .信息 = "当前元素已锁定,无法进行鼠标操作"})
+                Dim u = New 模板.控件 With {.锁定 = DG.Dv.锁定, .编号 = 文.编号, .数据 = ""}
+                发出指令(模板.单元事件.锁定控件, New 模板.事件内容(u.编号) With {.信息 = JsonConvert.SerializeObject(u)})
+            Case 模板.操作类型.拖动
+            Case Else
+                RaiseEvent 控件更新(C, 控件())
+        End Select
     End Sub
 
     Private Sub ED_Text_MouseEnter(sender As Object, e As MouseEventArgs) Handles Me.MouseEnter

@@ -13,6 +13,10 @@ Public Class 文本框
     Private 文本 As String = ""
     Private Tlib As New List(Of OutlinedText)
     Public Event 返回指令(指令 As 模板.单元事件, 内容 As 模板.事件内容)
+    ''' <summary>Raises 返回指令 for ED_Text, whose frame commands report through it.</summary>
+    Protected Sub 发出指令(指令 As 模板.单元事件, 内容 As 模板.事件内容)
+        RaiseEvent 返回指令(指令, 内容)
+    End Sub
     Private TRect As New List(Of Rect)
 
     ''' <summary>
