@@ -14,7 +14,18 @@ Public Class HanziPinyin
             "208b9cb93a04a3acff459787f20c171aefc697daa0c66a2a4a0602ab9fb7047cf9f8c4c36042aa3fbf53e71a7fb0ee68", MyDes.编码类型.十六进制)
     Public Event ReHP(H As Card)
     Public Event ReSta(S As String)
-    Public Property Achar As String = ""
+    ''' <summary>The characters to fill; setting it puts one card per character into NowHY.LI, index for index.</summary>
+    Public Property Achar As String
+        Get
+            Return _Achar
+        End Get
+        Set(value As String)
+            _Achar = value
+            NowHY.Clear()
+            NowHY.Add(Len(value) - 1, value)
+        End Set
+    End Property
+    Private _Achar As String = ""
     '全部获取时
     Dim Yzi$ = "", Hzi$ = "", Ydu$ = ""
     Private ReadOnly Hdu$ = ""

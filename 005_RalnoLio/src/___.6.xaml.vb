@@ -52,6 +52,8 @@ Public Class 生字条
     Private Bsp As New BS_Pbox
 
     Public Sub New()
+        ' 事件 hooks the mouse presses in its module constructor: run it now, so SetYu sees the first double-click.
+        Runtime.CompilerServices.RuntimeHelpers.RunClassConstructor(GetType(事件).TypeHandle)
         InitializeComponent()
     End Sub
 
