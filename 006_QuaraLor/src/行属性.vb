@@ -71,8 +71,28 @@ Partial Public Class 加载文件
         End Set
     End Property
     Public Property Mode As String = ""
-    Public Property 点击功能 As String = ""
-    Public Property 自定列表 As String = ""
+    ''' <summary>"隐藏" hides the button strip.</summary>
+    Public Property 点击功能 As String
+        Get
+            Return _点击功能
+        End Get
+        Set(value As String)
+            _点击功能 = value
+            按钮.Visibility = If(value = "隐藏", Visibility.Collapsed, Visibility.Visible)
+        End Set
+    End Property
+    Private _点击功能 As String = ""
+    ''' <summary>The buttons (comma-separated) of a row not given 文本.</summary>
+    Public Property 自定列表 As String
+        Get
+            Return _自定列表
+        End Get
+        Set(value As String)
+            _自定列表 = value
+            If 文本 = "" Then 文本 = value
+        End Set
+    End Property
+    Private _自定列表 As String = ""
     Public Property 图片地址 As String = ""
     Public Property 图片提示 As String = ""
     Public Property 选择提示 As String = ""

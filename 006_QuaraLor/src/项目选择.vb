@@ -31,7 +31,10 @@ Public Class 项目选择
     Public Property 类型 As String = ""
     Public Property 编号 As String = ""
     Public Property 占位 As String = ""
-    ''' <summary>The show/hide rule text of the form pages; kept for them.</summary>
+    ''' <summary>
+    ''' The show rule of the form pages: "!行名=选项" shows the row only while the row 行名 of the same
+    ''' view has 选项 on, "!行名" only while 行名 has an option on.
+    ''' </summary>
     Public Property 预设 As String = ""
     Public Property 图标 As String = ""
     Public Property 标题 As String
@@ -71,6 +74,8 @@ Public Class 项目选择
             Return String.Join(",", 开())
         End Get
         Set(value As String)
+            ' Set ahead of the options (an attribute written before 菜单选项), it waits for them.
+            If 按钮.Count = 0 Then 待默认 = value : Return
             Dim i = If(IsNumeric(value), CInt(value), 命令.IndexOf(value))
             For j = 0 To 按钮.Count - 1
                 按钮(j).IsChecked = (j = i)
@@ -100,9 +105,26 @@ Public Class 项目选择
     Private ReadOnly 名称 As New Label With {.VerticalContentAlignment = VerticalAlignment.Center, .Visibility = Visibility.Collapsed}
     Private ReadOnly 行 As New StackPanel With {.Orientation = Orientation.Horizontal}
     Private ReadOnly 按钮 As New List(Of Primitives.ToggleButton)
+    Private 待默认 As String = ""
+    Private Event 已变()
+    Private 依 As 项目选择
+    Private 依值 As String = ""
     Public Sub New()
         行.Children.Add(名称)
         Content = 行
+    End Sub
+    Private Sub 接规则(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        If 依 IsNot Nothing OrElse 预设 = "" Then Return
+        Dim r = Split(预设.TrimStart("!"c), "=")
+        依 = TryCast(FindName(r(0)), 项目选择)
+        If 依 Is Nothing Then Return
+        依值 = If(r.Length > 1, r(1), "")
+        AddHandler 依.已变, AddressOf 显隐
+        显隐()
+    End Sub
+    Private Sub 显隐()
+        Dim 开的 = 依.开().Select(Function(j) 依.命令(j)).ToList
+        Visibility = If(If(依值 = "", 开的.Count > 0, 开的.Contains(依值)), Visibility.Visible, Visibility.Collapsed)
     End Sub
     Private Function 开() As List(Of Integer)
         Return Enumerable.Range(0, 按钮.Count).Where(Function(j) 按钮(j).IsChecked = True).ToList
@@ -120,9 +142,12 @@ Public Class 项目选择
             Catch ex As Exception
             End Try
             AddHandler b.Click, AddressOf 按钮_Click
+            AddHandler b.Checked, Sub() RaiseEvent 已变()
+            AddHandler b.Unchecked, Sub() RaiseEvent 已变()
             按钮.Add(b)
             行.Children.Add(b)
         Next
+        If 待默认 <> "" Then 默认 = 待默认 : 待默认 = ""
     End Sub
     Private Sub 按钮_Click(sender As Object, e As RoutedEventArgs)
         Dim i = CInt(CType(sender, FrameworkElement).Tag)
