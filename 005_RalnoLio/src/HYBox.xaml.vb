@@ -446,11 +446,11 @@ Public Class HYBox
     Private Sub HYBox_PreviewMouseRightButtonUp(sender As Object, e As MouseButtonEventArgs)
     End Sub
 
-    Private Sub DG_ReDv(V As ED_Drag.Dvalue, 提示 As String)
+    Private Sub DG_ReDv(V As ED_Drag.Dvalue, 提示 As String) Handles DG.ReDv
 
     End Sub
 
-    Private Sub DG_返回位移(P As Point)
+    Private Sub DG_返回位移(P As Point) Handles DG.返回位移
         ' The drag offset is turned by L.角度 first, so the box moves along its own rotation.
         P = 坐标.转坐标(P, L.角度)
         Canvas.SetLeft(MainBox, Canvas.GetLeft(MainBox) + P.X)

@@ -92,7 +92,7 @@ Public Class ED_BOX
         Canvas.SetLeft(Me, 元.坐标.X)
         Canvas.SetTop(Me, 元.坐标.Y)
     End Sub
-    Private Sub DG_ReDv(ByVal V As ED_Drag.Dvalue, ByVal 提示 As String)
+    Private Sub DG_ReDv(ByVal V As ED_Drag.Dvalue, ByVal 提示 As String) Handles DG.ReDv
         元.尺寸 = New Size(V.尺寸.Width - 10, V.尺寸.Height - 10)
         元.边界.值 = 属性.边界值(Me, 元.坐标, 元.尺寸, 10, "")
         Me.Width = 元.尺寸.Width
@@ -495,7 +495,7 @@ Public Class ED_BOX
     ''' move report while the key is held. LeftShift then limits the move to the horizontal axis and
     ''' RightShift to the vertical axis.
     ''' </summary>
-    Private Sub DG_返回位移(P As System.Windows.Point)
+    Private Sub DG_返回位移(P As System.Windows.Point) Handles DG.返回位移
         If Keyboard.IsKeyDown(Key.LeftAlt) Or Keyboard.IsKeyDown(Key.RightShift) Or Keyboard.IsKeyDown(Key.LeftShift) Then
             Dim b As New 模板.控件 With {.类型 = 模板.控件类型.图元, .编号 = 元.编号, .数据 = Newtonsoft.Json.JsonConvert.SerializeObject(元)}
             RaiseEvent 控件更新(模板.操作类型.复制, b)
