@@ -187,6 +187,7 @@ Public Class 加载文件
                 输入.Text = 字形.名称
                 RaiseEvent 返回数据(返回类型.字体, JsonConvert.SerializeObject(字形))
             Case "系统字体", "系统", "终端字库"
+                ' 终端字库 (the fonts on this machine) is the 自定列表 文字属性's font rows give.
                 ' The chosen font is not returned here; it arrives later through F_返回字库.
                 Try
                     Dim dl = New 字体选择器
