@@ -17,6 +17,8 @@ Public MustInherit Class BoxBase
     Public Property Sty As String = ""
     Public Property 标题 As New List(Of String)
     Public Property 字条 As New 模板.生字条
+    ''' <summary>The cells' right-click menu, handed to each block.</summary>
+    Public Property 菜单 As New 右键
     Public Event 返回指令(指令 As 模板.单元事件, 内容 As 模板.事件内容)
     Public Event RePage(Pc As Integer, Pi As Integer)
 
@@ -89,6 +91,7 @@ Public MustInherit Class BoxBase
             行.行数 = 1
             行.音画 = 块卡(k, 行)
             块(k).L = 行
+            块(k).右键 = 菜单
             块(k).AddLen()
         Next
         框.BorderThickness = L.边框

@@ -73,6 +73,7 @@ Public Class Li_Pbox
             Dim W As New DWB
             AddHandler W.返回指令, AddressOf 接收指令
             AddHandler W.PreviewMouseDoubleClick, AddressOf 单元双击
+            AddHandler W.PreviewMouseRightButtonUp, AddressOf 单元右键
             Mbox.Children.Add(W)
         Next
         Mbox.Columns = Math.Max(L.列数, 1)
@@ -123,6 +124,39 @@ Public Class Li_Pbox
     Private Sub 单元双击(sender As Object, e As MouseButtonEventArgs)
         If 双击 IsNot Nothing Then 双击.Invoke(sender, e) Else 单元指令(sender, 版本, Sub(z, n) RaiseEvent 返回指令(z, n))
     End Sub
+
+    ''' <summary>
+    ''' A cell's right-click opens the row's menu (右键): the entries of 层级 0, each holding those whose 父名 names it.
+    ''' An entry named as a 单元事件 (更多底格, 自制底格, 载入底格) raises that command for the cell, with the row
+    ''' in 信息 as the grid picker reads it; an entry that names no command and holds none is left out.
+    ''' </summary>
+    Private Sub 单元右键(sender As Object, e As MouseButtonEventArgs)
+        Dim sb As DWB = sender
+        Dim 菜 As New ContextMenu
+        For Each b In 右键.列表.Where(Function(x) x.层级 = 0)
+            Dim m = 菜单项(b, sb)
+            If m IsNot Nothing Then 菜.Items.Add(m)
+        Next
+        If 菜.Items.Count = 0 Then Return
+        sb.ContextMenu = 菜
+        菜.IsOpen = True
+        e.Handled = True
+    End Sub
+
+    Private Function 菜单项(b As 右键.按钮, sb As DWB) As MenuItem
+        Dim m As New MenuItem With {.Header = b.名称}
+        For Each c In 右键.列表.Where(Function(x) x.层级 = b.层级 + 1 AndAlso x.父名 = b.名称)
+            Dim s = 菜单项(c, sb)
+            If s IsNot Nothing Then m.Items.Add(s)
+        Next
+        Dim 指令 As 模板.单元事件
+        If b.点击 AndAlso [Enum].TryParse(b.名称, 指令) Then
+            AddHandler m.Click, Sub() RaiseEvent 返回指令(指令, New 模板.事件内容 With {.编号 = sb.M.编号, .信息 = JsonConvert.SerializeObject(L)})
+        ElseIf m.Items.Count = 0 Then
+            Return Nothing
+        End If
+        Return m
+    End Function
 
     Private Function 边框计算(i As Integer) As Thickness
         Dim k = L.内框

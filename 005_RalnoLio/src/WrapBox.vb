@@ -11,7 +11,6 @@ Imports CyvoTo
 Public Class WrapBox
     Inherits BoxBase
 
-    Public Property 菜单 As New 右键
     Public Property Snum As Integer = 0
     Public Property OLI As New CardLI
     Public Property LI As New CardLI
