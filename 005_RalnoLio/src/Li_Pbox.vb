@@ -5,8 +5,9 @@ Imports CyvoTo
 Imports Newtonsoft.Json
 
 ''' <summary>
-''' A row box over L: 列数 × 行数 DWB cells in Mbox, row-major, so cell i sits at row i \ 列数 and
-''' column i Mod 列数. Each cell's look and content come from 模板.特殊 for its 编号 (页/组/行/列 with 列 = i).
+''' A row box over L: 列数 × 行数 DWB cells in Mbox, laid out row by row; the cell at place p shows
+''' character 格序(p) of the row, read in L.排列's order (row by row, or column by column for vertical
+''' writing). Each cell's look and content come from 模板.特殊 for its 编号 (页/组/行/列 with 列 = 格序(p)).
 ''' Where 间距 is 0 neighbouring cells share a line: only the first column keeps its left line, and the
 ''' top line is kept only in the first inner row of a box flagged 首行, so a Li_Pbox directly below
 ''' another one closes the edge the upper one leaves open.
@@ -57,7 +58,17 @@ Public Class Li_Pbox
     End Property
 
     Private Function 单元编号(i As Integer) As Long
-        Return New 数据.编号(L.页码, L.组号, L.行号, i).合成
+        Return New 数据.编号(L.页码, L.组号, L.行号, 格序(i)).合成
+    End Function
+
+    ''' <summary>The character index the cell at place p shows: p row by row, else column by column (from the right for 上下右左).</summary>
+    Private Function 格序(p As Integer) As Integer
+        Dim c = Math.Max(L.列数, 1), r = Math.Max(L.行数, 1)
+        Select Case L.排列
+            Case 模板.流式排列.上下左右 : Return (p Mod c) * r + p \ c
+            Case 模板.流式排列.上下右左 : Return (c - 1 - p Mod c) * r + p \ c
+            Case Else : Return p
+        End Select
     End Function
 
     ''' <summary>
@@ -257,8 +268,8 @@ Public Class Li_Pbox
     ''' <summary>After the text changed at 位置 the cards are rebuilt and the cells from there on refilled.</summary>
     Public Sub 单元赋值(位置 As Object)
         L.内容转音画("单元赋值")
-        For Each W In 单元.Where(Function(x) x.序号 >= CInt(位置))
-            W.M.卡片 = L.卡片(W.序号)
+        For Each W In 单元.Where(Function(x) 格序(x.序号) >= CInt(位置))
+            W.M.卡片 = L.卡片(格序(W.序号))
             W.SetCon()
         Next
     End Sub
