@@ -62,7 +62,12 @@ Partial Public Class sign
         RaiseEvent ReFoot("Change")
     End Sub
     Private Sub SuboHeaderT_TextChanged(sender As Object, e As TextChangedEventArgs)
-
+        Comm.MyFooter.SuboHeader.Text = SuboHeaderT.Text
+        RaiseEvent ReFoot("Change")
+    End Sub
+    Private Sub SuboHeaderS_Click(sender As Object, e As RoutedEventArgs) Handles SuboHeaderS.Click
+        Comm.MyFooter.SuboHeader.IsShow = SuboHeaderS.IsChecked = True
+        RaiseEvent ReFoot("Change")
     End Sub
     Private Sub PageFooterT_TextChanged(sender As Object, e As TextChangedEventArgs)
         Comm.MyFooter.PageFooter.Text = PageFooterT.Text
