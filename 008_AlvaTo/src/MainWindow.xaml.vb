@@ -84,7 +84,8 @@ Public Class MainWindow
             .外行 = P.外行, .外列 = P.外列, .内行 = P.内行, .内列 = P.内列, .行距 = P.行距, .组距 = P.Zuju, .间距 = P.JianJu,
             .框距 = P.KuangJu, .外框 = P.外框, .内框 = P.内框, .补位 = P.补位, .长度 = P.长度, .重复 = P.重复, .元素 = P.元素,
             .事件 = P.事件, .TeShuGe = P.TeShuGe, .ChuanTou = P.ChuanTou, .ChaiBI = P.ChaiBi, .字条 = P.生字条, .矢量 = P.矢量区,
-            .菜单 = P.菜单, .Bli = P.Pic, .TColor = P.Tcolor, .文字透明 = P.Wop, .底格透明 = P.Dop, .边框透明 = P.Gop}
+            .菜单 = P.菜单, .Bli = P.Pic, .TColor = P.Tcolor, .文字透明 = P.Wop, .底格透明 = P.Dop, .边框透明 = P.Gop,
+            .名称 = P.名称, .Pdpi = Box.Pdpi}
         Box.AddGp(M, 1)
         M.可调 = "-1"
         M.ModiAll()
@@ -343,6 +344,8 @@ Public Class MainWindow
                 Box.ModiPageSize()
             Case "硬笔", "软笔"
                 Box.页参.Tool = S
+                ' The pen's own cell and font size (GetFont), which ModiTool hands the panel.
+                Box.GetFont()
                 Box.ModiTool()
             Case "实心字", "空心字"
                 Box.页参.Ziyang = S
@@ -352,6 +355,9 @@ Public Class MainWindow
                 Box.Dige = S
                 Box.ModiDige(True)
         End Select
+        ' Paper, orientation, pen and grid change how many characters a page holds (页参.Snum).
+        Box.Pnum = Math.Max(1, CInt(Math.Ceiling(Len(Box.Content) / Box.页参.Snum)))
+        PageBar.总页数 = Box.Pnum
     End Sub
 
     Private Sub MainWindow_PowerEve(s As String) Handles Me.PowerEve
