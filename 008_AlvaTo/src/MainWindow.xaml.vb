@@ -355,9 +355,9 @@ Public Class MainWindow
                 Box.Dige = S
                 Box.ModiDige(True)
         End Select
-        ' Paper, orientation, pen and grid change how many characters a page holds (页参.Snum).
-        Box.Pnum = Math.Max(1, CInt(Math.Ceiling(Len(Box.Content) / Box.页参.Snum)))
-        PageBar.总页数 = Box.Pnum
+        ' Paper, orientation, pen and grid change how many characters an Auto page holds (页参.Snum);
+        ' the other layouts report their count themselves (RePage).
+        If Box.Ptyp = "Auto" Then Box.Pnum = Math.Max(1, CInt(Math.Ceiling(Len(Box.Content) / Box.页参.Snum))) : PageBar.总页数 = Box.Pnum
     End Sub
 
     Private Sub MainWindow_PowerEve(s As String) Handles Me.PowerEve
