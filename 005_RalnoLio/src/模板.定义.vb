@@ -1042,7 +1042,8 @@ Partial Public Class 模板
     ''' The card of cell 列 of row M, counted from the row's 起点: its own card while the row has one, the
     ''' row's cards again from the start when the row repeats (循环), else an empty card. In 分页 mode
     ''' page 页码 goes on past the pages before it, as 行.内部总页 counts them: one character a page for
-    ''' 循环, one a row (列数 cells, 行数 when written in columns) for 单行, else one a cell.
+    ''' 循环, one a row (列数 cells, 行数 when written in columns) for 单行, else one a cell. A row bound to
+    ''' the input text (关联) is read from its first card.
     ''' </summary>
     Public Shared Function 单元内容(列 As Long, M As 行, Optional 提示 As String = "") As Card
         Dim n = M.音画.Count
@@ -1052,6 +1053,8 @@ Partial Public Class 模板
         If M.重复 = 重复类型.单行 Then i \= 段
         If M.重复 = 重复类型.循环 AndAlso M.扩展.模式 = 页码扩展.内容模式.分页 Then i = 页
         i += M.起点
+        ' A row bound to the input text already holds its part: 关联.提取内容 cut it from 起点 and the page.
+        If M.关联.列表.Exists(Function(x) x.类型 = 关联组.关联.关联类型.输入文本) Then i = 列
         If i < n Then Return M.音画(i)
         If n > 0 AndAlso M.重复 = 重复类型.循环 Then Return M.音画(i Mod n)
         Return New Card With {.编号 = i}
