@@ -341,6 +341,7 @@ Partial Public Class Div_Ul
         Dim W = JObject.Parse(数据)
         Dim A As 模块 = JsonConvert.DeserializeObject(Of 模块)(CStr(W("数据")))
         A.坐标 = W("坐标").ToObject(Of Point)()
+        A.参.坐标 = A.坐标
         数据 = JsonConvert.SerializeObject(A)
         M.控件库.Add(New 模板.控件 With {.类型 = 模板.控件类型.模组, .编号 = A.编号, .数据 = 数据, .Z序 = M.控件库.Count + 1})
         加载控件("添加模块")
