@@ -113,37 +113,8 @@ Public Class AutoBox
 
 #Region " 拖动、指令"
     Private Sub DWB_PreviewMouseDoubleClick(sender As Object, e As MouseButtonEventArgs)
-        Dim sb As DWB = sender
-        ' A row's own command stays; the generic one (整体输入) is named from the cell's content.
-        If sb.M.事件 = 单元事件.无 OrElse sb.M.事件 = 单元事件.整体输入 Then sb.M.事件 = sb.获取事件()
-        Dim id = sb.M.编号
-
-        Dim con As New 事件内容
-        Select Case sb.M.事件
-            Case 单元事件.手写选择
-                con.编号 = 替换.手写入址(CInt(id), CType(sb.M.卡片, CyvoTo.HanYin).汉字, 0)
-            Case 单元事件.单元输入
-                con.编号 = sb.M.编号
-                ' Cell input is handled by the cell itself, and no command is raised.
-                sb.单元输入()
-                Exit Sub
-            Case 单元事件.解析设置
-                con.编号 = sb.M.编号
-                ' When 版本 is not 非机构版, the upgrade prompt is raised instead and the cell data is
-                ' not sent.
-                If 版本 <> CyvoTo.软件版本.非机构版 Then
-                    con = New 事件内容 With {.编号 = sb.M.编号, .信息 = "非专业版用户暂时无法进行字帖多样化个性设置" & vbCrLf & "是否需要现在升级到专业版权限？"}
-                    RaiseEvent 返回指令(单元事件.非机构版, con)
-                    Exit Sub
-                End If
-
-            Case Else
-                ' Other events report 文号 rather than 编号.
-                con.编号 = sb.M.文号
-        End Select
-
-        con.信息 = JsonConvert.SerializeObject(sb.M)
-        RaiseEvent 返回指令(sb.M.事件, con)
+        ' The cell's command as every row box raises it (Li_Pbox.单元指令), under this box's own 版本.
+        Li_Pbox.单元指令(sender, 版本, Sub(z, n) RaiseEvent 返回指令(z, n))
     End Sub
     Private Sub DWB_PreviewMouseRightButtonUp(sender As Object, e As MouseButtonEventArgs)
 

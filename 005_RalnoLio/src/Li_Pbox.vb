@@ -92,8 +92,8 @@ Public Class Li_Pbox
     End Sub
 
     ''' <summary>
-    ''' A cell's double-click as AutoBox.DWB_PreviewMouseDoubleClick turns it into the cell's command
-    ''' (DWB.获取事件): 单元输入 edits the cell in place, 解析设置 raises the upgrade question where 版本 is
+    ''' A cell's double-click turned into the cell's command (DWB.获取事件), for every row box and for
+    ''' AutoBox.DWB_PreviewMouseDoubleClick: 单元输入 edits the cell in place, 解析设置 raises the upgrade question where 版本 is
     ''' not 非机构版, 手写选择 carries the handwriting address, the others the cell's 文号; 信息 is the cell.
     ''' </summary>
     Friend Shared Sub 单元指令(sender As Object, 版本 As 软件版本, 返回 As Action(Of 模板.单元事件, 模板.事件内容))
