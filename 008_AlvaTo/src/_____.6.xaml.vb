@@ -107,8 +107,8 @@ Public Class 图像列表器
                     Trace.WriteLine(ex.ToString)
                 End Try
             Case 单元事件.图片设置
-                ' A row's edit goes to the owner as the picture it shows.
-                RaiseEvent 返回指令(指令, 内容)
+                ' A row's edit opens the owner's picture setter on the picture it shows, as AddPic does.
+                RaiseEvent 返回指令(单元事件.添加图片, 内容)
             Case 单元事件.实时流值接入
                 ' A row's eye shows or hides its picture (编号 is its place in BgList).
                 BgList(内容.编号).Show = JsonConvert.DeserializeObject(Of RalnoLio.Label)(内容.信息).Show
