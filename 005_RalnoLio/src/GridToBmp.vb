@@ -130,15 +130,8 @@ Public Class GridToBmp
     End Function
     Public Function BitmapImage2TIFF(vsual As Grid, dpi As Integer) As System.Drawing.Bitmap
         Try
-            ' RenderTargetBitmap draws only in Pbgra32 (not Cmyk32); the caller writes the bitmap as TIFF.
-            Dim renderBitmap As RenderTargetBitmap = New RenderTargetBitmap(CInt(vsual.ActualWidth * dpi / getLogPiex()), CInt(vsual.ActualHeight * dpi / getLogPiex()), dpi, dpi, PixelFormats.Pbgra32)
-            renderBitmap.Render(vsual)
-            Dim encoder As BitmapEncoder = New BmpBitmapEncoder()
-            encoder.Frames.Add(BitmapFrame.Create(renderBitmap))
-            Using ms As MemoryStream = New MemoryStream()
-                encoder.Save(ms)
-                Return New System.Drawing.Bitmap(New Bitmap(ms))
-            End Using
+            ' RenderTargetBitmap draws only in Pbgra32 (not Cmyk32), as BitmapImage2Bitmap renders; the caller writes it as TIFF.
+            Return BitmapImage2Bitmap(vsual, dpi)
         Catch ex As Exception
             Trace.WriteLine(ex.ToString())
         End Try
