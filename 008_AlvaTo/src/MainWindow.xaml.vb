@@ -85,9 +85,8 @@ Public Class MainWindow
             .框距 = P.KuangJu, .外框 = P.外框, .内框 = P.内框, .补位 = P.补位, .长度 = P.长度, .重复 = P.重复, .元素 = P.元素,
             .事件 = P.事件, .TeShuGe = P.TeShuGe, .ChuanTou = P.ChuanTou, .ChaiBI = P.ChaiBi, .字条 = P.生字条, .矢量 = P.矢量区,
             .菜单 = P.菜单, .Bli = P.Pic, .TColor = P.Tcolor, .文字透明 = P.Wop, .底格透明 = P.Dop, .边框透明 = P.Gop,
-            .名称 = P.名称, .Pdpi = Box.Pdpi}
+            .名称 = P.名称, .Pdpi = Box.Pdpi, .可调 = "-1"}
         Box.AddGp(M, 1)
-        M.可调 = "-1"
         M.ModiAll()
         M.ModiBg()
         M.Footer = Comm.MyFooter
@@ -95,9 +94,8 @@ Public Class MainWindow
         对齐.DFXY_GRID = M.表格偏移
         对齐.DFXY_TXT = New Point(M.Weiyi.Left, M.Weiyi.Top)
         当前 = 1
-        Box.Pnum = Math.Max(1, CInt(Math.Ceiling(Len(Box.Content) / P.Snum)))
+        重计页数()
         PageBar.当前页 = 当前
-        PageBar.总页数 = Box.Pnum
         Page_Set.默认 = P.Paper
         Fx_Set.默认 = P.Pfx
         Tool_Set.默认 = P.Tool
@@ -264,8 +262,7 @@ Public Class MainWindow
                 AddHandler W.返回指令, AddressOf 执行指令
                 AddHandler W.ReCon, Sub(id, con)
                                         Box.Content = con
-                                        Box.Pnum = Math.Max(1, CInt(Math.Ceiling(Len(Box.Content) / Box.页参.Snum)))
-                                        PageBar.总页数 = Box.Pnum
+                                        重计页数()
                                         Box.SetCon()
                                     End Sub
                 W.ShowDialog()
@@ -371,7 +368,13 @@ Public Class MainWindow
         End Select
         ' Paper, orientation, pen and grid change how many characters an Auto page holds (页参.Snum);
         ' the other layouts report their count themselves (RePage).
-        If Box.Ptyp = "Auto" Then Box.Pnum = Math.Max(1, CInt(Math.Ceiling(Len(Box.Content) / Box.页参.Snum))) : PageBar.总页数 = Box.Pnum
+        If Box.Ptyp = "Auto" Then 重计页数()
+    End Sub
+
+    ''' <summary>The text's page count at the page's 页参.Snum characters a page, on the toolbar too.</summary>
+    Private Sub 重计页数()
+        Box.Pnum = Math.Max(1, CInt(Math.Ceiling(Len(Box.Content) / Box.页参.Snum)))
+        PageBar.总页数 = Box.Pnum
     End Sub
 
     Private Sub MainWindow_PowerEve(s As String) Handles Me.PowerEve
