@@ -77,7 +77,7 @@ Public Class MainWindow
         Box.Dige = P.Dige
         Box.Snum = P.Snum
         Box.Content = IIf(P.Content = "", " ", P.Content)
-        Dim M As New Template.MainPanel With {.Sty = P.Style, .Page = P.Paper, .Fx = P.Pfx, .Ptype = Box.Ptyp,
+        Dim M As New Template.MainPanel With {.Sty = P.Style, .Page = P.Paper, .Fx = P.Pfx, .Ptype = Box.Ptyp, .Otype = P.Ftyp,
             .XYnum = P.XYN, .底格 = P.Dige, .书写 = P.Shuxie, .字体 = P.Font, .字号 = P.Fsize, .单元尺寸 = P.Csize,
             .Tool = P.Tool, .sNum = P.Snum, .分页 = P.Fenye, .内容 = Box.Content,
             .模组 = P.模组, .Sign = P.Sign, .表格偏移 = P.LTG, .Weiyi = P.Padding, .字样 = RalnoLio.模板.字样转换(P.Ziyang),
