@@ -90,7 +90,8 @@ Public Class 标注
         Dim pic As New List(Of 模板.图片)
         Dim cid = 0
         cid += 1
-        Dim _id = New 编号() With {.页 = 99, .组 = 99, .行 = 999, .列 = 0}.合成
+        ' Row 998 keeps the logo's 编号 apart from the labels' (row 999, 列 = Id from 0 up).
+        Dim _id = New 编号() With {.页 = 99, .组 = 99, .行 = 998, .列 = 0}.合成
         Dim 模板图片 = New 模板.图片 With {.页码 = 99, .组号 = 99, .行号 = 999, .列号 = cid, .编号 = _id}
         模板图片.扩展.类型 = 模板.页码扩展.扩展类型.全部页
         模板图片.坐标 = Logo.Point
