@@ -103,6 +103,8 @@ Partial Public Class Div_Ul
                 图片组.Add(T) : E = T : AddHandler T.返回指令, AddressOf 接收指令 : AddHandler T.控件更新, AddressOf 控件更新
             Case 模板.控件类型.文本, 模板.控件类型.SignTxt
                 Dim T As New ED_Text With {.文 = JsonConvert.DeserializeObject(Of 模板.文本)(C.数据)}
+                T.文.扩展.总页.总页 = 总页数
+                T.文.扩展.总页.当前 = 当前页
                 文本组.Add(T) : E = T : AddHandler T.返回指令, AddressOf 接收指令 : AddHandler T.控件更新, AddressOf 控件更新
             Case 模板.控件类型.模组
                 Dim T As New ED_MOK With {.M = JsonConvert.DeserializeObject(Of 模块)(C.数据)}

@@ -67,6 +67,8 @@ Public Class 标注
             cid += 1
             ' 编号 comes from t.Id, but 列号 is the 1-based position in Tag.
             Dim _id = New 编号() With {.页 = 99, .组 = 99, .行 = 999, .列 = t.Id}.合成
+            ' The page-code label's BackCon ("第X/Y页") is the format its 页码 text fills in.
+            t.扩展.总页.格式 = t.BackCon
             wbs.Add(New 模板.文本 With {
                 .页码 = 99,
                 .组号 = 99,
