@@ -177,12 +177,14 @@ Public Class Li_Pbox
         Return New Thickness(If(首列, k.Left, 0), If(首行, k.Top, 0), k.Right, k.Bottom)
     End Function
 
-    ''' <summary>Refills every cell's content (and its special-cell settings) from L.</summary>
+    ''' <summary>Refills every cell's content, font and size (and its special-cell settings) from L.</summary>
     Public Sub SetC(Optional 提示 As String = "")
         For Each W In 单元
             Dim S = 模板.特殊(单元编号(W.序号), L, 提示)
             W.M.卡片 = S.卡片
             W.M.字样 = S.字样
+            W.M.字体 = S.字体
+            W.M.字号 = S.字号
             W.M.状态 = S.状态
             W.M.事件 = S.事件
             W.M.锁定 = S.锁定
