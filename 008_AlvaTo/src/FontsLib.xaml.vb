@@ -62,11 +62,13 @@ Public Class FontsLib
     End Sub
 
     Private Sub FontSize_SelectionChanged(ByVal sender As System.Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs)
+        字号 = Font_Size.SelectedValue
         RaiseEvent ReFsize(Font_Size.SelectedValue)
     End Sub
+    ''' <summary>The page's size, given by the host before Show and kept at the size picked since.</summary>
     Public Property 字号 As Double = 50
     Private Sub FontsLib_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
-        ' Maps a size to its index: 50 gives (50-24)/2 = 13, the item 50.
+        ' Maps a size to its index: 50 gives (50-24)/2 = 13, the item 50; an odd size takes an even neighbour.
         Font_Size.SelectedIndex = CInt(CInt(字号 - 24) / 2)
     End Sub
 End Class

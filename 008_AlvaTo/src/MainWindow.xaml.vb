@@ -150,7 +150,7 @@ Public Class MainWindow
                 Galleries.Visibility = Visibility.Collapsed
                 PageBar.新建 = "新建"
             Case "刷新" : Gallery.刷新首页()
-            Case "Font" : 字体.Show()
+            Case "Font" : 字体.字号 = Box.页参.Fsize : 字体.Show()
             Case "Align" : 对齐.Show()
             Case "ColorSet" : 取色.Show()
             Case "Print"
