@@ -31,6 +31,7 @@ Partial Public Class MainPanel
                     Obj.行.字样 = Me.字样
                     Obj.行.字体 = Me.字体
                     Obj.行.可调 = Me.可调
+                    Obj.行.特殊格 = Me.特殊格
                     Obj.行.底格透明度 = Me.底格透明
                     Obj.行.文字透明度 = Me.文字透明
                     Obj.行.尺寸 = Me.单元尺寸

@@ -321,8 +321,11 @@ Public Class ScrollBox
             For Each p As Template.MainPanel In CtrlBox.Children
                 If Not p Is Nothing Then
                     p.Tool = 页参.Tool
-                    p.XYnum = GetXy()
-                    XYNUM = GetXy()
+                    ' Only the Auto page takes the pen's grid; fixed layouts keep their own XYN.
+                    If Ptyp = "Auto" Then
+                        p.XYnum = GetXy()
+                        XYNUM = GetXy()
+                    End If
                     p.单元尺寸 = 页参.Csize
                     p.字号 = 页参.Fsize
                     p.字体 = 页参.Font
