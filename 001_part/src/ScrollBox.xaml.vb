@@ -960,6 +960,7 @@ Public Class ScrollBox
                 Next
             Else
                 ModiConPrint(id - 1)
+                ModiConPrint(id - 1)
 
                 For Each MainPanel As Template.MainPanel In CtrlBox.Children
                     defaultPrintSize = New PageMediaSize(MainPanel.Psize.Width, MainPanel.Psize.Height)

@@ -1017,6 +1017,8 @@ Public Class ScrollBox
                     Next
 
                 Else
+                    ' Twice, as above, so WPF lays the page out before SaveMem renders it.
+                    ModiConPrint(id - 1)
                     ModiConPrint(id - 1)
                     For Each m As MainPanel In CtrlBox.Children
                         attr = New PageMediaSize(m.Psize.Width, m.Psize.Height)
