@@ -19,8 +19,8 @@ Public Class Bgpic
     Public Property Show As Boolean = True
     Public Function 转模板图片() As 模板.图片
         ' A hidden picture maps to Collapsed, so it takes no layout space. PageN sets both the
-        ' custom page extension and 在页.
-        Return New 模板.图片 With {.编号 = 转编号(), .径向 = Index, .图源 = Path, .尺寸 = Size, .缩放 = Scale, .坐标 = 坐标, .角度 = Ran, .透明 = Opc * 100, .扩展 = New 模板.页码扩展 With {.类型 = 模板.页码扩展.扩展类型.自定义, .页码 = PageN}, .在页 = PageN, .背景 = 背景, .模糊 = 模糊, .镜像 = 镜像, .可见 = If(Show, Visibility.Visible, Visibility.Collapsed)}
+        ' custom page extension and 在页. It undoes 图片.转PAGEPIC, so Opc is the setter's percentage.
+        Return New 模板.图片 With {.编号 = 转编号(), .径向 = Index, .图源 = Path, .尺寸 = Size, .缩放 = Scale, .坐标 = 坐标, .角度 = Ran, .透明 = Opc, .扩展 = New 模板.页码扩展 With {.类型 = 模板.页码扩展.扩展类型.自定义, .页码 = PageN}, .在页 = PageN, .背景 = 背景, .模糊 = 模糊, .镜像 = 镜像, .可见 = If(Show, Visibility.Visible, Visibility.Collapsed)}
     End Function
     ''' <summary>
     ''' Name becomes the id when it parses as a Long, e.g. "1024" gives 1024. An empty or

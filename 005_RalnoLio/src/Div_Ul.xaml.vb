@@ -170,8 +170,11 @@ Partial Public Class Div_Ul
     End Sub
     Public Sub 修图片(图 As 模板.图片, 目标 As 模板.操作对象)
         Dim W As Integer = M.控件库.FindIndex(Function(x) x.编号 = 图.编号)
+        ' A new picture gets its entry, so each 加载控件 places it again, hidden while 可见 says so.
+        If W < 0 Then W = M.控件库.Count : M.控件库.Add(New 模板.控件 With {.类型 = 模板.控件类型.图片, .编号 = 图.编号})
         If W >= 0 Then
             M.控件库(W).数据 = JsonConvert.SerializeObject(图)
+            M.控件库(W).隐藏 = 图.可见 <> Visibility.Visible
         End If
         Dim i As Integer = 图片组.FindIndex(Function(x) x.图.编号 = 图.编号)
         Select Case 类

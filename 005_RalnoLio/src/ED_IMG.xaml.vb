@@ -60,6 +60,7 @@ Public Class ED_IMG
                                        IIf(图.镜像.垂直, -1, 1))
             ' 透明 is a percentage: 80 gives an opacity of 0.8.
             IMG.Opacity = 图.透明 / 100
+            Visibility = 图.可见
 
             Dim BE As New BlurEffect
             BE.Radius = 图.模糊

@@ -385,9 +385,11 @@ Partial Public Class MainPanel
             Trace.WriteLine(ex.ToString)
         End Try
     End Sub
+    ''' <summary>The picture setter's 桌布透视 (0 to 100): how see-through the panel's 背景色 behind each layout box is.</summary>
     Public Sub ModiBGOP(Value As Integer)
         Try
             For Each C As Control In MainBox.Children
+                C.Background = CyvoTo.颜色.笔刷(100 - Value, 背景色)
             Next
         Catch ex As Exception
             Trace.WriteLine(ex.ToString)

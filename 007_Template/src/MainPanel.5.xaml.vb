@@ -121,7 +121,7 @@ Partial Public Class MainPanel
                         Obj.行.底格颜色 = DgColor
                         Obj.行.整体背色 = 整体背景
                         Obj.行.背景颜色 = 背景色
-                        Obj.行.使用背景 = 背色形式
+                        ' Its cells keep AddObj's 使用背景 (全否, no fill), so a picture under the grid shows.
                         Obj.行.外框透明度 = 框透
                         Obj.行.底格透明度 = 底格透明
                         Obj.行.线框透明度 = 边框透明

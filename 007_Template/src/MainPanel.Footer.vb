@@ -47,13 +47,14 @@ Partial Public Class MainPanel
     ''' <summary>
     ''' Draws the shown pictures of Bli, whose files exist, under the layout box, as the background
     ''' window writes them: at XY, Size times the picture's own size, a path under the program
-    ''' folder stored as ">>>::…".
+    ''' folder stored as ">>>::…". A picture the page's layers hold (the picture setter's, by 编号) is
+    ''' theirs to draw, once, in its own form.
     ''' </summary>
     Public Sub ModiBg()
         背景图.Children.Clear()
         For Each b In Bli
             Dim f = b.Path.Replace(">>>::", AppDomain.CurrentDomain.BaseDirectory)
-            If Not b.Show OrElse Not IO.File.Exists(f) Then Continue For
+            If Not b.Show OrElse Not IO.File.Exists(f) OrElse 模组.控件库.Exists(Function(x) x.编号.ToString = b.Name) Then Continue For
             Dim bmp As New BitmapImage(New Uri(IO.Path.GetFullPath(f)))
             Dim w = bmp.Width * b.Size.Width, h = bmp.Height * b.Size.Height
             Dim img As New Image With {.Source = bmp, .Stretch = Stretch.Fill, .Width = w, .Height = h, .Opacity = b.Opc,

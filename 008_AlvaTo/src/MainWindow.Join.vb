@@ -76,8 +76,9 @@ Partial Public Class MainWindow
                 特格于(内容.编号).字距 = JsonConvert.DeserializeObject(Of FenmetraControls.流文本.流文)(内容.信息).字距
                 页面板()?.ModiEli("流文格式")
             Case 单元事件.删除图片
-                ' The picture list sends what is left of the page's pictures.
+                ' The picture list sends what is left of the page's pictures and, in 编号, the one it took off.
                 背景_ReBG(JsonConvert.DeserializeObject(Of List(Of RalnoLio.Bgpic))(内容.信息))
+                页面板()?.删除控件(内容.编号, 控件类型.图片)
             Case 单元事件.背布透明
                 页面板()?.ModiBGOP(内容.编号)
             Case 单元事件.添加文字

@@ -308,6 +308,9 @@ Public Class ScrollBox
             For Each p As Template.MainPanel In CtrlBox.Children
                 If Not p Is Nothing Then
                     p.Logo = MyLogo
+                    ' The page draws its Sign's logo: it takes the picked picture and switch, keeps its place and size.
+                    p.Sign.Logo.Img = MyLogo.Img : p.Sign.Logo.IsShow = MyLogo.IsShow
+                    p.SetSign()
                 End If
             Next
         Catch ex As Exception

@@ -184,7 +184,7 @@ Public Class SignLi
                 See.Text = RalnoLio.Ico.Font("E6A1")
                 RaiseEvent ReElogo("E", Logo)
             Case 类别.图片
-                日志.作废(Tlog.类名 & "：" & 类型.ToString)
+                RaiseEvent 返回指令(单元事件.删除图片, New RalnoLio.模板.事件内容 With {.编号 = 编号, .信息 = JsonConvert.SerializeObject(图片)})
             Case 类别.指令
 
             Case Else

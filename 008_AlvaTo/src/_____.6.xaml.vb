@@ -45,7 +45,9 @@ Public Class 图像列表器
         Sli.Clear()
         For i = 0 To BgList.Count - 1
             If BgList(i).背景 = 背景 Then
-                Dim xp As New SignLi With {.图片 = BgList(i).转模板图片, .编号 = i, .类型 = SignLi.类别.图片, .Height = 40}
+                ' A click on a row opens its picture (解析, 单击打开); its eye starts as the picture shows.
+                Dim xp As New SignLi With {.图片 = BgList(i).转模板图片, .编号 = i, .解析 = True, .动作 = 鼠标动作.单击打开,
+                    .T = New RalnoLio.Label With {.Show = BgList(i).Show}, .类型 = SignLi.类别.图片, .Height = 40}
                 AddHandler xp.返回指令, AddressOf 列表指令
                 xp.版本 = 版本
                 xp.总页 = 总页

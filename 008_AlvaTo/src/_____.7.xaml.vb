@@ -89,7 +89,8 @@ Public Class 图片设置器
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub 图片透明_ValueChanged(sender As Object, e As Windows.RoutedPropertyChangedEventArgs(Of Double))
-        图.透明 = 图片透明.Value / 100
+        ' 透明 is a percentage (0～100), as 模板.图片 and ED_IMG take it.
+        图.透明 = 图片透明.Value
         图片赋值()
     End Sub
     Private Sub PageN_ReValue(val As String)
@@ -176,7 +177,7 @@ Public Class 图片设置器
         镜像 = 图.镜像
         水平镜像.IsChecked = 镜像.水平
         垂直镜像.IsChecked = 镜像.垂直
-        图片透明.Value = CInt(图.透明 * 100)
+        图片透明.Value = CInt(图.透明)
     End Sub
     ''' <summary>
     ''' 程序图片赋值
