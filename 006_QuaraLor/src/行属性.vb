@@ -45,12 +45,14 @@ Partial Public Class 加载文件
             项目名称 = value
         End Set
     End Property
-    ''' <summary>The text shown, set without reporting.</summary>
+    ''' <summary>The text shown, set without reporting; a dependency property, as 属性表单 binds it.</summary>
+    Public Shared ReadOnly TextProperty As DependencyProperty = DependencyProperty.Register("Text", GetType(String), GetType(加载文件), New PropertyMetadata("", Sub(d, e) CType(d, 加载文件).仅赋值 = e.NewValue))
     Public Property Text As String
         Get
             Return 仅赋值
         End Get
         Set(value As String)
+            SetValue(TextProperty, value)
             仅赋值 = value
         End Set
     End Property
