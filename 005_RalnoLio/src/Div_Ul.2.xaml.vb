@@ -17,7 +17,15 @@ Partial Public Class Div_Ul
 
     Property 参 As 模板.行
     Property M As 模板
+    ''' <summary>The canvas's background: Nothing lets the clicks on empty page through to the cells below.</summary>
     Property 背景 As SolidColorBrush
+        Get
+            Return MainCV.Background
+        End Get
+        Set(value As SolidColorBrush)
+            MainCV.Background = value
+        End Set
+    End Property
 
     Public Sub 修模块(行 As 模板.行, 目标 As 模板.操作对象, Optional 提示 As String = "")
         Dim 找行 As Integer = M.控件库.FindIndex(Function(x) x.数据.Contains("行" & CyvoTo.替换.序列加字串(行.序号, "0") & """"))
