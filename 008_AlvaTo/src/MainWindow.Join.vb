@@ -42,7 +42,7 @@ Partial Public Class MainWindow
                 Dim S As New 部首选择器 With {.关闭 = True, .版本 = Box.版本, .编号 = 内容.编号, .标记号 = 内容.编号, .信息 = 内容.信息, .卡片 = U.卡片}
                 AddHandler S.返回指令, Sub(z, c)
                                           If z <> 单元事件.字根选择 Then 执行指令(z, c) : Return
-                                          特格于(U.编号).文字 = JsonConvert.DeserializeObject(Of Card)(c.信息).汉字
+                                          特格于(U.编号, U.状态).文字 = JsonConvert.DeserializeObject(Of Card)(c.信息).汉字
                                           页面板()?.ModiEli("选择笔画")
                                       End Sub
                 S.SetBi()
@@ -97,14 +97,15 @@ Partial Public Class MainWindow
         End Select
     End Sub
 
-    ''' <summary>The page's special cell of 编号; a new one goes first, so it wins over one it overlaps.</summary>
-    Private Function 特格于(编号 As Long) As 特格
+    ''' <summary>The page's special cell of 编号; a new one goes first, so it wins over one it overlaps, with its
+    ''' 规则 (read for every cell by 模板.特殊) and the cell's 状态 where one is given (a stroke cell stays one).</summary>
+    Private Function 特格于(编号 As Long, Optional 状态 As 内容类型 = 内容类型.未知) As 特格
         Dim 面板 = 页面板()
         If 面板 Is Nothing Then Return New 特格
         If 面板.特殊格 Is Nothing Then 面板.特殊格 = New List(Of 特格)
         Dim T = 面板.特殊格.Find(Function(x) x.编号 = 编号)
         If T Is Nothing Then
-            T = New 特格 With {.编号 = 编号}
+            T = New 特格 With {.编号 = 编号, .规则 = New RalnoLio.同步规则, .状态 = 状态}
             面板.特殊格.Insert(0, T)
         End If
         Return T
