@@ -48,8 +48,10 @@ Public Class UL_LI
                     ' then every group stands apart; with 外列 3, i 4 is outer row 1.
                     g.L.首行 = IIf(Int(i / U.外列) = 0, True, IIf(U.外间距 > 0, True, False))
                     g.L.首列 = IIf(i Mod U.外列 = 0, True, IIf(U.外间距 > 0, True, False))
-                    g.L.内容 = CType(替换.提取(U.音画, CInt(i)), HanYin).汉字
+                    ' Row i shows and carries the page's card U.起点 + i, so a pick from it goes back to that card.
+                    g.L.内容 = CType(替换.提取(U.音画, CInt(U.起点 + i)), HanYin).汉字
                     g.L.内容转音画("UL_LI:::::::::AddLen", 0, 2)
+                    For Each c In g.L.音画 : c.编号 = U.起点 + i : Next
                     UL.Children.Add(g)
                     Li.Add(g)
 
