@@ -41,12 +41,14 @@ Partial Public Class 模板
             可选 = 模板.选态.可选
             待选 = 模板.选态.待选
         End Enum
+        ''' <summary>In a group (ED_LIP's 一次整组): 未选 a candidate, 已选 picked; a lone element is 无 and shows its frame.</summary>
         Public Enum 值
+            无
             未选
             已选
         End Enum
         Public Property 选态 As 态 = 态.可选
-        Public Property 选值 As 值 = 值.未选
+        Public Property 选值 As 值 = 值.无
     End Class
 
     Public Class 附加内容
