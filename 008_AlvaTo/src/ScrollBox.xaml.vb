@@ -877,7 +877,7 @@ Public Class ScrollBox
             MoPic.Source = value.资源
             ' 0 is Visible. The transparent MoBox then covers the view and captures mouse input
             ' while a component is being placed; a cancelled pick (no 数据) leaves it Collapsed (2).
-            MoBox.Visibility = IIf(value.数据 Is Nothing, 2, 0)
+            MoBox.Visibility = IIf(value.数据 = "", 2, 0)
         End Set
     End Property
 
