@@ -153,8 +153,8 @@ Public Class AutoBox
         MainGrid.Children.Add(LI)
 
         DG.Dv.类型 = DragZoom.仅拖动
-        ' The box's cells keep the mouse: its frame on hover is the selection mark (未选), not a drag layer over them.
-        DG.选择.选值 = 模板.选择态.值.未选
+        ' The box's cells keep the mouse: its frame, drawn over them on hover, takes none.
+        DG.IsHitTestVisible = False
     End Sub
 
     Private Sub DG_ReDv(V As ED_Drag.Dvalue, 提示 As String) Handles DG.ReDv

@@ -501,8 +501,8 @@ Public Class HYBox
     Public Property 父尺寸 As Size = 打印纸.A4().纵向
     Private Sub HYBox_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         DG.Dv.类型 = DragZoom.仅拖动
-        ' The box's cells keep the mouse: its frame on hover is the selection mark (未选), not a drag layer over them.
-        DG.选择.选值 = 模板.选择态.值.未选
+        ' The box's cells keep the mouse: its frame, drawn over them on hover, takes none.
+        DG.IsHitTestVisible = False
     End Sub
 
     Private Sub HYBox_PreviewMouseUp(sender As Object, e As MouseButtonEventArgs) Handles Me.PreviewMouseUp

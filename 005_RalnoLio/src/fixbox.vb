@@ -476,8 +476,8 @@ Partial Public Class FixBox
     Private Sub FixBox_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         设置坐标()
         DG.Dv.类型 = DragZoom.仅拖动
-        ' The box's cells keep the mouse: its frame on hover is the selection mark (未选), not a drag layer over them.
-        DG.选择.选值 = 模板.选择态.值.未选
+        ' The box's cells keep the mouse: its frame, drawn over them on hover, takes none.
+        DG.IsHitTestVisible = False
     End Sub
     Private Sub 设置坐标()
         ' A stored coordinate of 0 means "center in the parent". With parent width 1000 and box
