@@ -153,6 +153,8 @@ Public Class AutoBox
         MainGrid.Children.Add(LI)
 
         DG.Dv.类型 = DragZoom.仅拖动
+        ' The box's cells keep the mouse: its frame, drawn over them on hover, takes none.
+        DG.IsHitTestVisible = False
     End Sub
 
     Private Sub DG_ReDv(V As ED_Drag.Dvalue, 提示 As String) Handles DG.ReDv
