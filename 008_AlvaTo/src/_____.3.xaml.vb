@@ -610,7 +610,8 @@ Class 笔势设置器
         文字字体.默认 = CyvoTo.mFont.Name(数据.字体)
 
         文字颜色.选色 = 数据.文字颜色
-        文字样式.默认 = 数据.字样
+        ' The row offers 描红 and 空心 only: any other style shows as 描红 (as 枚举.文字样式 keys it), so it is not reported back as 空心.
+        文字样式.默认 = If(数据.字样 = 实心字样.空心, 实心字样.空心, 实心字样.描红)
         文字字号.默认 = 数据.字号
         文字透明.选值 = 数据.文字透明
         数据.背景颜色 = 颜色.透明笔刷
