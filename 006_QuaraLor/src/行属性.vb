@@ -214,7 +214,8 @@ Partial Public Class 颜色选择
     End Property
     Public Property 编号 As String = ""
     Public Property 图标 As String = ""
-    Public Property 单斜 As Boolean = False
+    ''' <summary>An orientation, as 属性表单 sets it ("Vertical").</summary>
+    Public Property 单斜 As Orientation = Orientation.Horizontal
     Public Property 总色 As String = ""
     Public Property 显示数量 As Integer = 0
     Public Property 颜色边按钮 As Boolean = False
