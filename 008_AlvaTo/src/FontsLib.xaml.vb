@@ -62,13 +62,18 @@ Public Class FontsLib
     End Sub
 
     Private Sub FontSize_SelectionChanged(ByVal sender As System.Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs)
+        If Showing Then Return
         字号 = Font_Size.SelectedValue
         RaiseEvent ReFsize(Font_Size.SelectedValue)
     End Sub
     ''' <summary>The page's size, given by the host before Show and kept at the size picked since.</summary>
     Public Property 字号 As Double = 50
+    Dim Showing As Boolean
     Private Sub FontsLib_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
-        ' Maps a size to its index: 50 gives (50-24)/2 = 13, the item 50; an odd size takes an even neighbour.
+        ' Maps a size to its index: 50 gives (50-24)/2 = 13, the item 50; an odd size shows an even
+        ' neighbour (45 shows 44), and showing it changes nothing (Showing): the page keeps its size.
+        Showing = True
         Font_Size.SelectedIndex = CInt(CInt(字号 - 24) / 2)
+        Showing = False
     End Sub
 End Class
