@@ -385,11 +385,12 @@ Partial Public Class MainPanel
             Trace.WriteLine(ex.ToString)
         End Try
     End Sub
-    ''' <summary>The picture setter's 桌布透视 (0 to 100): how see-through the panel's 背景色 behind each layout box is.</summary>
+    ''' <summary>The picture setter's 桌布透视 (0 to 100) and AddObj's 背景透明 (0): the opacity, in percent like the
+    ''' other 透明 values, of the panel's 背景色 behind each layout box; 0, at every build, leaves a picture under the grid seen.</summary>
     Public Sub ModiBGOP(Value As Integer)
         Try
             For Each C As Control In MainBox.Children
-                C.Background = CyvoTo.颜色.笔刷(100 - Value, 背景色)
+                C.Background = CyvoTo.颜色.笔刷(Value, 背景色)
             Next
         Catch ex As Exception
             Trace.WriteLine(ex.ToString)
