@@ -104,6 +104,8 @@ Public Class 图像列表器
                         ' alike, with the removed name in 编号.
                         m.信息 = JsonConvert.SerializeObject(BgList)
                         RaiseEvent 返回指令(指令, m)
+                        ' The rows are made again, so each row's 编号 is again its place in BgList.
+                        Call 重载()
                     End If
                 Catch ex As Exception
                     Trace.WriteLine(ex.ToString)
