@@ -28,8 +28,9 @@ Public Class 标注
         Tag.Add(l)
     End Sub
     Public Sub 删除(Id As Int64)
-        ' Only the first matching label is removed, and an unknown Id changes nothing.
-        Dim index = Tag.FindIndex(Function(x) x.Id = Id)
+        ' Only the first matching label is removed, and an unknown Id changes nothing. The page's text of a label
+        ' (转文本库) carries the 编号 99/99/999/Id, which names its label too.
+        Dim index = Tag.FindIndex(Function(x) x.Id = Id OrElse New 编号() With {.页 = 99, .组 = 99, .行 = 999, .列 = x.Id}.合成 = Id)
         If index >= 0 Then
             Tag.RemoveAt(index)
         End If
