@@ -143,6 +143,8 @@ Partial Public Class MainWindow
     Private WithEvents 图层 As New 操作技巧
 
     Private Sub Box_返回操作(指令 As 操作类型, 控件 As 控件) Handles Box.返回操作
+        ' A picture deleted from its frame leaves the page's picture list too (编号 is its Name), so ModiBg does not draw it again.
+        If 指令 = 操作类型.删除 Then Box.页参.Pic.RemoveAll(Function(x) x.Name = 控件.编号.ToString)
         Dim 面板 = 页面板()
         If 面板 Is Nothing Then Return
         If 图层.Parent Is Nothing Then Layers.Children.Add(图层)
