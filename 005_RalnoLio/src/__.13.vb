@@ -29,8 +29,8 @@ Public Class 标注
     End Sub
     Public Sub 删除(Id As Int64)
         ' Only the first matching label is removed, and an unknown Id changes nothing. The page's text of a label
-        ' (转文本库) carries the 编号 99/99/999/Id, which names its label too.
-        Dim index = Tag.FindIndex(Function(x) x.Id = Id OrElse New 编号() With {.页 = 99, .组 = 99, .行 = 999, .列 = x.Id}.合成 = Id)
+        ' (转文本库) carries its 文本编号, which names the label too.
+        Dim index = Tag.FindIndex(Function(x) x.Id = Id OrElse 文本编号(x.Id) = Id)
         If index >= 0 Then
             Tag.RemoveAt(index)
         End If
@@ -61,13 +61,17 @@ Public Class 标注
         Pic = _新标注.Pic
         Tag = _新标注.Tag
     End Sub
+    ''' <summary>The 编号 of a label's page text: 99/99/999/Id.</summary>
+    Private Shared Function 文本编号(Id As Int64) As Int64
+        Return New 编号() With {.页 = 99, .组 = 99, .行 = 999, .列 = Id}.合成
+    End Function
     Public Function 转文本库() As List(Of 模板.文本)
         Dim wbs = New List(Of 模板.文本)
         Dim cid = 0
         For Each t In Tag
             cid += 1
             ' 编号 comes from t.Id, but 列号 is the 1-based position in Tag.
-            Dim _id = New 编号() With {.页 = 99, .组 = 99, .行 = 999, .列 = t.Id}.合成
+            Dim _id = 文本编号(t.Id)
             ' The page-code label's BackCon ("第X/Y页") is the format its 页码 text fills in.
             t.扩展.总页.格式 = t.BackCon
             wbs.Add(New 模板.文本 With {
