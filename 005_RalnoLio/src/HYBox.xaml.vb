@@ -130,6 +130,11 @@ Public Class HYBox
                                     BLi(i).卡.卡片 = 替换.提取(CLI.LI, Pnum)
                                     BLi(i).卡.锁定 = 锁定状态.可调
                                     BLi(i).卡.类型 = IIf(Ftyp = "Han", 模板.字卡类型.汉字可调, IIf(Ftyp = "Yin", 模板.字卡类型.拼音可调, 模板.字卡类型.音字同步))
+                                Case Else
+                                    ' Any other 重复 (the presets' 单格重复, 拼音间隔 …) fills as 一次.
+                                    BLi(i).卡.卡片 = 替换.提取(CLI.LI, nc)
+                                    BLi(i).卡.锁定 = 锁定状态.可调
+                                    BLi(i).卡.类型 = IIf(Ftyp = "Han", 模板.字卡类型.汉字可调, IIf(Ftyp = "Yin", 模板.字卡类型.拼音可调, 模板.字卡类型.音字同步))
                             End Select
                             BLi(i).SetCon()
                             BLi(i).SetT()
@@ -161,6 +166,10 @@ Public Class HYBox
                                     BLi(i).卡.类型 = 字卡类型.音字同步
                                 Case 重复类型.循环
                                     BLi(i).卡.卡片 = 替换.提取(CLI.LI, Pnum)
+                                    BLi(i).卡.锁定 = 锁定状态.可调
+                                    BLi(i).卡.类型 = 字卡类型.音字同步
+                                Case Else
+                                    BLi(i).卡.卡片 = 替换.提取(CLI.LI, nc)
                                     BLi(i).卡.锁定 = 锁定状态.可调
                                     BLi(i).卡.类型 = 字卡类型.音字同步
                             End Select
