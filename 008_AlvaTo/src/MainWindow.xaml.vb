@@ -95,6 +95,9 @@ Public Class MainWindow
         对齐.DFXY_TXT = New Point(M.Weiyi.Left, M.Weiyi.Top)
         当前 = 1
         重计页数()
+        ' As a page turn does (ScrollBox.ModiCon), the panel takes the count before its layers load
+        ' (LoadDiv, queued by Footer, reads it when 新页 has returned): 第X/Y页 on page 1 shows the total.
+        M.总页数 = Box.Pnum
         PageBar.当前页 = 当前
         Page_Set.默认 = P.Paper
         Fx_Set.默认 = P.Pfx
