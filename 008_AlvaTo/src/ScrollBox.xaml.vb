@@ -458,10 +458,13 @@ Public Class ScrollBox
             For Each p As Template.MainPanel In CtrlBox.Children
                 If Not p Is Nothing Then
                     p.底格 = _Dige
-                    p.XYnum = GetXy()
-                    XYNUM = GetXy()
+                    ' Only the Auto page takes the pen's grid, as in ModiTool; fixed layouts keep their own XYN.
                     ' GetXy runs before ModiDige so the panel is redrawn with the grid size for
                     ' the new cell type.
+                    If Ptyp = "Auto" Then
+                        p.XYnum = GetXy()
+                        XYNUM = GetXy()
+                    End If
                     p.ModiDige(强刷)
                 End If
             Next
