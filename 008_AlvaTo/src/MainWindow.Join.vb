@@ -99,14 +99,17 @@ Partial Public Class MainWindow
     End Sub
 
     ''' <summary>The page's special cell of 编号; a new one goes first, so it wins over one it overlaps, with its
-    ''' 规则 (read for every cell by 模板.特殊) and the cell's 状态 where one is given (a stroke cell stays one).</summary>
+    ''' 规则 (read for every cell by 模板.特殊) and the cell's 状态 where one is given (a stroke cell stays one).
+    ''' A new one changes only what the pick sets: its text colour and background are 可调笔刷, which 模板.特殊
+    ''' reads as the row's, and its 叠加 is that of a cell with no special cell.</summary>
     Private Function 特格于(编号 As Long, Optional 状态 As 内容类型 = 内容类型.未知) As 特格
         Dim 面板 = 页面板()
         If 面板 Is Nothing Then Return New 特格
         If 面板.特殊格 Is Nothing Then 面板.特殊格 = New List(Of 特格)
         Dim T = 面板.特殊格.Find(Function(x) x.编号 = 编号)
         If T Is Nothing Then
-            T = New 特格 With {.编号 = 编号, .规则 = New RalnoLio.同步规则, .状态 = 状态}
+            T = New 特格 With {.编号 = 编号, .规则 = New RalnoLio.同步规则, .状态 = 状态,
+                .字色 = 颜色.可调笔刷, .背色 = 颜色.可调笔刷, .叠加 = 叠加形态.叠加}
             面板.特殊格.Insert(0, T)
         End If
         Return T
