@@ -504,10 +504,10 @@ Class 笔势设置器
 
     ''' <summary>
     ''' Clicking any tile replaces the card with a new one and drops all marks. 新建 then copies the
-    ''' character back from 当前文字.
+    ''' character back from 当前文字; the card keeps its 编号, the page's card a pick goes back to.
     ''' </summary>
     Private Sub DWB_PreviewMouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs)
-        数据.卡片 = New Card()
+        数据.卡片 = New Card() With {.编号 = 数据.卡片.编号}
 
         笔势组.Clear()
         笔势区.Children.Clear()
@@ -569,7 +569,8 @@ Class 笔势设置器
                 If 数据.字样 = 实心字样.描红 Then 数据.字样 = 实心字样.M描红
 
                 载入()
-            Case 操作类型.单元JSON, 操作类型.图片信息 '载入用户所选的笔势数据
+            Case 操作类型.单元JSON, 操作类型.图片信息, 操作类型.有底字 '载入用户所选的笔势数据
+                ' 有底字 is what a tile's 使用该笔势 button (ED_Drag.左按钮) sends.
 
                 Dim 图片名 As String = I & ".Png"
                 Dim 图片路径 As String = AppDomain.CurrentDomain.BaseDirectory & "Fonts\笔势区\" & IIf(数据.状态 = 内容类型.笔画, 替换.汉字转笔画(DirectCast(数据.卡片, HanYin).汉字), DirectCast(数据.卡片, HanYin).汉字) & "\" & 图片名
