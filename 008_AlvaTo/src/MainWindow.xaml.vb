@@ -209,7 +209,9 @@ Public Class MainWindow
                 Dim B As New 笔势设置器 With {.来源编号 = 内容.编号, .软件版本 = Box.版本}
                 B.数据.状态 = 单元于(内容).状态
                 B.数据.卡片 = 单元于(内容).卡片
-                B.数据.卡片.编号 = 页卡(内容).编号
+                ' The pick goes back to the row's card of this number (MainPanel.新笔势 → 笔势入音画), which
+                ' the page's card list may not hold (a text with spaces numbers it otherwise).
+                B.数据.卡片.编号 = 单元卡(内容).编号
                 AddHandler B.返回指令, AddressOf 执行指令
                 B.ShowDialog()
             Case 单元事件.区块设置
