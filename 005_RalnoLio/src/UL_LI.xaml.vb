@@ -37,6 +37,13 @@ Public Class UL_LI
                 For i = Li.Count To U.外行 - 1
                     Dim g As New Li_Pbox
                     AddHandler g.返回指令, AddressOf 接收指令
+                    ' The row shows one card; its other cells hold blank cards numbered by column, so a
+                    ' cell's command is numbered as the row's card U.起点 + i first, and a pick from any
+                    ' cell of the row goes back to that card.
+                    g.双击 = Sub(s, e)
+                                 CType(s, DWB).M.卡片.编号 = U.起点 + g.L.Id
+                                 Li_Pbox.单元指令(s, g.版本, AddressOf 接收指令)
+                             End Sub
                     g.版本 = 版本
                     g.右键 = 菜单
 
@@ -117,6 +124,20 @@ Public Class UL_LI
                            L.行.底格颜色 = U.底格颜色 : L.行.底格透明度 = U.底格透明度 : L.行.默认字色 = U.默认字色 : L.行.文字颜色 = U.文字颜色 : L.行.文字透明度 = U.文字透明度 : L.行.线框颜色 = U.线框颜色 : L.行.线框透明度 = U.线框透明度 : L.行.间距 = U.内间距
                            L.行.音画 = 替换.提取(U.音画, L.行.Id * U.内列 + U.起点 + 1, U.内列)
                            L.SetLen()
+                       End If
+                   End Sub)
+    End Sub
+    ''' <summary>
+    ''' A page card read back (by its 编号) becomes the card of the row that shows it (U.起点 + the row's
+    ''' Id), and the row is drawn again, as AddLen fills it.
+    ''' </summary>
+    Public Sub 行卡赋值(h As Card)
+        Li.ForEach(Sub(L)
+                       If U.起点 + L.L.Id = h.编号 Then
+                           L.L.内容 = h.汉字
+                           L.L.内容转音画("UL_LI:::::::::行卡赋值", 0, 2)
+                           For Each c In L.L.音画 : c.编号 = h.编号 : Next
+                           L.SetC("")
                        End If
                    End Sub)
     End Sub

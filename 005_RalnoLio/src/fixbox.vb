@@ -315,13 +315,15 @@ Partial Public Class FixBox
             End If
 
             UL_LI.ForEach(Sub(X)
-                              ' Stroke and pen-control elements keep their content. Every other
-                              ' UL_LI reloads the pronunciation and redraws.
+                              ' A stroke or pen-control row takes only the card it shows (a pick from
+                              ' it). Every other UL_LI reloads the pronunciation and redraws.
                               If Not X.U.元素 = 模板.内容类型.笔划 And Not X.U.元素 = 模板.内容类型.控笔 Then
 
 
                                   行.读音入音画(h)
                                   X.SetAll()
+                              Else
+                                  X.行卡赋值(h)
                               End If
 
                           End Sub)
