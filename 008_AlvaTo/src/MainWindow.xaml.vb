@@ -304,6 +304,12 @@ Public Class MainWindow
         Box.ModiFont()
     End Sub
 
+    ''' <summary>A colour picked in 颜色 becomes the page's text colour.</summary>
+    Private Sub 取色_ReColor(CS As 颜色.色彩) Handles 取色.ReColor
+        Box.页参.Tcolor = 颜色.笔刷(CS.色彩)
+        Box.ModiColor()
+    End Sub
+
     Private Sub 背景_ReBG(bl As List(Of RalnoLio.Bgpic)) Handles 背景.ReBG
         ' The size/opacity/rotate steps come from BgPic's timer thread.
         Dispatcher.Invoke(Sub()

@@ -401,6 +401,19 @@ Public Class ScrollBox
             CyvoTo.Tlog.Msg(ex, "易字帖")
         End Try
     End Sub
+    ''' <summary>The page's text colour (页参.Tcolor) goes to each panel, which draws its cells again (ModiMain).</summary>
+    Public Sub ModiColor()
+        Try
+            For Each p As Template.MainPanel In CtrlBox.Children
+                If Not p Is Nothing Then
+                    p.TColor = 页参.Tcolor
+                    p.ModiMain()
+                End If
+            Next
+        Catch ex As Exception
+            CyvoTo.Tlog.Msg(ex, "易字帖")
+        End Try
+    End Sub
     Public Sub ModiWeiyi()
         Try
             Doevent()
