@@ -22,6 +22,8 @@ Partial Public Class MainWindow
                 图像列表.版本 = Box.版本
                 图像列表.Show()
             Case 单元事件.添加图片
+                ' A background-window picture's row opens the background window, so the picture never becomes a setter picture.
+                If 背景窗图(JsonConvert.DeserializeObject(Of 图片)(内容.信息).编号) Then ReSelect("弹出背景编辑窗口") : Exit Select
                 Dim T As New 图片设置器 With {.版本 = Box.版本, .页码 = 当前, .图 = JsonConvert.DeserializeObject(Of 图片)(内容.信息)}
                 AddHandler T.返回指令, AddressOf 执行指令
                 T.加载()
@@ -134,6 +136,14 @@ Partial Public Class MainWindow
     Private Sub 回卡(C As Card)
         页面板()?.更新卡片(C.编号, C)
     End Sub
+
+    ''' <summary>A picture of the background window: in the page's picture list (Name is its 编号) with no element
+    ''' in the page's layers (控件库), so ModiBg draws it, as the setter's pictures are not.</summary>
+    Private Function 背景窗图(编号 As Long) As Boolean
+        Dim 面板 = 页面板()
+        Return 面板 IsNot Nothing AndAlso Box.页参.Pic.Exists(Function(x) x.Name = 编号.ToString) AndAlso
+            Not 面板.模组.控件库.Exists(Function(x) x.编号 = 编号)
+    End Function
 
     Private Sub 图像列表_返回指令(指令 As 单元事件, 内容 As 事件内容) Handles 图像列表.返回指令
         执行指令(指令, 内容)

@@ -272,13 +272,16 @@ Public Class MainWindow
                 AddHandler Y.ReCard, AddressOf 回卡
                 Y.ShowDialog()
             Case 单元事件.图片单元
-                Dim T As New 图片设置器 With {.版本 = Box.版本, .页码 = 当前}
+                ' A new picture gets its own 编号, as the picture list's add button gives one, so it does not replace the last.
+                Dim T As New 图片设置器 With {.版本 = Box.版本, .页码 = 当前, .图 = New 模板.图片 With {.编号 = Unix.NowToStr}}
                 AddHandler T.返回指令, AddressOf 执行指令
                 T.ShowDialog()
             Case 单元事件.图片设置
                 Dim 图 = Newtonsoft.Json.JsonConvert.DeserializeObject(Of 模板.图片)(内容.信息)
                 ' The page's picture list keeps the picture: a new one is added, an edited one replaced.
                 Dim n = Box.页参.Pic.FindIndex(Function(x) x.Name = 图.转PAGEPIC.Name)
+                ' A background-window picture keeps its form (XY, Size a scale, Opc a fraction): its row's eye only shows or hides it where ModiBg draws it.
+                If n >= 0 AndAlso 背景窗图(图.编号) Then Box.页参.Pic(n).Show = 图.可见 = Visibility.Visible : 页面板().ModiBg() : Exit Select
                 If n >= 0 Then Box.页参.Pic(n) = 图.转PAGEPIC Else Box.页参.Pic.Add(图.转PAGEPIC)
                 页面板()?.修图片(图, 操作对象.主要对象)
             Case 单元事件.模件
