@@ -200,6 +200,8 @@ Partial Public Class MainPanel
                         模组.控件库.Add(New 模板.控件 With {.类型 = 模板.控件类型.SignImg, .编号 = IMG.编号, .数据 = JsonConvert.SerializeObject(IMG), .Z序 = 模组.控件库.Count})
                     Else
                         模组.控件库(i).数据 = JsonConvert.SerializeObject(IMG)
+                        ' A logo switched on again (ScrollBox.ModiLogo hid its entry when it was switched off).
+                        模组.控件库(i).隐藏 = False
                     End If
                 End If
             End If

@@ -310,6 +310,8 @@ Public Class ScrollBox
                     p.Logo = MyLogo
                     ' The page draws its Sign's logo: it takes the picked picture and switch, keeps its place and size.
                     p.Sign.Logo.Img = MyLogo.Img : p.Sign.Logo.IsShow = MyLogo.IsShow
+                    ' LoadSub writes the logo's entry only while it is shown (and shows it then): a logo switched off leaves the page here.
+                    If Not MyLogo.IsShow Then p.模组.控件库.FindAll(Function(c) c.类型 = RalnoLio.模板.控件类型.SignImg).ForEach(Sub(c) c.隐藏 = True)
                     p.SetSign()
                 End If
             Next

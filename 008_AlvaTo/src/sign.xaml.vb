@@ -25,11 +25,12 @@ Partial Public Class sign
         PageUrlT.Text = Comm.MyFooter.PageUrl.Text
         PageUrlS.IsChecked = Comm.MyFooter.PageUrl.IsShow
         ' Setting PageLogo.Text runs PageLogo_TextChanged, whose Uri throws on a path that is not
-        ' absolute. The catch then also skips the logo show switch.
+        ' absolute (the default logo's pack path). The logo show switch is set first, so the box
+        ' shows the logo's state also then.
+        PageLogoS.IsChecked = Comm.MyLogo.IsShow
         Try
             PageLogo.Text = Comm.MyLogo.Img
             Comm.MyLogo.Img = Comm.MyLogo.Img
-            PageLogoS.IsChecked = Comm.MyLogo.IsShow
         Catch ex As Exception
 
         End Try
