@@ -283,6 +283,8 @@ Public Class MainWindow
                 页面板()?.修图片(图, 操作对象.主要对象)
             Case 单元事件.模件
                 页面板()?.添加模块(内容.信息)
+                ' One pick places one module: the placing layer goes once it is placed.
+                Box.隐藏Mobox()
             Case 单元事件.基础版, 单元事件.升级闲置版
                 Dim d As New donate With {.Title = "版本介绍", .版本 = Box.版本, .Type = donate.类型.升级}
                 d.ShowDialog()
