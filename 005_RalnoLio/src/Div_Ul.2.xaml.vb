@@ -539,6 +539,10 @@ Partial Public Class Div_Ul
         Select Case 指令
             Case 模板.单元事件.修改图源
                 Me.指令 = 模板.模块指令.空指令 '在返回指令后自动取消
+            Case 模板.单元事件.锁定控件
+                ' A lock set in an element's frame is kept in its 控件库 entry, which 加载控件 applies at each page turn.
+                Dim C = Me.M.控件库.Find(Function(x) x.编号 = 内容.编号)
+                If C IsNot Nothing Then C.锁定 = JsonConvert.DeserializeObject(Of 模板.控件)(内容.信息).锁定
         End Select
         RaiseEvent 返回指令(指令, 内容)
     End Sub

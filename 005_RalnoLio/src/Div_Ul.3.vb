@@ -153,12 +153,12 @@ Partial Public Class Div_Ul
         M.控件库.Where(Function(x) x.编号 = 编号).ToList().ForEach(Sub(x) x.名称 = 名称)
     End Sub
 
-    ''' <summary>A locked element can no longer be dragged or sized.</summary>
+    ''' <summary>A locked element can no longer be dragged or sized: its frame's 锁定 is set from the entry, its lock button shows it.</summary>
     Public Sub 锁定控件(编号 As Long)
         Dim C = M.控件库.Find(Function(x) x.编号 = 编号)
         If C Is Nothing Then Return
         For Each E As Object In 元件(编号)
-            E.类型 = If(C.锁定, DragZoom.无操作, DragZoom.锁定分层)
+            E.锁定 = C.锁定
         Next
     End Sub
     Public Sub 隐藏控件(编号 As Long)
@@ -212,6 +212,8 @@ Partial Public Class Div_Ul
             Case Else
                 Dim i = M.控件库.FindIndex(Function(x) x.编号 = C.编号)
                 If i >= 0 Then M.控件库(i).数据 = C.数据 Else M.控件库.Add(C)
+                ' The frame's unlock comes as 解锁; its entry is unlocked as its lock is stored (接收指令).
+                If 指令 = 模板.操作类型.解锁 AndAlso i >= 0 Then M.控件库(i).锁定 = False
         End Select
         RaiseEvent 操作(指令, C)
     End Sub

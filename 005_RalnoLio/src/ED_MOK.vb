@@ -43,6 +43,17 @@ Public Class ED_MOK
         End Set
     End Property
 
+    ''' <summary>The frame's lock: a locked element can no longer be dragged or sized (Div_Ul.锁定控件 sets it from its entry).</summary>
+    Public Property 锁定 As Boolean
+        Get
+            Return DG.Dv.锁定
+        End Get
+        Set(value As Boolean)
+            DG.Dv.锁定 = value
+            DG.锁定()
+        End Set
+    End Property
+
     ''' <summary>Draws the module's elements anew and places this copy.</summary>
     Public Sub 刷新控件(编号 As Long)
         Width = M.参.列数

@@ -29,6 +29,17 @@ Public Class ED_Text
         End Set
     End Property
 
+    ''' <summary>The frame's lock: a locked element can no longer be dragged or sized (Div_Ul.锁定控件 sets it from its entry).</summary>
+    Public Property 锁定 As Boolean
+        Get
+            Return DG.Dv.锁定
+        End Get
+        Set(value As Boolean)
+            DG.Dv.锁定 = value
+            DG.锁定()
+        End Set
+    End Property
+
     ''' <summary>Builds the text (the 序号-th piece of its page text) and lays it out.</summary>
     Public Sub 加载(提示 As String, 序号 As Integer)
         Me.序号 = 序号
