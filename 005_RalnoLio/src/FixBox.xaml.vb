@@ -109,6 +109,15 @@ Partial Public Class FixBox
         Intstyle(Me.MainGrid, False)
         返回属性()
     End Sub
+    ''' <summary>MainPanel.ModiBGOP's backing: on Mbox, which 设置坐标 and DG move to the table offset, so it lies behind the cells.</summary>
+    Public Property 背衬 As Brush
+        Get
+            Return Mbox.Background
+        End Get
+        Set(value As Brush)
+            Mbox.Background = value
+        End Set
+    End Property
 
 
 End Class

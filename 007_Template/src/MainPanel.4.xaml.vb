@@ -385,12 +385,16 @@ Partial Public Class MainPanel
             Trace.WriteLine(ex.ToString)
         End Try
     End Sub
-    ''' <summary>The picture setter's 桌布透视 (0 to 100) and AddObj's 背景透明 (0): the opacity, in percent like the
-    ''' other 透明 values, of the panel's 背景色 behind each layout box; 0, at every build, leaves a picture under the grid seen.</summary>
+    ''' <summary>The picture setter's 桌布透视 (0 to 100) and AddObj's 背景透明: the opacity, in percent like the
+    ''' other 透明 values, of the panel's 背景色 behind each layout box, kept in 背景透明 for the next build; 0 gives
+    ''' no background, so the mouse reaches a picture under the grid between the cells.</summary>
     Public Sub ModiBGOP(Value As Integer)
         Try
+            背景透明 = Value
+            Dim 笔 = If(Value = 0, Nothing, CyvoTo.颜色.笔刷(Value, 背景色))
             For Each C As Control In MainBox.Children
-                C.Background = CyvoTo.颜色.笔刷(Value, 背景色)
+                ' A FixBox stays at (0,0) and moves its grid (Mbox) to the table offset: its backing goes on the grid.
+                If TypeOf C Is FixBox Then CType(C, FixBox).背衬 = 笔 Else C.Background = 笔
             Next
         Catch ex As Exception
             Trace.WriteLine(ex.ToString)

@@ -241,6 +241,8 @@ Public Class 图片设置器
     End Sub
 
     Private Sub 桌布透视_ValueChanged(sender As Object, e As Windows.RoutedPropertyChangedEventArgs(Of Double))
+        ' Kept, so Activated, which runs each time the window comes back to the front, does not send 50 again.
+        背透 = CInt(桌布透视.Value)
         Dim boxx As New 事件内容 With {.编号 = CInt(桌布透视.Value), .信息 = ""}
         RaiseEvent 返回指令(单元事件.背布透明, boxx)
     End Sub
@@ -281,7 +283,7 @@ Public Class 图片设置器
         镜像 = 图.镜像
         水平镜像.IsChecked = 镜像.水平
         垂直镜像.IsChecked = 镜像.垂直
-        图片透明.Value = 图.透明 * 100
+        图片透明.Value = CInt(图.透明)
     End Sub
     Private Sub 横向缩放_PreviewMouseWheel(sender As Object, e As System.Windows.Input.MouseWheelEventArgs)
         图片宽度.Value = IIf(e.Delta > 0, 图片宽度.Value + 1, 图片宽度.Value - 1)
