@@ -95,9 +95,6 @@ Public Class MainWindow
         对齐.DFXY_TXT = New Point(M.Weiyi.Left, M.Weiyi.Top)
         当前 = 1
         重计页数()
-        ' As a page turn does (ScrollBox.ModiCon), the panel takes the count before its layers load
-        ' (LoadDiv, queued by Footer, reads it when 新页 has returned): 第X/Y页 on page 1 shows the total.
-        M.总页数 = Box.Pnum
         PageBar.当前页 = 当前
         Page_Set.默认 = P.Paper
         Fx_Set.默认 = P.Pfx
@@ -391,6 +388,10 @@ Public Class MainWindow
     Private Sub 重计页数()
         Box.Pnum = Math.Max(1, CInt(Math.Ceiling(Len(Box.Content) / Box.页参.Snum)))
         PageBar.总页数 = Box.Pnum
+        ' As a page turn does (ScrollBox.ModiCon), the panel takes the count and loads its layers again
+        ' (LoadDiv, run once 新页 or the strip change has returned), so 第X/Y页 shows the new total.
+        Dim 面板 = 页面板()
+        If 面板 IsNot Nothing Then 面板.总页数 = Box.Pnum : 面板.LoadDiv("重计页数")
     End Sub
 
     Private Sub MainWindow_PowerEve(s As String) Handles Me.PowerEve
