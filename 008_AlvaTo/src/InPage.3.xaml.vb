@@ -74,7 +74,9 @@ Partial Public Class InPage
 
     End Sub
     Private Sub ErLieBai_Click(sender As Object, e As RoutedEventArgs)
-        newp.Snum = 132
+        ' 2K fills two cells of each of the 11 rows (HYBox.SetCon), so a page holds 22 characters and
+        ' the page count (重计页数) reaches page 2 of a longer text.
+        newp.Snum = 22
         newp.XYN = New Size(12, 11)
         newp.Font = 字体库.楷体
         newp.Content = "早晨穿戴鲜艳服装打扮校园敬爱国旗敬礼铜钟教室"
