@@ -94,6 +94,8 @@ Partial Public Class MainWindow
                 Box.页参.Dige = 内容.信息
                 Box.Dige = 内容.信息
                 Box.ModiDige(True)
+                ' As the grid strip (ReSelect): the grid changes how many characters an Auto page holds.
+                If Box.Ptyp = "Auto" Then 重计页数()
             Case 单元事件.更改字帖
                 Box.Content = 内容.信息
                 Box.SetCon()
