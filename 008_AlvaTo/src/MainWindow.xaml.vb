@@ -388,10 +388,10 @@ Public Class MainWindow
     Private Sub 重计页数()
         Box.Pnum = Math.Max(1, CInt(Math.Ceiling(Len(Box.Content) / Box.页参.Snum)))
         PageBar.总页数 = Box.Pnum
-        ' As a page turn does (ScrollBox.ModiCon), the panel takes the count and loads its layers again
-        ' (LoadDiv, run once 新页 or the strip change has returned), so 第X/Y页 shows the new total.
+        ' As a page turn does (ScrollBox.ModiCon), the panel takes the count; its labels load again as the
+        ' footer loads them (SetSign → LoadDiv, run once 新页 or the change has returned), so 第X/Y页 shows it.
         Dim 面板 = 页面板()
-        If 面板 IsNot Nothing Then 面板.总页数 = Box.Pnum : 面板.LoadDiv("重计页数")
+        If 面板 IsNot Nothing Then 面板.总页数 = Box.Pnum : 面板.SetSign()
     End Sub
 
     Private Sub MainWindow_PowerEve(s As String) Handles Me.PowerEve
