@@ -166,7 +166,8 @@ Partial Public Class 模板
                     .卡片.解析 = T.卡片.解析
                     .线框透明 = T.线框透明
                     .线框颜色 = T.线框颜色
-                    .背景颜色 = T.背景颜色
+                    ' 可调笔刷 (a pick's special cell) keeps the cell's background, as 模板.特殊 does.
+                    .背景颜色 = IIf(T.背景颜色.Color = 颜色.可调笔刷.Color, 单元格.M.背景颜色, T.背景颜色)
                     .状态 = T.状态
                     ' This must stay after the 字样 and 状态 assignments. 单元格.M already holds the new
                     ' values here, so the derived event follows them.
