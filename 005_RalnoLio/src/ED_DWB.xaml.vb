@@ -72,7 +72,8 @@ Public Partial Class ED_DWB
         DG.Dv.类型 = 操作
         DG.ShowMe()
     End Sub
-    Private Sub DG_指令(C As 模板.操作类型)
+    ''' <summary>The frame's commands (a 指令串 button's 有底字 …) go out with the cell's 编号.</summary>
+    Private Sub DG_指令(C As 模板.操作类型) Handles DG.指令
         RaiseEvent 指令(C, M.编号)
     End Sub
     Private Sub D_PreviewMouseDoubleClick(sender As Object, e As MouseButtonEventArgs)
