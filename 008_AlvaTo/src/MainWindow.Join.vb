@@ -170,7 +170,8 @@ Partial Public Class MainWindow
         If 面板 Is Nothing Then Return
         Dim A = JsonConvert.DeserializeObject(Of 控件行.单行)(内容.信息)
         Select Case 指令
-            Case 单元事件.删除控件 : 面板.删除控件(A.编号, A.类型)
+            ' As a delete in the element's frame: a picture leaves the page's picture list too, and the row its list.
+            Case 单元事件.删除控件 : 面板.删除控件(A.编号, A.类型) : Box_返回操作(操作类型.删除, New 控件 With {.编号 = A.编号, .类型 = A.类型})
             Case 单元事件.控件锁定状态变化 : 面板.控件锁定(A.编号, A.锁定)
             Case 单元事件.控件状态变化 : 面板.控件隐藏(A.编号, A.隐藏)
             Case 单元事件.控件改名 : 面板.改名(A.编号, A.自定义)

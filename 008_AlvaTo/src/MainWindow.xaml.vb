@@ -280,6 +280,8 @@ Public Class MainWindow
                 ' A new picture gets its own 编号, as the picture list's add button gives one, so it does not replace the last.
                 Dim T As New 图片设置器 With {.版本 = Box.版本, .页码 = 当前, .图 = New 模板.图片 With {.编号 = Unix.NowToStr}}
                 AddHandler T.返回指令, AddressOf 执行指令
+                ' As for the list's new picture: 取消 then sends back this picture (加载 keeps it), not the setter's default 编号 1.
+                T.加载()
                 T.ShowDialog()
             Case 单元事件.图片设置
                 Dim 图 = Newtonsoft.Json.JsonConvert.DeserializeObject(Of 模板.图片)(内容.信息)
