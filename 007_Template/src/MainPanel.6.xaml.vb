@@ -42,6 +42,8 @@ Partial Public Class MainPanel
                     Obj.行.内框 = Me.内框
                     Obj.行.外框颜色 = Me.DgColor
                     Obj.行.外框透明度 = Me.框透
+                    ' As ModiMain gives it: the grid's own background (SetLi) is the panel's, none by default, so at 桌布透视 0 the mouse reaches a picture under it.
+                    Obj.行.整体背色 = Me.整体背景
                     Obj.SnapsToDevicePixels = True
                     Obj.行.内容转音画("", 0, 2)
                     Obj.行.音画 = Me.CardLi.LI
