@@ -278,7 +278,8 @@ Public Class MainWindow
                 Y.ShowDialog()
             Case 单元事件.图片单元
                 ' A new picture gets its own 编号, as the picture list's add button gives one, so it does not replace the last.
-                Dim T As New 图片设置器 With {.版本 = Box.版本, .页码 = 当前, .图 = New 模板.图片 With {.编号 = Unix.NowToStr}}
+                ' The setter starts from the panel's 桌布透视 (背景透明), which its Activated sends back.
+                Dim T As New 图片设置器 With {.版本 = Box.版本, .页码 = 当前, .图 = New 模板.图片 With {.编号 = Unix.NowToStr}, .背透 = If(页面板()?.背景透明, 50)}
                 AddHandler T.返回指令, AddressOf 执行指令
                 T.ShowDialog()
             Case 单元事件.图片设置
