@@ -358,10 +358,11 @@ Partial Public Class MainPanel
     End Sub
 
     Public Sub 控件锁定(编号 As Long, Optional 锁定 As Boolean = False)
-        ' The layer list's lock is kept in 模组's entry, which DIVUL.锁定控件 applies now and LoadSub at each page turn.
+        ' The layer list's lock is kept in 模组's entry, which both layers' 锁定控件 apply now (a background picture lies in DIVBG) and LoadSub at each page turn.
         Dim i = 模组.控件库.FindIndex(Function(L) L.编号 = 编号)
         If i >= 0 Then 模组.控件库(i).锁定 = 锁定
         DIVUL.锁定控件(编号)
+        DIVBG.锁定控件(编号)
     End Sub
 
     Public Sub 控件隐藏(编号 As Long, Optional 锁定 As Boolean = False)
