@@ -366,9 +366,6 @@ Partial Public Class MainPanel
     End Sub
 
     Public Sub 控件隐藏(编号 As Long, Optional 锁定 As Boolean = False)
-        ' The layer list's eye (its 隐藏, passed here as 锁定) is kept in 模组's entry, which 隐藏控件 applies now and LoadSub at each page turn.
-        Dim i = 模组.控件库.FindIndex(Function(L) L.编号 = 编号)
-        If i >= 0 Then 模组.控件库(i).隐藏 = 锁定
         DIVUL.隐藏控件(编号)
         DIVBG.隐藏控件(编号)
     End Sub
