@@ -114,10 +114,6 @@ Public Class HYBox
                                     BLi(i).卡.卡片 = 替换.提取(CLI.LI, insa)
                                     BLi(i).卡.锁定 = 锁定状态.可调
                                     BLi(i).卡.类型 = IIf(Ftyp = "Han", 模板.字卡类型.汉字可调, IIf(Ftyp = "Yin", 模板.字卡类型.拼音可调, 模板.字卡类型.音字同步))
-                                Case 重复类型.一次
-                                    BLi(i).卡.卡片 = 替换.提取(CLI.LI, nc)
-                                    BLi(i).卡.锁定 = 锁定状态.可调
-                                    BLi(i).卡.类型 = IIf(Ftyp = "Han", 模板.字卡类型.汉字可调, IIf(Ftyp = "Yin", 模板.字卡类型.拼音可调, 模板.字卡类型.音字同步))
                                 Case 重复类型.整篇
                                     ' This restarts from the first entry on every page, because
                                     ' only i is used, not the page.
@@ -131,7 +127,7 @@ Public Class HYBox
                                     BLi(i).卡.锁定 = 锁定状态.可调
                                     BLi(i).卡.类型 = IIf(Ftyp = "Han", 模板.字卡类型.汉字可调, IIf(Ftyp = "Yin", 模板.字卡类型.拼音可调, 模板.字卡类型.音字同步))
                                 Case Else
-                                    ' Any other 重复 (the presets' 单格重复, 拼音间隔 …) fills as 一次.
+                                    ' 一次, and any other 重复 (the presets' 单格重复, 拼音间隔 …): the cell counted across pages.
                                     BLi(i).卡.卡片 = 替换.提取(CLI.LI, nc)
                                     BLi(i).卡.锁定 = 锁定状态.可调
                                     BLi(i).卡.类型 = IIf(Ftyp = "Han", 模板.字卡类型.汉字可调, IIf(Ftyp = "Yin", 模板.字卡类型.拼音可调, 模板.字卡类型.音字同步))
@@ -156,10 +152,6 @@ Public Class HYBox
                                     BLi(i).卡.卡片 = 替换.提取(CLI.LI, nr * 2 + i Mod L.列数 Mod 2)
                                     BLi(i).卡.锁定 = 锁定状态.可调
                                     BLi(i).卡.类型 = 字卡类型.音字同步
-                                Case 重复类型.一次
-                                    BLi(i).卡.卡片 = 替换.提取(CLI.LI, nc)
-                                    BLi(i).卡.锁定 = 锁定状态.可调
-                                    BLi(i).卡.类型 = 字卡类型.音字同步
                                 Case 重复类型.整篇
                                     BLi(i).卡.卡片 = 替换.提取(CLI.LI, i Mod CLI.LI.Count)
                                     BLi(i).卡.锁定 = 锁定状态.可调
@@ -169,6 +161,7 @@ Public Class HYBox
                                     BLi(i).卡.锁定 = 锁定状态.可调
                                     BLi(i).卡.类型 = 字卡类型.音字同步
                                 Case Else
+                                    ' 一次, and any other 重复: the cell counted across pages.
                                     BLi(i).卡.卡片 = 替换.提取(CLI.LI, nc)
                                     BLi(i).卡.锁定 = 锁定状态.可调
                                     BLi(i).卡.类型 = 字卡类型.音字同步
