@@ -56,9 +56,7 @@ Public Class UL_LI
                     g.L.首行 = IIf(Int(i / U.外列) = 0, True, IIf(U.外间距 > 0, True, False))
                     g.L.首列 = IIf(i Mod U.外列 = 0, True, IIf(U.外间距 > 0, True, False))
                     ' Row i shows and carries the page's card U.起点 + i, so a pick from it goes back to that card.
-                    g.L.内容 = CType(替换.提取(U.音画, CInt(U.起点 + i)), HanYin).汉字
-                    g.L.内容转音画("UL_LI:::::::::AddLen", 0, 2)
-                    For Each c In g.L.音画 : c.编号 = U.起点 + i : Next
+                    行卡(g, CType(替换.提取(U.音画, CInt(U.起点 + i)), HanYin).汉字, U.起点 + i)
                     UL.Children.Add(g)
                     Li.Add(g)
 
@@ -134,12 +132,16 @@ Public Class UL_LI
     Public Sub 行卡赋值(h As Card)
         Li.ForEach(Sub(L)
                        If U.起点 + L.L.Id = h.编号 Then
-                           L.L.内容 = h.汉字
-                           L.L.内容转音画("UL_LI:::::::::行卡赋值", 0, 2)
-                           For Each c In L.L.音画 : c.编号 = h.编号 : Next
+                           行卡(L, h.汉字, h.编号)
                            L.SetC("")
                        End If
                    End Sub)
+    End Sub
+    ''' <summary>Row g shows 汉字 as the page's card 编号: its cards are made from it and carry that 编号.</summary>
+    Private Sub 行卡(g As Li_Pbox, 汉字 As String, 编号 As Long)
+        g.L.内容 = 汉字
+        g.L.内容转音画("UL_LI:::::::::行卡", 0, 2)
+        For Each c In g.L.音画 : c.编号 = 编号 : Next
     End Sub
     Public Sub SetDige()
         Li.ForEach(Sub(L)
