@@ -74,8 +74,9 @@ Class 笔势设置器
         Dim 编号 As Long = 内容.编号
         Dim json As String = 内容.信息
         Try
-            Dim W As 手写字 = Newtonsoft.Json.JsonConvert.DeserializeObject(Of 手写字)(json)
-            DirectCast(数据.卡片, HanYin).手写.矢量 = W.矢量
+            ' 手写字选择器 replies with a card holding the picked 手写字; the cell draws it from its 图像 (DWB.获取手写字).
+            Dim W As 手写字 = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Card)(json).手写
+            DirectCast(数据.卡片, HanYin).手写 = W
             数据.状态 = 内容类型.手写
             设置文本()
         Catch ex As Exception
@@ -744,13 +745,19 @@ Class 笔势设置器
 
     Private Sub UL_返回指令(指令 As 单元事件, 内容 As 事件内容)
         Select Case 指令
-            Case 单元事件.属性控制
+            Case 单元事件.属性控制, 单元事件.笔画录入
+                ' 笔画录入器, once closed, goes back to the picker, as in the main window.
                 笔画选择()
-            Case 单元事件.笔画信息
+            Case 单元事件.显示二值化图片
+                ' Below 专业版 the picker's + sends the upgrade question, which the main window asks.
+                RaiseEvent 返回指令(指令, 内容)
+            Case 单元事件.笔画信息, 单元事件.添加笔
 
                 Try
                     Dim A As New 笔画录入器
                     AddHandler A.返回指令, AddressOf UL_返回指令
+                    ' Closed for good, as the main window's entry is, so a hidden one can't reply again.
+                    A.关闭 = True
                     A.标记号 = 内容.编号
                     A.信息 = ""
                     A.ShowDialog()
@@ -759,11 +766,11 @@ Class 笔势设置器
                 End Try
             Case Else
 
-                ' Any other command carries a whole 单元 as JSON, which replaces 数据.
-                Dim U As 单元 = Newtonsoft.Json.JsonConvert.DeserializeObject(Of 单元)(内容.信息)
-                数据 = U
-                设置文本()
-                当前文字.默认 = DirectCast(U.卡片, HanYin).汉字
+                ' A pick (信息传递) carries the picker's card, the stroke as its 汉字, which 新建 gives 数据's card as
+                ' a typed text would; 仅赋值 keeps 当前文字_返回数据 from reopening the picker.
+                当前文字.仅赋值 = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Card)(内容.信息).汉字
+                新建()
+                GetZi()
 
         End Select
     End Sub
