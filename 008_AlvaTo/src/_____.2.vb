@@ -257,9 +257,9 @@ Public Class 解析设置器
 
         Dim LAB As RalnoLio.Label = JsonConvert.DeserializeObject(Of RalnoLio.Label)(内容.信息)
         Select Case 指令
-            Case 模板.单元事件.删除单元
-                ' Removed controls are only collapsed and dropped from the lists. They stay
-                ' children of their panel until 载入 clears it.
+            Case 模板.单元事件.切换控件显隐
+                ' A row's delete (SignLi). Removed controls are only collapsed and dropped from the
+                ' lists. They stay children of their panel until 载入 clears it; the row goes at once.
                 Dim U = 图组.FindLast(Function(x) x.S.编号 = 内容.编号)
                 If Not IsNothing(U) Then
                     U.Visibility = Visibility.Collapsed
@@ -279,10 +279,16 @@ Public Class 解析设置器
                 If (R >= 0) Then
                     解.矢量.RemoveAt(R)
                 End If
-            Case 模板.单元事件.隐藏单元
+                列表组.Children.Remove(列表.Find(Function(x) x.编号 = 内容.编号))
+                列表.RemoveAll(Function(x) x.编号 = 内容.编号)
+            Case 模板.单元事件.实时流值接入
+                ' A row's eye (SignLi): the vector keeps the state for saving, its control shows it.
                 Dim index = 解.矢量.FindIndex(Function(X) X.编号 = 内容.编号)
                 If (index >= 0) Then
                     解.矢量(index).可见 = IIf(LAB.Show = False, Visibility.Collapsed, Visibility.Visible)
+                    图组.ForEach(Sub(x) If x.S.编号 = 内容.编号 Then x.Visibility = 解.矢量(index).可见)
+                    曲组.ForEach(Sub(x) If x.S.编号 = 内容.编号 Then x.Visibility = 解.矢量(index).可见)
+                    文组.ForEach(Sub(x) If x.S.编号 = 内容.编号 Then x.Visibility = 解.矢量(index).可见)
                 End If
         End Select
         ' The form's height follows the selected type: 360 with both text areas for 标示, otherwise
@@ -968,6 +974,7 @@ Public Class 解析设置器
                         文组.Add(M)
                         文本组.Children.Add(M)
                         M.载入()
+                        M.Visibility = DD.可见
                     Case 模板.矢量.图形.曲线
                         Dim M = New 多曲线
                         M.S = DD
@@ -975,6 +982,7 @@ Public Class 解析设置器
                         曲组.Add(M)
                         图形组.Children.Add(M)
                         M.载入()
+                        M.Visibility = DD.可见
                     Case Else
                         Dim M = New 矢量画
                         M.S = DD

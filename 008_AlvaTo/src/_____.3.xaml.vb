@@ -118,16 +118,17 @@ Class 笔势设置器
     Private Sub LI_返回指令(指令 As 单元事件, 内容 As 事件内容)
         编号 = 内容.编号
         Select Case 指令
-            Case 单元事件.删除
-                ' Deletion removes the mark from all three collections, keeping the saved library
-                ' equal to what is drawn.
+            Case 单元事件.切换控件显隐
+                ' A row's delete (SignLi) removes the mark from all three collections, keeping the
+                ' saved library equal to what is drawn, and the list is rebuilt without its row.
                 Dim zi = 笔势组.Find(Function(x) x.BS.编号 = 编号)
                 If zi IsNot Nothing Then
                     DirectCast(数据.卡片, HanYin).笔势.笔势库.Remove(zi.BS)
                     笔势区.Children.Remove(zi)
                     笔势组.Remove(zi)
+                    刷新列表()
                 End If
-            Case 单元事件.图标控制
+            Case 单元事件.滚动到指定控件
                 当前(编号)
             Case Else
 
