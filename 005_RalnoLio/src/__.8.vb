@@ -278,7 +278,9 @@ Partial Public Class 模板
             If C.编号 <= 1000 Then
                 Try
                     Select Case 扩展.模式
-                        Case 页码扩展.内容模式.统一
+                        ' 分页 (an Auto page after a page turn) reads the same list at the page's offset
+                        ' (单元内容), so the card goes in under its 编号 there too, as 笔势入音画 does.
+                        Case 页码扩展.内容模式.统一, 页码扩展.内容模式.分页
                             For i As Integer = 音画.Count To C.编号
                                 音画.Add(New CyvoTo.Card With {.编号 = i})
                             Next
@@ -292,8 +294,6 @@ Partial Public Class 模板
                             Else
                                 扩展.补充.Last.解析赋值(C)
                             End If
-                        Case 页码扩展.内容模式.分页
-
                     End Select
                 Catch ex As Exception
 

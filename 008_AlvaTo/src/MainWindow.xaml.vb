@@ -202,7 +202,8 @@ Public Class MainWindow
                 J.解.单元.状态 = U.状态
                 J.解.单元.字体 = U.字体
                 J.解.单元.编号 = U.编号
-                J.解.单元.卡片.编号 = 页卡(内容).编号
+                ' As 笔势设置: the row's card of this number (MainPanel.新解析 → 解析入音画), not the page list's.
+                J.解.单元.卡片.编号 = 单元卡(内容).编号
                 J.新字(U.卡片.汉字)
                 J.ShowDialog()
             Case 单元事件.笔势设置

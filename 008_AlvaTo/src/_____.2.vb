@@ -836,7 +836,7 @@ Public Class 解析设置器
 
     Private Sub PD_指令(C As 模板.操作类型, I As Long)
         Select Case C
-            Case 模板.操作类型.删除字卡
+            Case 模板.操作类型.删除字卡, 模板.操作类型.删除 ' 删除 is what a tile's frame delete (ED_Drag.DelBtn) sends.
                 Dim M As New 寻址.解析
                 M.字序 = CInt(I)
                 M.汉字 = IIf(解.单元.状态 = 模板.内容类型.汉字笔画, 替换.汉字转笔画(CType(解.单元.卡片, HanYin).汉字), CType(解.单元.卡片, HanYin).汉字)
@@ -881,8 +881,8 @@ Public Class 解析设置器
                 End Try
             ' Applying copies the decoded JSON and image path into the unit's card. The unit is
             ' sent to the owner under this window's 编号, and the window is hidden rather than
-            ' closed.
-            Case 模板.操作类型.确认解析, 模板.操作类型.使用解析
+            ' closed. 有底字 is what a tile's 使用此解析数据 button (ED_Drag.左按钮) sends.
+            Case 模板.操作类型.确认解析, 模板.操作类型.使用解析, 模板.操作类型.有底字
                 Dim F = CStr(I) + ".Png"
                 Dim PATH As String = AppDomain.CurrentDomain.BaseDirectory + "Fonts\解析字\" & IIf(解.单元.状态 = 模板.内容类型.汉字笔画, 替换.汉字转笔画(CType(解.单元.卡片, HanYin).汉字), CType(解.单元.卡片, HanYin).汉字) & "\" & F
                 Dim DD = EXIF.Img.读PNG(PATH)
