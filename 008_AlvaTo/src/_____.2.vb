@@ -484,7 +484,7 @@ Public Class 解析设置器
         设置文本()
     End Sub
 
-    Private Sub 属性_返回属性(单元 As 模板.矢量)
+    Private Sub 属性_返回属性(单元 As 模板.矢量) Handles 属性.返回属性
         Try
             图组.ForEach(Sub(x)
                            If x.S.编号 = 单元.编号 Then
