@@ -25,7 +25,7 @@ Partial Public Class MainWindow
                 ' A background-window picture's row opens the background window, so the picture never becomes a setter picture.
                 Dim 图 = JsonConvert.DeserializeObject(Of 图片)(内容.信息)
                 If 背景窗图(图.编号) Then ReSelect("弹出背景编辑窗口") : Exit Select
-                Dim T As New 图片设置器 With {.版本 = Box.版本, .页码 = 当前, .图 = 图, .背透 = If(页面板()?.背景透明, 50)}
+                Dim T As New 图片设置器 With {.版本 = Box.版本, .页码 = 当前, .图 = 图, .背透 = If(页面板()?.背景透明, 50), .页面 = 页尺寸()}
                 AddHandler T.返回指令, AddressOf 执行指令
                 T.加载()
                 T.ShowDialog()

@@ -276,7 +276,7 @@ Public Class MainWindow
             Case 单元事件.图片单元
                 ' A new picture gets its own 编号, as the picture list's add button gives one, so it does not replace the last.
                 ' The setter starts from the panel's 桌布透视 (背景透明), which its Activated sends back.
-                Dim T As New 图片设置器 With {.版本 = Box.版本, .页码 = 当前, .图 = New 模板.图片 With {.编号 = Unix.NowToStr}, .背透 = If(页面板()?.背景透明, 50)}
+                Dim T As New 图片设置器 With {.版本 = Box.版本, .页码 = 当前, .图 = New 模板.图片 With {.编号 = Unix.NowToStr}, .背透 = If(页面板()?.背景透明, 50), .页面 = 页尺寸()}
                 AddHandler T.返回指令, AddressOf 执行指令
                 ' As for the list's new picture: 取消 then sends back this picture (加载 keeps it), not the setter's default 编号 1.
                 T.加载()
@@ -332,6 +332,11 @@ Public Class MainWindow
     ''' <summary>The page panel the page view holds (registered as "P1").</summary>
     Private Function 页面板() As Template.MainPanel
         Return TryCast(Box.FindName("P1"), Template.MainPanel)
+    End Function
+
+    ''' <summary>The page's size, in which a picture's 坐标 lies: the panel's, less the 40 margin ModiPage adds (its DIVUL.页尺寸).</summary>
+    Private Function 页尺寸() As Size
+        Return If(页面板() Is Nothing, New Size(200, 200), New Size(页面板().Width - 40, 页面板().Height - 40))
     End Function
 
     Private Sub 标注_ReFoot(Act As String) Handles 标注.ReFoot
