@@ -233,7 +233,7 @@ Partial Public Class 多曲线
         园.Data = Geometry.Parse(矢量)
         园.Stroke = S.线色
         园.StrokeThickness = S.线号
-        园.StrokeDashArray = Windows.Media.DoubleCollection.Parse(IIf(S.线形 = 1, "5 5", IIf(S.线形 = 2, "5 20 5", "")))
+        园.StrokeDashArray = Windows.Media.DoubleCollection.Parse(IIf(S.线形 = 1, "5 5", IIf(S.线形 = 模板.矢量.线型.点划线, "5 20 5", "")))
         园.Stroke.Opacity = S.线透 / 100
         园.Fill = S.背色
         园.Fill.Opacity = S.背透 / 100
@@ -273,7 +273,7 @@ Partial Public Class 多曲线
     Sub 设置线形()
         园.Stroke = S.线色
         园.StrokeThickness = S.线号
-        园.StrokeDashArray = Windows.Media.DoubleCollection.Parse(IIf(S.线形 = 1, "5 5", IIf(S.线形 = 2, "5 20 5", "")))
+        园.StrokeDashArray = Windows.Media.DoubleCollection.Parse(IIf(S.线形 = 1, "5 5", IIf(S.线形 = 模板.矢量.线型.点划线, "5 20 5", "")))
         园.Stroke.Opacity = S.线透 / 100
         园.Fill = S.背色
         园.Fill.Opacity = S.背透 / 100

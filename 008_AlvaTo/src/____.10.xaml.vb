@@ -63,9 +63,9 @@ Partial Public Class 属性表单
     End Sub
     Private Sub 线型_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
         Dim 当前 As Integer = 线型.SelectedIndex
-        ' Index 0 maps to 直线, 1 to 虚线, and any other index, including -1 when nothing is selected,
-        ' to 点线.
-        S.线形 = IIf(当前 = 0, 矢量.线型.直线, IIf(当前 = 1, 矢量.线型.虚线, 矢量.线型.点线))
+        ' Index 1 maps to 虚线, 2 to 点划线 (the shapes draw these two dashed), and any other index,
+        ' including -1 when nothing is selected, to 实线; 重置 maps them back.
+        S.线形 = IIf(当前 = 1, 矢量.线型.虚线, IIf(当前 = 2, 矢量.线型.点划线, 矢量.线型.实线))
         RaiseEvent 返回属性(S)
     End Sub
     Public Sub 重置()
@@ -77,7 +77,7 @@ Partial Public Class 属性表单
                 半径.Visibility = Visibility.Collapsed
                 线型.Visibility = 0
             End If
-            线型.SelectedIndex = S.线形
+            线型.SelectedIndex = IIf(S.线形 = 矢量.线型.虚线, 1, IIf(S.线形 = 矢量.线型.点划线, 2, 0))
             线号.选值 = S.线号
             线透明.选值 = S.线透
             填充度.选值 = S.背透
