@@ -281,11 +281,15 @@ Public Class 解析设置器
                 End If
                 列表组.Children.Remove(列表.Find(Function(x) x.编号 = 内容.编号))
                 列表.RemoveAll(Function(x) x.编号 = 内容.编号)
+                ' The panel no longer holds the deleted shape (编号 -1), so an edit cannot put it back in 解.矢量.
+                属性.S = New 模板.矢量
             Case 模板.单元事件.实时流值接入
-                ' A row's eye (SignLi): the vector keeps the state for saving, its control shows it.
+                ' A row's eye (SignLi): the vector keeps the state for saving, as does the panel's copy
+                ' (a panel edit replaces the vector with it), and its control shows it.
                 Dim index = 解.矢量.FindIndex(Function(X) X.编号 = 内容.编号)
                 If (index >= 0) Then
                     解.矢量(index).可见 = IIf(LAB.Show = False, Visibility.Collapsed, Visibility.Visible)
+                    属性.S.可见 = 解.矢量(index).可见
                     图组.ForEach(Sub(x) If x.S.编号 = 内容.编号 Then x.Visibility = 解.矢量(index).可见)
                     曲组.ForEach(Sub(x) If x.S.编号 = 内容.编号 Then x.Visibility = 解.矢量(index).可见)
                     文组.ForEach(Sub(x) If x.S.编号 = 内容.编号 Then x.Visibility = 解.矢量(index).可见)
