@@ -151,7 +151,7 @@ Public Class 寻址
                     Dim ff As New Ford
                     Dim fl = ff.GetAllFF(路径, True)
                     Dim fa = fl.FindAll(Function(x As IO.FileInfo) x.Extension = ".png")
-                    If Math.Abs(i) >= fa.Count Then ' a stroke analysis's number is negative, as 笔势's
+                    If i >= fa.Count Then
                         返回 = 路径 & "\" & i & ".png"
                     Else
                         返回 = fa.Item(i).FullName

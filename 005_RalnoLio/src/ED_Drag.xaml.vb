@@ -335,6 +335,7 @@ Public Class ED_Drag
                 ' The button area appears only when 指令串 is non-empty.
                 If 指令串 <> "" Then
                     指令区.Visibility = Visibility.Visible
+                    Panel.SetZIndex(Cbox, 3) ' a 指令串 tile's delete strip lies above 拖动层 and 指令区, which would take its clicks
                 Else
                     指令区.Visibility = Visibility.Collapsed
                 End If
