@@ -833,9 +833,14 @@ Public Class ScrollBox
 
     End Sub
 
+    Private _toutThread As System.Threading.Thread
+
     Private Sub ToutTh()
         Try
+            If _toutThread IsNot Nothing Then Return
             Dim thd As New System.Threading.Thread(AddressOf Tout)
+            thd.IsBackground = True
+            _toutThread = thd
             thd.Start()
         Catch ex As Exception
 
@@ -864,7 +869,7 @@ Public Class ScrollBox
 
     ''' <summary>
     ''' Loaded fires each time the control enters a visual tree, and each time it starts another
-    ''' polling thread and another file check.
+    ''' file check. The polling thread is started only on the first load.
     ''' </summary>
     Private Sub ScrollBox_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ToutTh()
@@ -1100,6 +1105,8 @@ Public Class ScrollBox
 
         Catch ex2 As Exception
             System.Diagnostics.Trace.WriteLine(ex2.ToString)
+            SaveAct = False
+            RaiseEvent ReAction("Over", ex2.Message)
         End Try
     End Sub
     ''' <summary>
