@@ -65,10 +65,10 @@ Partial Public Class MenuLi
 
     Private Sub SelectLi(L As String)
         Try
-            ' Children are walked in order, and the empty catch ends the loop at the first child
-            ' that is not a RadioButton.
-            For Each rdi As RadioButton In LiBox.Children
-                If rdi.Content = L Then
+            ' Children are walked in order, and any child that is not a RadioButton is skipped.
+            For Each child As UIElement In LiBox.Children
+                Dim rdi As RadioButton = TryCast(child, RadioButton)
+                If rdi IsNot Nothing AndAlso rdi.Content = L Then
                     rdi.IsChecked = True
                 End If
             Next
