@@ -19,6 +19,7 @@ Public NotInheritable Class IconUtilities
     Public Shared Function ToImageSource(icon As Icon) As Windows.Media.ImageSource
         Dim bitMap As Bitmap = icon.ToBitmap()
         Dim hBitMap As IntPtr = bitMap.GetHbitmap()
+        bitMap.Dispose()
 
         Dim wpfBitMap As Windows.Media.ImageSource = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(
                                                                                             hBitMap,
