@@ -57,8 +57,9 @@ Public Class Encryptor
 
             fsStream = New FileStream(encFile, FileMode.Open)
             Dim csStream As New CryptoStream(fsStream, ENC.CreateDecryptor(), CryptoStreamMode.Read)
-            Dim bt As Byte() = New Byte(CInt(fsStream.Length)) {}
-            csStream.Read(bt, 0, Convert.ToInt32(fsStream.Length))
+            Dim msText As New MemoryStream()
+            csStream.CopyTo(msText)
+            Dim bt As Byte() = msText.ToArray()
             Return Encoding.Unicode.GetString(bt)
         Catch ex As Exception
             Return ""
@@ -75,7 +76,10 @@ Public Class Encryptor
         Try
             fsStream = New FileStream(encFile, FileMode.Open)
             csStream = New CryptoStream(fsStream, ENC.CreateDecryptor(), CryptoStreamMode.Read)
-            pic.Image = Image.FromStream(csStream)
+            Dim msImage As New MemoryStream()
+            csStream.CopyTo(msImage)
+            msImage.Position = 0
+            pic.Image = Image.FromStream(msImage)
             Return True
         Catch ex As Exception
             Return False
