@@ -142,7 +142,7 @@ Public Class FENMETRA_PDF
             Dim img As iTextSharp.text.Image = iTextSharp.text.Image.GetInstance(source)
             ' The centring offset is (page side - image side) / 2. For example, a 283-point side
             ' and a 183-point image give 50.
-            img.SetAbsolutePosition((PageSize.POSTCARD.Width - img.ScaledWidth) / 2, (PageSize.POSTCARD.Height - img.ScaledHeight) / 2)
+            img.SetAbsolutePosition((Psize.Width - img.ScaledWidth) / 2, (Psize.Height - img.ScaledHeight) / 2)
             writer.DirectContent.AddImage(img)
             ' Content on DirectContent marks the page as used, so this ends the image page and
             ' Close adds no blank one.
@@ -174,7 +174,8 @@ Public Class FENMETRA_PDF
             Dim doc As New Document(Psize)
 
             ' Step 2 - Set up a writer
-            Dim writer As PdfWriter = PdfWriter.GetInstance(doc, New FileStream(Fname, FileMode.Create))
+            Dim fs As New FileStream(Fname, FileMode.Create)
+            Dim writer As PdfWriter = PdfWriter.GetInstance(doc, fs)
 
 
             ' Step 3-Open the document  
@@ -203,13 +204,19 @@ Public Class FENMETRA_PDF
                 doc.NewPage()
             Next
             ' Step 4 - Close the Document  
-            doc.Close()
+            Try
+                doc.Close()
+            Finally
+                fs.Dispose()
+            End Try
         End If
     End Sub
     Private Sub ReadPdf()
         Console.WriteLine("读取PDF文档")
+        Dim read As PdfReader = Nothing
+        Dim fs As FileStream = Nothing
         Try
-            Dim read As PdfReader = New PdfReader("D:\技术文档\sj\C#线程参考手册.pdf")
+            read = New PdfReader("D:\技术文档\sj\C#线程参考手册.pdf")
 
             Dim n As Integer = read.NumberOfPages  '获取总页数
             ' Every output page takes the first source page's size, and all quadrant offsets
@@ -218,7 +225,8 @@ Public Class FENMETRA_PDF
             Dim wid As Single = rect.Width
             Dim hei As Single = rect.Height
             Dim doc As Document = New Document(rect, 50, 50, 50, 50)
-            Dim writer As PdfWriter = PdfWriter.GetInstance(doc, New FileStream("C:\Read.pdf", FileMode.Create))
+            fs = New FileStream("C:\Read.pdf", FileMode.Create)
+            Dim writer As PdfWriter = PdfWriter.GetInstance(doc, fs)
             doc.Open()
 
             Dim cb As PdfContentByte = writer.DirectContent
@@ -290,6 +298,9 @@ Public Class FENMETRA_PDF
             ' Failures are only reported to the console, and the caller gets no exception.
             Console.Error.WriteLine(ex.Message)
             Console.Error.WriteLine(ex.StackTrace)
+        Finally
+            If fs IsNot Nothing Then fs.Dispose()
+            If read IsNot Nothing Then read.Close()
         End Try
     End Sub
     Public Sub CreateFirstTable()
