@@ -416,8 +416,9 @@ Public Class id
         Dim CalculateHash As System.Text.StringBuilder = New System.Text.StringBuilder()
         Using md5 As System.Security.Cryptography.MD5CryptoServiceProvider = New System.Security.Cryptography.MD5CryptoServiceProvider()
             ' File.Copy does not overwrite, so an existing "<path>e" file makes this throw. The
-            ' copy is deleted only after hashing completes.
+            ' copy is deleted once hashing ends, whether or not it succeeds.
             System.IO.File.Copy(filePath, filePath & Convert.ToString("e"))
+            Try
 
             Using fileStream As System.IO.FileStream = New System.IO.FileStream(filePath & Convert.ToString("e"), System.IO.FileMode.Open)
                 Dim hash As Byte() = md5.ComputeHash(fileStream)
@@ -427,7 +428,9 @@ Public Class id
                 Next
             End Using
 
-            System.IO.File.Delete(filePath & Convert.ToString("e"))
+            Finally
+                System.IO.File.Delete(filePath & Convert.ToString("e"))
+            End Try
         End Using
 
         Return CalculateHash.ToString
@@ -496,8 +499,8 @@ Public Class PDF2024
             document.Info.Subject = "本文档由《易字帖》制作生成"
             document.Info.Keywords = "易字帖,字帖设计,字帖排版,字帖制作"
 
-            ' Only this one page is added, so every image in Ilist is drawn onto it. An empty
-            ' Ilist saves one blank page.
+            ' The first image is drawn on this page and each further image gets its own page. An
+            ' empty Ilist saves one blank page.
             Dim page As PdfPage = document.AddPage
 
             page.Orientation = PageOrientation.Portrait
@@ -505,6 +508,11 @@ Public Class PDF2024
 
             page.Size = PageSize.A4
             For x As Integer = 0 To Ilist.Count - 1
+                If x > 0 Then
+                    page = document.AddPage
+                    page.Orientation = PageOrientation.Portrait
+                    page.Size = PageSize.A4
+                End If
                 ' Get an XGraphics object for drawing an image on the page
                 ' keeping the aspect ratio of the source image.
 
