@@ -18,19 +18,23 @@ Public Class FileAttributes
                                              ByVal uFlags As Integer
                                             ) As Integer
 
+    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
+
     Private Structure shfileinfo
         Dim hicon As IntPtr
         Dim iicon As Integer
         Dim dwattributes As Integer
-        <MarshalAs(UnmanagedType.LPStr)>
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=260)>
         Dim szdisplayname As String
-        <MarshalAs(UnmanagedType.LPStr)>
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=80)>
         Dim sztypename As String
     End Structure
     Public Function getIcon(path As String) As Icon
         Dim shinfo As New shfileinfo
         SHGetFileInfo(path, 0, shinfo, Marshal.SizeOf(shinfo), shgfi_icon)
-        Return Icon.FromHandle(shinfo.hicon)
+        Dim ic As Icon = CType(Icon.FromHandle(shinfo.hicon).Clone(), Icon)
+        DestroyIcon(shinfo.hicon)
+        Return ic
     End Function
 End Class
 End Namespace
