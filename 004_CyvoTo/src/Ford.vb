@@ -243,7 +243,7 @@ Public Class Ford
             If (saveF.ShowDialog() = DialogResult.OK) Then
                 ' OpenFile creates the chosen file, or empties it if it already exists, before the
                 ' name is returned.
-                saveF.OpenFile()
+                saveF.OpenFile().Close()
                 Dim s As String
                 s = saveF.FileName.ToString()
                 Return s
