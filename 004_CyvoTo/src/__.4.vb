@@ -7,7 +7,9 @@ Public Class 副本
         Dim imageBytes() As Byte = File.ReadAllBytes(fileName)
         Using ms As New MemoryStream(imageBytes)
             ' The copy detaches the image from the stream that is disposed on return.
-            Return New Bitmap(Image.FromStream(ms))
+            Using streamImage As Image = Image.FromStream(ms)
+                Return New Bitmap(streamImage)
+            End Using
         End Using
     End Function
 
@@ -21,11 +23,13 @@ Public Class 副本
             ' Reset the memory stream position
             memoryStream.Seek(0, IO.SeekOrigin.Begin)
 
-            ' Create a new bitmap from the memory stream
-            Dim newBitmap As New Bitmap(memoryStream)
+            ' Create a new bitmap from the memory stream, detached from the stream
+            Using streamBitmap As New Bitmap(memoryStream)
+                Dim newBitmap As New Bitmap(streamBitmap)
 
-            ' Return the new bitmap
-            Return newBitmap
+                ' Return the new bitmap
+                Return newBitmap
+            End Using
         End Using
     End Function
 End Class
