@@ -48,6 +48,8 @@ Namespace CyvoTo
                 Next
             Next
 
+            M.Dispose()
+            G.Dispose()
             Return B
         End Function
 
@@ -280,8 +282,8 @@ Namespace CyvoTo
                 Points = 点组
             End Sub
             Public Sub 贝塞尔点采集()
-                ' 点集 is never cleared. Each call appends to it, so the event also carries points
-                ' from earlier calls.
+                ' 点集 is cleared on each call, so the event carries only this call's points.
+                点集.Clear()
                 Time = 0
                 Do While Time < 1.0F
                     Dim p As Point = GetBezierPoint(Time)
