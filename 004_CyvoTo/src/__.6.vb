@@ -266,8 +266,9 @@ Public Class 寻址
             ' Only ">>>::" is expanded, and it becomes the single-backslash base folder. Load
             ' errors from FromFile reach the caller.
             F = F.Replace(">>>::", AppDomain.CurrentDomain.BaseDirectory())
-            Dim i As System.Drawing.Image = System.Drawing.Image.FromFile(F)
-            Return New System.Windows.Size(i.Width, i.Height)
+            Using i As System.Drawing.Image = System.Drawing.Image.FromFile(F)
+                Return New System.Windows.Size(i.Width, i.Height)
+            End Using
         End Function
 
     End Class
