@@ -23,6 +23,7 @@ Public Class 下载
         RaiseEvent 已完成(本地, bfVal)
     End Sub
     Private Sub myWebclient_DownloadFileCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
+        If e.Error IsNot Nothing OrElse e.Cancelled Then Return
         RaiseEvent 已完成(本地, 1000)
     End Sub
 End Class
