@@ -135,7 +135,9 @@ Public Class 颜色
     ''' to Byte, so each must be 0 to 255.
     ''' </summary>
     Public Shared Function 替换颜色(ByVal img As Bitmap, ByVal w As Integer, ByVal h As Integer, ByVal R As Integer, ByVal G As Integer, ByVal B As Integer, ByVal RR As Integer, ByVal GG As Integer, ByVal BB As Integer) As Bitmap
-        Dim dstx As Bitmap = New Bitmap(颜色.ConvertTo32bpp(img))
+        Dim bmp32 As Bitmap = 颜色.ConvertTo32bpp(img)
+        Dim dstx As Bitmap = New Bitmap(bmp32)
+        bmp32.Dispose()
         ' w and h set the locked area and must fit within the bitmap, because LockBits rejects a
         ' rectangle larger than the image.
         Dim dsta As New Rectangle(0, 0, w, h)
@@ -185,7 +187,9 @@ Public Class 颜色
     Public Shared Function 提取颜色(ByVal img As Bitmap, ByVal C As Color, ByVal R As Integer) As Bitmap
         ' When img is Nothing, ConvertTo32bpp gives a blank 100 × 100 bitmap, and that copy is
         ' returned without the pixel pass below.
-        Dim dstx As Bitmap = New Bitmap(颜色.ConvertTo32bpp(img))
+        Dim bmp32 As Bitmap = 颜色.ConvertTo32bpp(img)
+        Dim dstx As Bitmap = New Bitmap(bmp32)
+        bmp32.Dispose()
         If img IsNot Nothing Then
             Dim dsta As New Rectangle(0, 0, img.Width, img.Height)
             Dim dstb As Imaging.BitmapData = dstx.LockBits(dsta, Imaging.ImageLockMode.ReadWrite, dstx.PixelFormat)
@@ -228,7 +232,9 @@ Public Class 颜色
     ''' </summary>
     Public Shared Function 拾取颜色(ByVal img As Bitmap, ByVal P As Point) As Color
         拾取颜色 = New Color
-        Dim dstx As Bitmap = New Bitmap(颜色.ConvertTo32bpp(img))
+        Dim bmp32 As Bitmap = 颜色.ConvertTo32bpp(img)
+        Dim dstx As Bitmap = New Bitmap(bmp32)
+        bmp32.Dispose()
         Dim dsta As New Rectangle(0, 0, img.Width, img.Height)
         Dim dstb As Imaging.BitmapData = dstx.LockBits(dsta, Imaging.ImageLockMode.ReadWrite, dstx.PixelFormat)
         Dim ptr As IntPtr = dstb.Scan0
@@ -248,6 +254,8 @@ Public Class 颜色
         Catch ex As Exception
             Trace.WriteLine(ex.ToString)
         End Try
+        dstx.UnlockBits(dstb)
+        dstx.Dispose()
     End Function
 
 
@@ -258,7 +266,9 @@ Public Class 颜色
     ''' 150. Dark reds such as (60, 20, 20) also qualify.
     ''' </summary>
     Public Shared Function 保留红色(ByVal img As Bitmap) As Bitmap
-        Dim dstx As Bitmap = New Bitmap(颜色.ConvertTo32bpp(img))
+        Dim bmp32 As Bitmap = 颜色.ConvertTo32bpp(img)
+        Dim dstx As Bitmap = New Bitmap(bmp32)
+        bmp32.Dispose()
         Dim dsta As New Rectangle(0, 0, img.Width, img.Height)
         Dim dstb As Imaging.BitmapData = dstx.LockBits(dsta, Imaging.ImageLockMode.ReadWrite, dstx.PixelFormat)
         Dim ptr As IntPtr = dstb.Scan0
@@ -308,6 +318,7 @@ Public Class 颜色
         If img IsNot Nothing Then
             w = img.Width
             h = img.Height
+            bmp32px.Dispose()
             bmp32px = New Bitmap(CInt(w), CInt(h), Imaging.PixelFormat.Format32bppRgb)
             Using g As Graphics = Graphics.FromImage(bmp32px)
                 ' The explicit destination rectangle keeps a 1:1 pixel mapping; drawing at a point
@@ -594,6 +605,7 @@ Public Class 颜色
             m.Add(New 色彩 With {.名称 = "雄黄", .颜色 = C2Rgb("#e9bb1d")})
             m.Add(New 色彩 With {.名称 = "秋香色", .颜色 = C2Rgb("#d9b611")})
             m.Add(New 色彩 With {.名称 = "金色", .颜色 = C2Rgb("#eacd76")})
+            m.Add(New 色彩 With {.名称 = "牙色", .颜色 = C2Rgb("#eedeb0")})
             m.Add(New 色彩 With {.名称 = "枯黄", .颜色 = C2Rgb("#d3b17d")})
             m.Add(New 色彩 With {.名称 = "黄栌", .颜色 = C2Rgb("#e29c45")})
             m.Add(New 色彩 With {.名称 = "乌金", .颜色 = C2Rgb("#a78e44")})
