@@ -75,7 +75,7 @@ Public Class 打印纸
         Dim A4Large As PageMediaSize = New PageMediaSize(210 / 25.4 * 96, 297 / 25.4 * 96)
         Try
             Dim scale = Setting.Read("Print", "Scale", "")
-            Dim scaleVal = CDbl(IIf(scale = "", 1.042, CDbl(scale)))
+            Dim scaleVal = CDbl(If(scale = "", 1.042, CDbl(scale)))
             Dim paperFor = Setting.Read("Print", "Paper", "")
             If paperFor = "1" Then
                 If A4Size.Width = 0 Then
@@ -90,7 +90,9 @@ Public Class 打印纸
 
                 ' PaperSize is in hundredths of an inch, and dividing by the scale brings it near
                 ' 96 units per inch: 827 / 1.042 ≈ 793.7.
-                A4Large = New PageMediaSize(A4Size.Width / scaleVal, A4Size.Height / scaleVal)
+                If A4Size.Width <> 0 Then
+                    A4Large = New PageMediaSize(A4Size.Width / scaleVal, A4Size.Height / scaleVal)
+                End If
 
             ElseIf paperFor = "0" Then
                 ' If the queue lists no ISO A4 entry, reading its Width throws and the Catch
@@ -101,6 +103,7 @@ Public Class 打印纸
                     A4Size.Width = A4Large.Width
                     A4Size.Height = A4Large.Height
                 End If
+                A4Large = New PageMediaSize(A4Size.Width, A4Size.Height)
             End If
 
         Catch ex As Exception
@@ -186,6 +189,8 @@ Public Class 打印纸
         Dim nVertRes As Integer = 打印纸.GetDeviceCaps(objHDC, 4)
         Dim nHorRes As Integer = 打印纸.GetDeviceCaps(objHDC, 8)
         objGraphic.ReleaseHdc(objHDC)
+        objGraphic.Dispose()
+        objPanel.Dispose()
         Return (nHorRes / nVertRes * length)
     End Function
     Public Shared Function GetCurrentDIPScale() As System.Drawing.PointF
