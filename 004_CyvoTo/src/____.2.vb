@@ -200,7 +200,7 @@ Public Class 新矢量化
 
             RaiseEvent 返回提示("开始进行位图的绘制")
             Dim b2 As New Bitmap(512, 512)
-            Dim g = Graphics.FromImage(b2)
+            Using g = Graphics.FromImage(b2)
             g.Clear(System.Drawing.Color.White)
             ' Rotate by 偏转 degrees about the centre (256, 256) rather than the top-left corner.
             g.TranslateTransform(512 / 2, 512 / 2)
@@ -216,52 +216,55 @@ Public Class 新矢量化
                 g.DrawImage(副片, New Rectangle(0, 0, 512, 512), 截区.X, 截区.Y, 截区.Width, 截区.Height, GraphicsUnit.Pixel)
             End If
 
-            g.Dispose()
+            End Using
 
             RaiseEvent 返回提示("开始进行位图的保存")
             b2.Save(地址)
+            b2.Dispose()
 
             ' A second copy without the overlay, so the main image is traced on its own.
             Dim b3 = New Bitmap(512, 512)
-            Dim g2 As Graphics = Graphics.FromImage(b3)
+            Using g2 As Graphics = Graphics.FromImage(b3)
             g2.Clear(System.Drawing.Color.White)
             g2.TranslateTransform(512 / 2, 512 / 2)
             g2.RotateTransform(偏转)
             g2.TranslateTransform(512 / -2, 512 / -2)
             g2.DrawImage(成片, New Rectangle(0, 0, 512, 512), 截区.X, 截区.Y, 截区.Width, 截区.Height, GraphicsUnit.Pixel)
-            g2.Dispose()
+            End Using
 
             RaiseEvent 返回提示("新建标准位图，并进行位图重绘")
 
             Dim b1 = New Bitmap(1024, 1024)
-            Dim g1 As Graphics = Graphics.FromImage(b1)
+            Using g1 As Graphics = Graphics.FromImage(b1)
             g1.Clear(System.Drawing.Color.White)
             g1.TranslateTransform(1024 / 2, 1024 / 2)
             ' These two translations cancel, so b3 is only scaled by two to 1024×1024.
             g1.TranslateTransform(1024 / -2, 1024 / -2)
             g1.DrawImage(b3, New Rectangle(0, 0, 1024, 1024))
-            g1.Dispose()
+            End Using
+            b3.Dispose()
 
             半成 = b1
 
             If 副片 IsNot Nothing Then
 
                 Dim b0 As New Bitmap(512, 512)
-                Dim g0 = Graphics.FromImage(b0)
+                Using g0 = Graphics.FromImage(b0)
                 g0.Clear(System.Drawing.Color.White)
                 g0.TranslateTransform(512 / 2, 512 / 2)
                 g0.RotateTransform(偏转)
                 g0.TranslateTransform(512 / -2, 512 / -2)
 
                 g0.DrawImage(副片, New Rectangle(0, 0, 512, 512), 截区.X, 截区.Y, 截区.Width, 截区.Height, GraphicsUnit.Pixel)
-                g0.Dispose()
+                End Using
                 Dim b01 As New Bitmap(1024, 1024)
-                Dim g01 = Graphics.FromImage(b01)
+                Using g01 = Graphics.FromImage(b01)
                 g01.Clear(System.Drawing.Color.White)
                 g01.TranslateTransform(1024 / 2, 1024 / 2)
                 g01.TranslateTransform(1024 / -2, 1024 / -2)
                 g01.DrawImage(b0, New Rectangle(0, 0, 1024, 1024))
-                g01.Dispose()
+                End Using
+                b0.Dispose()
 
                 半副 = b01
 
