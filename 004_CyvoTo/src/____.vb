@@ -37,11 +37,12 @@ Public Class 图片处理
         Try
             Dim w As Integer = bmp.Width
             Dim h As Integer = bmp.Height
-            Dim g As Graphics = Graphics.FromImage(bmp)
-            Dim rect As Rectangle = New Rectangle(0, 0, w, h)
-            ' RotateFlip mirrors bmp itself before it is drawn.
-            bmp.RotateFlip(RotateFlipType.RotateNoneFlipX)
-            g.DrawImage(bmp, rect)
+            Using g As Graphics = Graphics.FromImage(bmp)
+                Dim rect As Rectangle = New Rectangle(0, 0, w, h)
+                ' RotateFlip mirrors bmp itself before it is drawn.
+                bmp.RotateFlip(RotateFlipType.RotateNoneFlipX)
+                g.DrawImage(bmp, rect)
+            End Using
             Return bmp
         Catch ex As Exception
             Return bmp
@@ -52,11 +53,12 @@ Public Class 图片处理
         Try
             Dim w As Integer = bmp.Width
             Dim h As Integer = bmp.Height
-            Dim g As Graphics = Graphics.FromImage(bmp)
-            Dim rect As Rectangle = New Rectangle(0, 0, w, h)
-            ' Rotate180FlipX gives the same result as a vertical flip.
-            bmp.RotateFlip(RotateFlipType.Rotate180FlipX)
-            g.DrawImage(bmp, rect)
+            Using g As Graphics = Graphics.FromImage(bmp)
+                Dim rect As Rectangle = New Rectangle(0, 0, w, h)
+                ' Rotate180FlipX gives the same result as a vertical flip.
+                bmp.RotateFlip(RotateFlipType.Rotate180FlipX)
+                g.DrawImage(bmp, rect)
+            End Using
             Return bmp
         Catch ex As Exception
             Return bmp
