@@ -210,7 +210,7 @@ Public Class AutoBox
                 ' For the other flow directions, 行距 and 间距 swap roles.
                 DG.Dv.尺寸 = New Size(Math.Abs((MainGrid.Width)) + 20 - 行.行距, Math.Abs((MainGrid.Height)) + 20 - 行.间距)
                 Canvas.SetLeft(DG, -10 + 行.行距 / 2)
-                Canvas.SetTop(DG, -行.间距 / 2 - 10)
+                Canvas.SetTop(DG, 行.间距 / 2 - 10)
         End Select
 
     End Sub
