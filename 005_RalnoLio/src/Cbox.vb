@@ -78,15 +78,18 @@ Friend Class Cbox : Inherits Control
     ''' ShiTi defaults to True and KLine defaults to 0.5, the value this setter pairs with True, so
     ''' the two start consistent.
     ''' </summary>
-    Public Shared ReadOnly ShiTiProperty As DependencyProperty = DependencyProperty.Register("ShiTi", GetType(Boolean), GetType(Cbox), New FrameworkPropertyMetadata(True))
+    Public Shared ReadOnly ShiTiProperty As DependencyProperty = DependencyProperty.Register("ShiTi", GetType(Boolean), GetType(Cbox), New FrameworkPropertyMetadata(True, AddressOf OnShiTiChanged))
+    Private Shared Sub OnShiTiChanged(ByVal d As DependencyObject, ByVal e As DependencyPropertyChangedEventArgs)
+        CType(d, Cbox).KLine = If(CBool(e.NewValue), 0.5, 0.0)
+    End Sub
     Public Property ShiTi As Boolean
         Get
             Return GetValue(ShiTiProperty)
         End Get
         Set(ByVal value As Boolean)
             SetValue(ShiTiProperty, value)
-            ' KLine follows ShiTi only through this CLR setter. Setting ShiTiProperty through
-            ' SetValue, styles or bindings leaves KLine unchanged.
+            ' KLine follows ShiTi through this CLR setter. Setting ShiTiProperty through
+            ' SetValue, styles or bindings updates KLine through the property-changed callback.
             If value Then
                 KLine = 0.5
             Else
