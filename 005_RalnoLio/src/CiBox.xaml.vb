@@ -71,6 +71,12 @@ Partial Public Class CiBox
                     Li.Add(c)
                 End If
             Next
+            While Li.Count > Ci.Cizu.Count
+                Dim last = Li(Li.Count - 1)
+                RemoveHandler last.ReHy, AddressOf C_ReHy
+                Main.Children.Remove(last)
+                Li.RemoveAt(Li.Count - 1)
+            End While
         Catch ex As Exception
             Trace.WriteLine(ex.ToString)
         End Try
