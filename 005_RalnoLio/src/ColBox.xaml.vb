@@ -121,7 +121,7 @@ Partial Public Class ColBox
                     Li(l).FontFamily = Me.FontF
                     Li(l).Fsize = Me.Fsize
                 Catch ex As Exception
-                    Li(l).Str = ""
+                    If l < Li.Count Then Li(l).Str = ""
                 End Try
             Next
         End If
