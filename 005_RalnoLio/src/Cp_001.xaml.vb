@@ -313,7 +313,6 @@ Public Class Cp_001
         AddHandler x.ReP, AddressOf Np_ReP
         x.Content = p
         x.Mpoint = New Point(0, -100)
-        ThreadPool.QueueUserWorkItem(New WaitCallback(Sub() x.MPath()))
         CardVal.汉字 = h.汉字
         CardVal.读音 = h.读音
         CardVal.音库 = h.音库
@@ -324,6 +323,7 @@ Public Class Cp_001
         CardVal.结构 = h.结构
         CardVal.造句 = h.造句
         CardVal.附加 = h.附加
+        ThreadPool.QueueUserWorkItem(New WaitCallback(Sub() x.MPath()))
     End Sub
     Delegate Sub FillPath(c As String)
     ''' <summary>
