@@ -416,7 +416,7 @@ Public Class DWB
                                 Next
                             End If
                         Catch ex As Exception
-
+                            Trace.WriteLine(ex.ToString)
                         End Try
                     End If
                 Case 模板.实心字样.散点字
@@ -481,7 +481,7 @@ Public Class DWB
                     隐藏("设置文字样式>>其他")
             End Select
         Catch ex As Exception
-
+            Trace.WriteLine(ex.ToString)
         End Try
     End Sub
     ''' <summary>
@@ -642,7 +642,7 @@ Public Class DWB
                     Dim 笔画区 = System.AppDomain.CurrentDomain.BaseDirectory & "Fonts\笔画区\" & 汉字转INT(C.汉字) & ".png"
                     ' Characters listed in 汉字.字符 take their file number from 对应表 instead of
                     ' 汉字转INT.
-                    If 汉字.字符.IndexOf(C.汉字) > 0 Then
+                    If 汉字.字符.IndexOf(C.汉字) >= 0 Then
                         Dim 序 = 对应表.FindIndex(Function(x As 数据.对应) x.文字 = C.汉字)
                         If 序 >= 0 Then 笔画区 = System.AppDomain.CurrentDomain.BaseDirectory & "Fonts\笔画区\" & 对应表(序).编号 & ".png"
                     End If
