@@ -138,6 +138,7 @@ Public Class Dbconn
             ' The first reading becomes the default, and all readings go into 音库.
             Dim yin = Split(Dt.Rows(0).Item(0), "|")
             H.读音 = yin(0)
+            H.音库.Clear()
             For n = 0 To UBound(yin)
                 H.音库.Add(yin(n))
             Next
@@ -452,7 +453,7 @@ Public Class Dbconn
         RS As String
 
         RS = D.Encr(C.矢量)
-        If RS <> "NOPATH" Then
+        If C.矢量 <> "NOPATH" Then
             Di = Conn.ExecuteNonLite("update zi set Path='" & 转义(RS) & "'  where Zi='" & 转义(C.汉字) & "' ", CommandType.Text)
             C.矢量 = RS
         Else
@@ -617,6 +618,7 @@ Public Class Dbconn
                 Di = Conn.ExecuteNonLite("update bu set zi='" & 转义(zis) & "' where bu ='" & 转义(bu) & "'", CommandType.Text)
             End If
         Catch ex As Exception
+            Tlog.WriteEX(ex)
         End Try
     End Sub
     ''' <summary>
@@ -681,6 +683,7 @@ Public Class Dbconn
             Dim sql As String = "update Zi set Gou='" + 转义(H.结构) + "' where zi='" + 转义(H.汉字) + "'"
             Conn.ExecuteNonLite(sql, CommandType.Text)
         Catch ex As Exception
+            Tlog.WriteEX(ex)
         End Try
     End Sub
     Public Sub UpJu()
