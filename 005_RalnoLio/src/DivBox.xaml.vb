@@ -27,6 +27,7 @@ Public Class DivBox
     Sub Once()
         ' Clearing first keeps repeated loads from stacking duplicate children on the canvas.
         MainCV.Children.Clear()
+        WbLi.Clear()
         Load_单元库()
         Load_表格库()
         ' Only text elements are laid out here; other control types fall through the Select.
@@ -37,7 +38,7 @@ Public Class DivBox
                 Case 模板.控件类型.文本
                     Dim k As 模板.文本 = Newtonsoft.Json.JsonConvert.DeserializeObject(Of 模板.文本)(ks.数据)
                     Dim w As New ED_Text
-                    If w.文.页码 = 页码 Then
+                    If k.页码 = 页码 Then
                         w.文 = k
                         AddHandler w.MouseEnter, AddressOf 文本_MouseEnter
                         WbLi.Add(w)
