@@ -229,11 +229,11 @@ Public Class DragBox
 
     Private Sub SCtrl_DragDelta(sender As Object, e As Primitives.DragDeltaEventArgs)
         Try
-            ' Dragging stops doing anything once the canvas is smaller than the handle plus 4 px.
-            If Main.Width < 28 + 4 Then Exit Sub
-            If Main.Height < 28 + 4 Then Exit Sub
+            ' A drag that would make the canvas smaller than the handle plus 4 px is ignored.
             Dim x = e.HorizontalChange
             Dim y = e.VerticalChange
+            If Canvas.GetLeft(SCtrl) + x - 5 + 28 < 28 + 4 Then Exit Sub
+            If Canvas.GetTop(SCtrl) + y - 5 + 28 < 28 + 4 Then Exit Sub
             Canvas.SetLeft(SCtrl, Canvas.GetLeft(SCtrl) + x - 5)
             Canvas.SetTop(SCtrl, Canvas.GetTop(SCtrl) + y - 5)
             ' The canvas is sized from the handle's position plus its 28 px size, so the handle
