@@ -385,6 +385,8 @@ Public Class ED_BSP
                     行.边界.值 = 属性.边界值(Me, 行.坐标, 行.长宽(参.尺寸), 10, "修坐标")
                 End If
 
+                K.编号 = 行.编号
+                K.类型 = 模板.控件类型.笔顺
                 K.数据 = Newtonsoft.Json.JsonConvert.SerializeObject(行)
                 RaiseEvent 控件更新(C, K)
 
@@ -472,7 +474,7 @@ Public Class ED_BSP
 
 
             Dim 尺寸 = New Point(BS.Width, BS.Height)
-            Me.RenderTransformOrigin = New Point(尺寸.X / 20, 尺寸.Y / 20)
+            Me.RenderTransformOrigin = New Point(0.5, 0.5)
             Me.RenderTransform = New RotateTransform(行.角度)
 
             e.Handled = True
