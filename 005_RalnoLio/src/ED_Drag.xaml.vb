@@ -141,9 +141,10 @@ Public Class ED_Drag
             Return
         End If
         Try
-            ' Below 32 only Dv.尺寸 is clamped and reported. The layer keeps its size and this drag
-            ' step is dropped.
+            ' Below 32 the width is clamped on the layer and in Dv.尺寸; a short height only clamps
+            ' Dv.尺寸. The change is reported and this drag step is dropped.
             If 拖动层.Width < 32 Then
+                拖动层.Width = 32
                 Dv.尺寸 = New Size(32, Dv.尺寸.Height)
                 ReDvSub("SizeC_DragDelta::拖动层.Width < 32")
                 Return
@@ -571,10 +572,11 @@ Public Class ED_Drag
 
     Private Sub 选择框_Click(sender As Object, e As RoutedEventArgs)
         If 选择.选值 = 模板.选择态.值.未选 Then
-            选择.选值 = 模板.选择态.值.未选
-        Else
             选择.选值 = 模板.选择态.值.已选
+        Else
+            选择.选值 = 模板.选择态.值.未选
         End If
+        ShowMe()
     End Sub
 
     Private Sub Cbox_MouseEnter(sender As Object, e As Input.MouseEventArgs) Handles Cbox.MouseEnter
