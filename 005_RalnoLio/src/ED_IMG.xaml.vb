@@ -92,7 +92,7 @@ Public Class ED_IMG
                 Me.RenderTransform = C
             Else
                 Dim p = New Point(图.尺寸.Width, 图.尺寸.Height)
-                Me.RenderTransformOrigin = New Point(p.X / 20, p.Y / 20)
+                Me.RenderTransformOrigin = New Point(0.5, 0.5)
                 Me.RenderTransform = New RotateTransform(图.角度)
             End If
 
