@@ -212,8 +212,9 @@ Public Class ED_LIP
 
         行数 = Int((S.Height - 行.框距.Top - 行.框距.Bottom + 行.行距 - (Int(行.行数 / 行.内行) + IIf(行.行数 Mod 行.内行 = 0, 0, 1)) * 行.行距) / 尺.Height)
         ' Row count uses the same grouping with 行距. Example: height 100, 框距 0, 行距 4, 3 rows, 内行 1
-        ' gives Int((100 + 4 - 12) / 30) = 3. Rows are floored at 1.
+        ' gives Int((100 + 4 - 12) / 30) = 3. Rows and columns are floored at 1.
         If 行数 <= 0 Then 行数 = 1
+        If 列数 <= 0 Then 列数 = 1
         ' The formulas above read the stored counts before they are overwritten here. The grid is
         ' rebuilt only when a count actually changes.
         If 行.列数 <> 列数 Or 行.行数 <> 行数 Then
@@ -363,6 +364,8 @@ Public Class ED_LIP
                 If 行.为模 Then
                     行.边界.值 = 属性.边界值(Me, 行.坐标, 行.长宽(参.尺寸), 10, "修坐标")
                 End If
+                K.编号 = 行.编号
+                K.类型 = 模板.控件类型.表格
                 K.数据 = JsonConvert.SerializeObject(行)
                 RaiseEvent 控件更新(C, K)
             Case 模板.操作类型.拖动
@@ -395,6 +398,8 @@ Public Class ED_LIP
                 Else
                     行.角度 -= 1
                 End If
+                K.编号 = 行.编号
+                K.类型 = 模板.控件类型.表格
                 K.数据 = JsonConvert.SerializeObject(行)
                 Dim p = New Point(LIP.Width, LIP.Height)
                 Me.RenderTransformOrigin = New Point(p.X / 20, p.Y / 20)
