@@ -76,6 +76,7 @@ Public Class ED_SVG
             Case 模板.操作类型.坐标
                 元.坐标 = New Point(Canvas.GetLeft(Me), Canvas.GetTop(Me))
                 If 元.为模 Then 元.边界.值 = 属性.边界值(Me, 元.坐标, 元.尺寸, 10, "")
+                K.编号 = 元.编号
                 K.数据 = JsonConvert.SerializeObject(元)
                 RaiseEvent 控件更新(C, K)
             Case Else
