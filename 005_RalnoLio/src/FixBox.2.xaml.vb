@@ -842,8 +842,8 @@ Partial Public Class FixBox
                     row1.特殊格 = 行.特殊格
                     Dim Ly As New Li_Pbox : Ly.空值 = True : Ul.Add(Ly)
                     Ly.Margin = New Thickness(row1.尺寸.Width, 0, row1.尺寸.Width, 0)
-                    Ly.L.内容转音画("muban_ceshi01", 0, 2)
-                    SP0.Children.Add(Ly) : SetColumn(Ly, I) : SetRow(Ly, 1) : Ly.L = row1 : Ly.AddLen()
+                    SP0.Children.Add(Ly) : SetColumn(Ly, I) : SetRow(Ly, 1) : Ly.L = row1
+                    Ly.L.内容转音画("muban_ceshi01", 0, 2) : Ly.AddLen()
                 Next
                 Dim BD2 As Border = New Border With {.BorderBrush = 行.底格颜色, .BorderThickness = New Thickness(1, 0, 1, 1), .Height = 180}
                 BBli.Add(BD2)
@@ -1082,7 +1082,7 @@ Partial Public Class FixBox
                     If UW0 < 0 Then
                         WrapLI.Add(Wrap) : g.Children.Add(Wrap)
                     Else
-                        Wrap = WrapLI(UW0)
+                        Wrap = WrapLI(UW0) : g.Children.Add(Wrap)
                     End If
                     M.M.编号 = 199000001
                     M.M.尺寸 = New Size(行.尺寸.Width * 2, 行.尺寸.Height * 2)
@@ -1165,9 +1165,9 @@ Partial Public Class FixBox
                 NewStyle = "BhDuo"
                 Dim TH As Thickness = New Thickness(0, 0, 0, 行.组距)
                 g.Width = 行.尺寸.Width * 行.内列
-                ' Example: cell height 60, 内行 2, 组距 10 and 3 groups give (120 + 10) × 3 − 行距 = 390
-                ' − 行距.
-                g.Height = (行.尺寸.Height * 行.内行 + 行.组距) * 行.行数 - 行.行距
+                ' Example: cell height 60, 内行 2, 组距 10 and 3 groups give (120 + 10) × 3 − 组距 = 390
+                ' − 10 = 380.
+                g.Height = (行.尺寸.Height * 行.内行 + 行.组距) * 行.行数 - 行.组距
                 Dim SPB As New StackPanel
                 g.Children.Add(SPB)
                 For B = 0 To 行.行数 - 1
@@ -1206,7 +1206,7 @@ Partial Public Class FixBox
                 '测试版本请勿在正式版本中使用。
                 InitColumns(2, g)
                 NewStyle = "无"
-                For K = 0 To 行.列数
+                For K = 0 To 行.列数 - 1
                     Dim LI As New Li_Pbox
                     Dim LP As Int32 = Ul.FindIndex(Function(x) x.编号 = K)
                     If LP < 0 Then
