@@ -67,7 +67,7 @@ Public Class FixSub
                                     PB.Style = TryCast(PB.FindResource("IboxStyle"), Style)
                                     PB.Enable = False
                                 End If
-                            ElseIf v = F.Grid.RowDefinitions.Count - 1 Then
+                            ElseIf v = If(F.HengXie, F.Grid.ColumnDefinitions.Count, F.Grid.RowDefinitions.Count) - 1 Then
                                 PB.BorderThickness = New Thickness(0, 0, 1, 1)
                                 If F.KuoHao Then
                                     PB.Str = ToCN("F2E4")
@@ -501,13 +501,13 @@ Public Class FixSub
         Next
     End Sub
     ''' <summary>
-    ''' Every entry must convert to a number, and an empty or non-numeric entry throws. An empty
-    ''' list gives False.
+    ''' Empty entries are skipped; every other entry must convert to a number, and a non-numeric
+    ''' entry throws. An empty list gives False.
     ''' </summary>
     Private Function Inlist(s As Integer, Li As List(Of String)) As Boolean
         Dim ss As Boolean = False
         For i As Integer = 0 To Li.Count - 1
-            If s = Int(Li(i)) Then ss = True : Exit For
+            If Li(i) <> "" AndAlso s = Int(Li(i)) Then ss = True : Exit For
         Next
         Return ss
     End Function
