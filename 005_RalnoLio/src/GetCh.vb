@@ -54,10 +54,11 @@ Public Class GetCh
     ''' differs from the last fetched value.
     ''' </summary>
     Public Sub run()
+        Dim last As Integer = id
         While Cid > 0
-            If Cid <> id Then
+            If Cid <> last Then
                 GetOne("")
-                id = Cid
+                last = Cid
                 Threading.Thread.Sleep(2500)
             End If
         End While
@@ -161,10 +162,10 @@ Public Class GetCh
         RaiseEvent ReCA(Card)
     End Sub
     Private Sub St_ReCh(ByVal Ch As Hanzi)
-        id += 1
-        RaiseEvent ReSta("汉字<" & Ch.Han & ">笔画读取完成，完成总进度：" & id & "/" & HanA.Length)
+        Dim n As Integer = Threading.Interlocked.Increment(id)
+        RaiseEvent ReSta("汉字<" & Ch.Han & ">笔画读取完成，完成总进度：" & n & "/" & HanA.Length)
         RaiseEvent ReCh(Ch)
-        If id >= HanA.Length Then
+        If n >= HanA.Length Then
             RaiseEvent ReSta("笔画拆解全部结束")
         End If
     End Sub
@@ -189,12 +190,12 @@ Public Class GetCh
     ''' </summary>
     Private Sub post_ReGet(ByVal str As String)
         Try
-            id += 1
+            Dim n As Integer = Threading.Interlocked.Increment(id)
             Dim ch As Hanzi = JsonConvert.DeserializeObject(Of Hanzi)(str)
-            RaiseEvent ReSta("汉字<" & ch.Han & ">笔画拆解完成，完成总进度：" & id & "/" & HanA.Length)
+            RaiseEvent ReSta("汉字<" & ch.Han & ">笔画拆解完成，完成总进度：" & n & "/" & HanA.Length)
             RaiseEvent ReCh(ch)
             saveCh(ch)
-            If id >= HanA.Length Then
+            If n >= HanA.Length Then
                 RaiseEvent ReSta("笔画拆解全部结束")
             End If
         Catch ex As Exception
