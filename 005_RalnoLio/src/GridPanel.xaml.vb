@@ -438,6 +438,7 @@ Public Class GridPanel : Inherits UserControl : Implements ICloneable
         ' Fields are set directly instead of through the properties, so the cells are built
         ' once here rather than rebuilt by each setter.
         _Psize = paper
+        _Text = Tx
         _XyNum = Xy
         _FontF = Ff
         Dop = Bo
@@ -451,6 +452,7 @@ Public Class GridPanel : Inherits UserControl : Implements ICloneable
 
         _ShuXie = Sx
         _Csize = Cs
+        _Fsize = Fs
         ' This must follow the _ShuXie assignment, because style 3 picks its divider from
         ' _ShuXie.
         Me.Dige = Dg
