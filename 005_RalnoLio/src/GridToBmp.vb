@@ -16,7 +16,7 @@ Public Class GridToBmp
     Public Property Piex As Single = 打印纸.Dpi()
     Public Event Re(s As String)
     Public Sub RenderVisaulToBitmap(path As String, vsual As Grid, dpi As Integer)
-        Dim fs As FileStream = New FileStream(path, FileMode.Create)
+        Using fs As FileStream = New FileStream(path, FileMode.Create)
         Dim renderBitmap As RenderTargetBitmap = New RenderTargetBitmap(CInt(vsual.ActualWidth * dpi / getLogPiex()), CInt(vsual.ActualHeight * dpi / getLogPiex()), dpi, dpi, PixelFormats.Pbgra32)
         renderBitmap.Render(vsual)
         Dim pngImage As PngBitmapEncoder = New PngBitmapEncoder()
@@ -25,11 +25,12 @@ Public Class GridToBmp
 
         fs.Close()
         fs.Dispose()
+        End Using
         ' Raised only after the stream is closed, so a listener can open the file straight away.
         RaiseEvent Re("over")
     End Sub
     Public Sub RenderVisaulToJpeg(path As String, vsual As Grid, dpi As Integer)
-        Dim fs As FileStream = New FileStream(path, FileMode.Create)
+        Using fs As FileStream = New FileStream(path, FileMode.Create)
         Dim logp As Single = getLogPiex()
         ' The divisor is read once here and used for both dimensions.
         Dim renderBitmap As RenderTargetBitmap = New RenderTargetBitmap(CInt(vsual.ActualWidth * dpi / logp), CInt(vsual.ActualHeight * dpi / logp), dpi, dpi, PixelFormats.Pbgra32)
@@ -40,11 +41,12 @@ Public Class GridToBmp
 
         fs.Close()
         fs.Dispose()
+        End Using
         RaiseEvent Re("over")
     End Sub
     Public Function VisaulToBitmap(path As String, vsual As Grid, dpi As Integer) As Boolean
-        Dim fs As FileStream = New FileStream(path, FileMode.Create)
-        Dim renderBitmap As RenderTargetBitmap = New RenderTargetBitmap(CInt(vsual.ActualWidth * dpi / getLogPiex()), CInt(vsual.ActualHeight * dpi / getLogPiex()), dpi, dpi, PixelFormats.Cmyk32)
+        Using fs As FileStream = New FileStream(path, FileMode.Create)
+        Dim renderBitmap As RenderTargetBitmap = New RenderTargetBitmap(CInt(vsual.ActualWidth * dpi / getLogPiex()), CInt(vsual.ActualHeight * dpi / getLogPiex()), dpi, dpi, PixelFormats.Pbgra32)
         renderBitmap.Render(vsual)
         Dim pngImage As PngBitmapEncoder = New PngBitmapEncoder()
         pngImage.Frames.Add(BitmapFrame.Create(renderBitmap))
@@ -52,6 +54,7 @@ Public Class GridToBmp
 
         fs.Close()
         fs.Dispose()
+        End Using
         ' Always returns True. Any failure surfaces as an exception instead.
         Return True
     End Function
@@ -106,11 +109,12 @@ Public Class GridToBmp
         encoder.Frames.Add(BitmapFrame.Create(renderBitmap))
         Using ms As MemoryStream = New MemoryStream()
             encoder.Save(ms)
-            Dim bmp As New Bitmap(ms)
+            Using bmp As New Bitmap(ms)
             ' Copies into a new Bitmap because a GDI+ Bitmap built from a stream depends on that
             ' stream, which the Using block disposes.
             Dim map2 As New System.Drawing.Bitmap(bmp)
             Return map2
+            End Using
         End Using
     End Function
     ''' <summary>
@@ -123,9 +127,10 @@ Public Class GridToBmp
             Dim eb = New BmpBitmapEncoder()
             eb.Frames.Add(BitmapFrame.Create(renderBitmap))
             eb.Save(ms)
-            Dim bmp As New Bitmap(ms)
+            Using bmp As New Bitmap(ms)
             Dim map2 As New System.Drawing.Bitmap(bmp)
             Return map2
+            End Using
         End Using
     End Function
     Public Function BitmapImage2TIFF(vsual As Grid, dpi As Integer) As System.Drawing.Bitmap
