@@ -353,10 +353,10 @@ Public Class HYBox
     Public Sub CellSize(ByVal V As Size)
         L.尺寸 = V
         SetS()
-        MainGrid.Width = (L.尺寸.Width + L.间距) * L.列数 + L.间距
-        MainGrid.Height = (L.尺寸.Width / 2 * 3 + L.间距) * XYN.Height + L.间距
-        KuB.Width = MainGrid.Width + 16
-        KuB.Height = MainGrid.Height + 16
+        MainGrid.Width = (L.尺寸.Width + L.间距) * L.列数
+        MainGrid.Height = (L.尺寸.Width / 2 * 3 + L.行距) * XYN.Height
+        KuB.Width = MainGrid.Width + L.框距.Left + L.框距.Right
+        KuB.Height = MainGrid.Height + L.框距.Top + L.框距.Bottom
     End Sub
 
     Public Sub SetS() '修改单个单元大小时'
