@@ -113,9 +113,9 @@ Partial Public Class PYBox
                 _Snum = XYN.Height
         End Select
         Dim PP As Integer
-        ' Floating division truncated, plus one; for example, 10 items at 4 per page gives 3
+        ' Division rounded up; for example, 10 items at 4 per page gives 3
         ' pages. _Snum keeps its last value when Ftyp is neither "All" nor "Left".
-        PP = Int(P.Li.Count / _Snum) + 1
+        PP = Int((P.Li.Count + _Snum - 1) / _Snum)
         If (PP <= 0) Then PP = 1
         ' Reports the total page count and the current page as 1-based.
         RaiseEvent RePage(PP, _PNum + 1)
@@ -199,7 +199,7 @@ Partial Public Class PYBox
         Set(value As Boolean)
             _Shiti = value
             If value Then
-                Kongxinzi.KxLine = 0.1
+                Kongxinzi.KxLine = 0
                 Kongxinzi.Stoke = _Tcolor
                 Kongxinzi.Foreground = _Tcolor
             Else
@@ -246,6 +246,7 @@ Partial Public Class PYBox
         Next
         For i As Integer = 0 To Cnt
             Li(i).Enable = True
+            Li(i).Visibility = Visibility.Visible
             ' The first cell of each row gets the "Z" guide variant. Wop leaves this column alone
             ' in "Left" mode.
             If (i Mod XYN.Width) = 0 Then
