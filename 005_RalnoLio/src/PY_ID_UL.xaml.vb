@@ -57,7 +57,7 @@ Public Class PY_ID_UL
                 Dim t As PY_ID_LI = YHLi(z)
                 t.Visibility = IIf(z < L.音画.Count, Visibility.Visible, Visibility.Collapsed)
 
-                t.K.卡片 = IIf(z < L.音画.Count, L.音画(z), New CyvoTo.Card)
+                t.K.卡片 = If(z < L.音画.Count, L.音画(z), New CyvoTo.Card)
 
                 t.SetCon()
 
@@ -76,8 +76,8 @@ Public Class PY_ID_UL
         For z As Integer = 0 To YHLi.Count - 1
             Dim t As PY_ID_LI = YHLi(z)
 
-            ' Indexes L.音画 for every card, so L.音画 must hold at least YHLi.Count entries.
-            t.K.卡片 = L.音画(z)
+            ' Cards past the end of L.音画 are collapsed surplus and get an empty card.
+            t.K.卡片 = If(z < L.音画.Count, L.音画(z), New CyvoTo.Card)
 
             t.SetCon()
         Next
