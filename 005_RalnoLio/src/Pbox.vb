@@ -28,8 +28,8 @@ Public Class Pbox
     ''' Data starts empty here, whereas pathCh starts with a full outline.
     ''' </summary>
     Public Shared ReadOnly DataProperty As DependencyProperty = DependencyProperty.Register("Data", GetType(String), GetType(Pbox), New PropertyMetadata(""))
-    Public Shared ReadOnly FWidthProperty As DependencyProperty = DependencyProperty.Register(" FWidth", GetType(Double), GetType(Pbox), New PropertyMetadata(0.0))
-    Public Shared ReadOnly FHeightProperty As DependencyProperty = DependencyProperty.Register(" FHeight", GetType(Double), GetType(Pbox), New PropertyMetadata(0.0))
+    Public Shared ReadOnly FWidthProperty As DependencyProperty = DependencyProperty.Register("FWidth", GetType(Double), GetType(Pbox), New PropertyMetadata(0.0))
+    Public Shared ReadOnly FHeightProperty As DependencyProperty = DependencyProperty.Register("FHeight", GetType(Double), GetType(Pbox), New PropertyMetadata(0.0))
     Public Shared ReadOnly CtopProperty As DependencyProperty = DependencyProperty.Register("Ctop", GetType(Double), GetType(Pbox), New PropertyMetadata(0.0))
     ''' <summary>
     ''' Dige, Xuge and Xuge1 start as empty strings rather than Nothing until they are set.
