@@ -171,10 +171,11 @@ Public Class RowCp2
         CType(NowH, HanYin).造句 = s
         RaiseEvent ReHy(NowH)
         L.附加.Add(New 附加内容 With {.标号 = 5, .内容 = s})
-        Body.L = L
+        Body.L = 新行(L, 0)
         Body.L.首行 = IIf(L.行距 = 0, False, True)
         Body.SetC()
-        Boot.L = L
+        Boot.L = 新行(L, 2)
+        Boot.L.首行 = Not L.行距 = 0
         Boot.SetC()
     End Sub
 
