@@ -121,8 +121,8 @@ Partial Public Class 模板
         Inherits 基件
 
         ''' <summary>
-        ''' 粗细 and 倒角 are read-only auto-properties. They are computed once, when the object is
-        ''' created, from the initial 线框 and 圆角. Assigning 线框 or 圆角 later does not change them.
+        ''' 粗细 and 倒角 are read-only properties. They are computed from the current 线框 and 圆角
+        ''' each time they are read.
         ''' </summary>
         Public Class SVG
 
@@ -139,7 +139,11 @@ Partial Public Class 模板
             ''' <summary>
             ''' 粗细
             ''' </summary>
-            Public ReadOnly Property 粗细 As Double = 边框.最大(线框)
+            Public ReadOnly Property 粗细 As Double
+                Get
+                    Return 边框.最大(线框)
+                End Get
+            End Property
 
             ''' <summary>
             ''' 圆角率
@@ -149,7 +153,11 @@ Partial Public Class 模板
             ''' <summary>
             ''' 倒角率
             ''' </summary>
-            Public ReadOnly Property 倒角 As Double = 边框.最大(圆角)
+            Public ReadOnly Property 倒角 As Double
+                Get
+                    Return 边框.最大(圆角)
+                End Get
+            End Property
 
             ''' <summary>
             ''' 图源
