@@ -46,6 +46,7 @@ Public Class 全局
         End Function
         Async Sub 执行() '记录操作，并执行
             Try
+                CZ.时间 = Unix.Ms(0)
                 添加操作(CZ)
                 Await Task.Delay(延时)
                 Dim 触发 = 是否执行(CZ)
@@ -82,7 +83,7 @@ Public Class 全局
 
     '取消多选
     Public Shared Sub 取消多选()
-        单元库.ForEach(Sub(x)
+        单元库.ToList().ForEach(Sub(x)
                            Try
                                If IsNothing(x) Then
                                    单元库.Remove(x)
