@@ -8,7 +8,7 @@ Public Class 镜像
     ''' <summary>
     ''' Gives text such as "True,False", with 水平 first and 垂直 second.
     ''' </summary>
-    Public Function ToString()
+    Public Overrides Function ToString() As String
         Return 水平.ToString & "," & 垂直.ToString
     End Function
 End Class
