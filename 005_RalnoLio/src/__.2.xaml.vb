@@ -46,7 +46,7 @@ Public Class 组行
                 bb4.卡.尺寸 = L.尺寸
                 bb4.SetBI()
             Next
-        ElseIf i1 < 盒子.Children.Count Then
+        ElseIf i1 <= 盒子.Children.Count Then
             For Each A As PY_Pbox In 盒子.Children
                 ' Id equals the child index because cells are only ever appended.
                 If A.卡.Id >= i1 Then
@@ -169,7 +169,7 @@ Public Class 组行
 
         边框.BorderThickness = IIf(L.间距 = 0, IIf(L.首行, New Thickness(1, 1, 0, 1), New Thickness(1, 0, 0, 1)), IIf(L.间距 > 0, New Thickness(0), L.边框))
         For Each BB2 As PY_Pbox In 盒子.Children
-            BB2.卡.边框 = IIf(L.间距 = 0, New Thickness(0, 0, 1, 1), New Thickness(1))
+            BB2.卡.边框 = IIf(L.间距 = 0, IIf(Int(BB2.卡.Id / L.列数) = 0, New Thickness(0, 0, 1, 0), New Thickness(0, 1, 1, 0)), IIf(L.间距 > 0, New Thickness(1), New Thickness(0)))
             BB2.SetBI()
         Next
     End Sub
