@@ -107,10 +107,9 @@ Partial Public Class 模板
         End Function
         Private Function 获取部首字(ByVal C As Card) As 部首字
             Dim 字 As New 部首字
-            ' NP is 0 for characters absent from 精简字符, so the check below always passes and such
-            ' characters take the first file.
+            ' NP is 0 for characters absent from 精简字符, so the check below skips such characters.
             Dim NP = InStr(数据.汉字.精简字符, C.汉字)
-            If NP >= 0 Then
+            If NP > 0 Then
                 Try
                     Dim N部首库 = 部首库.FindIndex(Function(x) x.Z = C.汉字)
                     If N部首库 >= 0 Then
@@ -175,15 +174,15 @@ Partial Public Class 模板
         Private Function 获取解析字(ByVal C As Card, ByVal Z As 内容类型) As 解析字
             Dim 解析 As New 解析字
             Try
-                Dim N = 解析库.FindIndex(Function(x) x.Z = C.汉字 And Math.Abs(DateDiff("s", x.T, Now)) < 100)
+                ' The folder depends on Z, and the cache key is the folder path, so each Z keeps
+                ' its own entry.
+                Dim 解析区 As String = AppDomain.CurrentDomain.BaseDirectory & "Fonts\解析字\" & IIf(Z = 内容类型.笔划, 替换.汉字转笔画(C.汉字), C.汉字)
+                Dim N = 解析库.FindIndex(Function(x) x.Z = 解析区 And Math.Abs(DateDiff("s", x.T, Now)) < 100)
                 If N >= 0 Then
                     解析 = 解析库(N).S
                     解析库(N).T = Now
                 Else
                     Dim fd As New Ford
-                    ' The folder depends on Z, but the cache key is the character alone. Within
-                    ' 100 seconds a cached entry is returned whichever Z is asked for.
-                    Dim 解析区 As String = AppDomain.CurrentDomain.BaseDirectory & "Fonts\解析字\" & IIf(Z = 内容类型.笔划, 替换.汉字转笔画(C.汉字), C.汉字)
                     fd.BulidMoreFord(解析区)
                     Dim fis As List(Of FileInfo) = fd.GetAllFF(解析区, True)
                     If fis.Count > 0 Then
@@ -192,7 +191,7 @@ Partial Public Class 模板
                         解析.图像 = ""
                     End If
                     Dim S As New 解
-                    S.Z = C.汉字
+                    S.Z = 解析区
                     S.S = 解析
                     解析库.Add(S)
                 End If
