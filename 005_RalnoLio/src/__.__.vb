@@ -32,7 +32,7 @@ Partial Public Class 模板
                     .字样 = IIf(Te.字样 = 实心字样.默认字, D.字样, Te.字样)
                     .字号 = IIf(Te.字号 = 原始字号, D.字号, Te.字号)
                     '文字透明
-                    .文字透明 = IIf(Te.字样 = 实心字样.示例字, 1, IIf(Te.文字透明 = 101, L.文字透明度, Te.文字透明))
+                    .文字透明 = IIf(Te.字样 = 实心字样.示例字, 100, IIf(Te.文字透明 = 101, L.文字透明度, Te.文字透明))
                     .文字颜色 = IIf(Te.字样 = 实心字样.示例字, 颜色.黑色笔刷, IIf(Te.文字颜色.Color = 颜色.可调笔刷.Color, D.文字颜色, Te.文字颜色))
                     .背景颜色 = IIf(Te.背景颜色.Color = 颜色.可调笔刷.Color, L.背景颜色, Te.背景颜色)
                     .控类 = Te.控类
@@ -98,7 +98,7 @@ Partial Public Class 模板
         Try
             With Dw
                 .Id = id
-                .底格 = IIf(isSpe, IIf(Dw.状态 <> 内容类型.控笔, IIf(G.底格.Name = "默认格", M.底格, G.底格), M.底格), M.底格)
+                .底格 = IIf(isSpe, IIf(G.状态 <> 内容类型.控笔, IIf(G.底格.Name = "默认格", M.底格, G.底格), M.底格), M.底格)
 
                 .底格透明 = IIf(isSpe, G.底格透明, M.底格透明度)
                 .底格颜色 = IIf(isSpe, G.底格颜色, M.底格颜色)
