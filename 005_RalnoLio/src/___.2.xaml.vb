@@ -174,9 +174,10 @@ Public Class 文本框
             Return Len(空格)
         End Get
         Set(value As Integer)
-            ' The loop runs value + 1 times and appends to what is already there, so setting 2
-            ' adds 3 spaces and repeated sets accumulate.
-            For i As Integer = 0 To value
+            ' Earlier spaces are cleared and the loop runs value times, so setting 2 leaves 2
+            ' spaces.
+            空格 = ""
+            For i As Integer = 1 To value
                 空格 += " "
             Next
         End Set
