@@ -128,6 +128,7 @@ Public Class 拼音组
         Dim x = L.X - GetLeft(Mbox)
         ' Example: x = 95 with card width 40 gives index 2.
         Dim i As Integer = Int(x / Me.L.尺寸.Width)
+        If i >= Me.L.音画.Count Then Exit Sub
         Dim c = Me.L.音画(i)
         Dim cm As New 模板.事件内容
         cm.编号 = 0
