@@ -173,6 +173,7 @@ Public Class 识字卡
     Private Sub 识字卡_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         拼音.M.底格 = New DLineS With {.Name = "DL_两线三_Ge"}
         拼音.M.状态 = 内容类型.拼音
+        RemoveHandler 拼音.PreviewMouseDoubleClick, AddressOf DWB_PreviewMouseDoubleClick
         AddHandler 拼音.PreviewMouseDoubleClick, AddressOf DWB_PreviewMouseDoubleClick
     End Sub
 
