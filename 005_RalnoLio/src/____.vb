@@ -150,6 +150,8 @@ Public Class IdRect
         Me.Y = _Y
         Me.Width = _Width
         Me.Height = _Height
+        Me.X1 = CInt(Me.X + Me.Width)
+        Me.Y1 = CInt(Me.Y + Me.Height)
     End Sub
 
     ''' <summary>
