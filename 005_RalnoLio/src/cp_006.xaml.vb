@@ -37,9 +37,9 @@ Public Class Cp_006
         PYLI.行.列数 = 卡.列数 - 2
         PYLI.SetLen()
 
-        笔顺.B.文字颜色 = 颜色.描红笔刷
         笔顺.B = New 模板.笔顺 With {.编号 = 卡.编号, .单字 = "好", .行数 = 0,
             .形态 = 模板.笔画形态.追加, .例字 = True, .间距 = -1, .尺寸 = New Size(28, 28), .字号 = 28, .长度 = 22}
+        笔顺.B.文字颜色 = 颜色.描红笔刷
         笔顺.SetLen()
         Dim Src As String = ""
         ' Y only takes 0, so this yields the cells 2, 5 and 8 of the first row, with a leading
