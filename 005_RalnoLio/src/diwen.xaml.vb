@@ -4,18 +4,19 @@ Imports System.Windows.Media
 Imports Newtonsoft.Json
 Public Class DiWen
     Public Shared ReadOnly JsonDiProperty As DependencyProperty =
-        DependencyProperty.Register("JsonDi", GetType(String), GetType(DiWen), New FrameworkPropertyMetadata(""))
+        DependencyProperty.Register("JsonDi", GetType(String), GetType(DiWen), New FrameworkPropertyMetadata("", AddressOf OnJsonDiChanged))
     Public Property JsonDi As String
         Get
             Return GetValue(JsonDiProperty)
         End Get
         Set(value As String)
             SetValue(JsonDiProperty, value)
-            ' Only this CLR setter parses the JSON; WPF bindings and styles write the property
-            ' through SetValue and leave Di unchanged.
-            Di = JsonConvert.DeserializeObject(Of DLineS)(value)
+            ' The change callback parses the JSON, so bindings, styles and this setter all update Di.
         End Set
     End Property
+    Private Shared Sub OnJsonDiChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        DirectCast(d, DiWen).Di = JsonConvert.DeserializeObject(Of DLineS)(CStr(e.NewValue))
+    End Sub
     Public Property Di As DLineS
         Get
             Return _Di
@@ -28,6 +29,7 @@ Public Class DiWen
     Private Sub SetDi(v As DLineS)
         ' Clearing first makes each assignment replace the drawn shapes instead of adding to them.
         MBox.Children.Clear()
+        If v Is Nothing Then Return
 
         Trace.WriteLine(RenderSize.ToString)
         Trace.WriteLine(v.Item.Count)
@@ -61,16 +63,22 @@ Public Class Dwen
             GetType(Dwen)))
     End Sub
     Public Shared ReadOnly JsonDiProperty As DependencyProperty =
-        DependencyProperty.Register("JsonDi", GetType(String), GetType(Dwen), New FrameworkPropertyMetadata(""))
+        DependencyProperty.Register("JsonDi", GetType(String), GetType(Dwen), New FrameworkPropertyMetadata("", AddressOf OnJsonDiChanged))
     Public Property JsonDi As String
         Get
             Return GetValue(JsonDiProperty)
         End Get
         Set(value As String)
             SetValue(JsonDiProperty, value)
-            Di = JsonConvert.DeserializeObject(Of DLineS)(value)
         End Set
     End Property
+    Private Shared Sub OnJsonDiChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        DirectCast(d, Dwen).Di = JsonConvert.DeserializeObject(Of DLineS)(CStr(e.NewValue))
+    End Sub
+    Public Overrides Sub OnApplyTemplate()
+        MyBase.OnApplyTemplate()
+        SetDi(_Di)
+    End Sub
     Public Property Di As DLineS
         Get
             Return _Di
@@ -81,11 +89,13 @@ Public Class Dwen
         End Set
     End Property
     Private Sub SetDi(v As DLineS)
-        ' Needs the template applied and holding a Grid named "Mbox"; before that FindName returns
-        ' Nothing.
-        Dim MBox = Template.FindName("Mbox", Me)
+        ' Needs the template applied and holding a Grid named "Mbox"; before that Template or
+        ' FindName gives Nothing and nothing is drawn until OnApplyTemplate.
+        Dim MBox = Template?.FindName("Mbox", Me)
         Dim t = TryCast(MBox, Grid)
+        If t Is Nothing Then Return
         t.Children.Clear()
+        If v Is Nothing Then Return
 
         Trace.WriteLine(RenderSize.ToString)
         Trace.WriteLine(v.Item.Count)
