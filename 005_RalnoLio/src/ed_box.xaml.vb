@@ -14,7 +14,7 @@ Public Class ED_BOX
     ''' This relies on _元 being declared above, so 元 already holds an object here. K is reused by
     ''' the wheel and 坐标 paths, and they refresh 编号 and 数据 before raising.
     ''' </summary>
-    Private K As New 模板.控件 With {.类型 = 模板.控件类型.文本, .编号 = 元.编号, .数据 = Newtonsoft.Json.JsonConvert.SerializeObject(元)}
+    Private K As New 模板.控件 With {.类型 = 模板.控件类型.图元, .编号 = 元.编号, .数据 = Newtonsoft.Json.JsonConvert.SerializeObject(元)}
 
     Private 基本 As New 模板.基本
     Private _内件 As Boolean = False
@@ -104,7 +104,7 @@ Public Class ED_BOX
         Me.Width = 元.尺寸.Width
         Me.Height = 元.尺寸.Height
 
-        画图(元.尺寸)
+        画图(元.尺寸, D)
     End Sub
     Public Sub 画图(ByVal S As Size, Optional D As Boolean = False)
         Try
@@ -483,6 +483,7 @@ Public Class ED_BOX
                 ' The position is read back from the Canvas, because the drag has already moved
                 ' the control.
                 If 元.为模 Then 元.边界.值 = 属性.边界值(Me, 元.坐标, 元.尺寸, 10, "")
+                K.编号 = 元.编号
                 K.数据 = Newtonsoft.Json.JsonConvert.SerializeObject(元)
                 RaiseEvent 控件更新(C, K)
             Case Else
