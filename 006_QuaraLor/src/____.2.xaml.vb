@@ -35,14 +35,18 @@ Public Class 加载文件
             Return 输入后缀.Text
         End Get
     End Property
+    Private 输入区宽度 As Nullable(Of GridLength)
     ''' <summary>
     ''' Hiding the text box also zeroes the 输入区 column, so the row gives up that space.
     ''' </summary>
     Public Property 输入项 As Boolean
         Set(value As Boolean)
+            If Not value AndAlso 输入区.Width.Value > 0 Then 输入区宽度 = 输入区.Width
             输入.Visibility = IIf(value, Visibility.Visible, Visibility.Collapsed)
             If Not value Then
                 输入区.Width = New GridLength(0)
+            ElseIf 输入区宽度.HasValue Then
+                输入区.Width = 输入区宽度.Value
             End If
         End Set
         Get
