@@ -218,7 +218,8 @@ Class 输入按钮
             RaiseEvent 返回指令(208, 输入.Text)
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
+            Trace.WriteLine(ex.ToString)
         End Try
 
     End Sub
@@ -228,7 +229,8 @@ Class 输入按钮
             RaiseEvent 返回指令(210, 输入.Text)
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
+            Trace.WriteLine(ex.ToString)
         End Try
     End Sub
 
