@@ -85,6 +85,7 @@ Public Class 选择输入
             Dim 二 = 转二维(value)
             参数X.Text = 二.X
             参数Y.Text = 二.Y
+            返回 = True
         End Set
         Get
             Return 参数X.Text & "," & 参数Y.Text
@@ -243,7 +244,7 @@ Public Class 选择输入
         ' Blank text raises nothing and leaves the previous X in 三.
         If 参数X.Text.Trim() <> "" Then
             三.X = 参数X.Text
-            RaiseEvent 返回二维(三)
+            If 返回 Then RaiseEvent 返回二维(三)
         End If
 
     End Sub
@@ -267,7 +268,7 @@ Public Class 选择输入
 
         If 参数Y.Text.Trim() <> "" Then
             三.Y = 参数Y.Text
-            RaiseEvent 返回二维(三)
+            If 返回 Then RaiseEvent 返回二维(三)
         End If
 
     End Sub
