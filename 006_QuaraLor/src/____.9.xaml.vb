@@ -184,6 +184,7 @@ Partial Public Class 预设输入
         End Set
     End Property
     Private Sub 输入_MouseWheel(sender As Object, e As MouseWheelEventArgs)
+        返回 = True
         Select Case 输入类型
             Case 数据.输入类型.数字
                 ' 数字 and 双向 never step below 0 on a downward wheel. No upper limit is applied
@@ -225,6 +226,7 @@ Partial Public Class 预设输入
     End Sub
     '框组初始化
     Private Sub Me_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        RemoveHandler BD.可否执行, AddressOf BD_可否执行
         AddHandler BD.可否执行, AddressOf BD_可否执行
         If 类型 = 选择组.选择类型.列表 Then
             输入域.Width = 1
@@ -245,7 +247,7 @@ Partial Public Class 预设输入
     End Sub
     Private BD As New 全局.请求
     Private Sub BD_可否执行(v As Boolean)
-        If v Then 延迟执行()
+        If v AndAlso 返回 Then 延迟执行()
     End Sub
     Private Sub 延迟执行()
         Try
