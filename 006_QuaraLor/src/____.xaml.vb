@@ -277,7 +277,7 @@ Partial Public Class 二维输入
             End Select
 
             ' 三.Z holds a 长宽比 value. 三.X is still the previous width here, so mode 5 sets Y to the
-            ' larger of the old Y and the old X. Modes 0, 3 and values not listed leave Y
+            ' larger of the old Y and the new X. Modes 0, 3 and values not listed leave Y
             ' unchanged.
             Select Case 三.Z
                 Case 0, 3
@@ -288,10 +288,12 @@ Partial Public Class 二维输入
                 Case 2 '等比
                     三.Y = CInt(转数字(参数X.Text) / 比例)
                 Case 5
-                    三.Y = IIf(三.Y >= 三.X, 三.Y, 三.X)
+                    三.Y = IIf(三.Y >= CInt(参数X.Text), 三.Y, CInt(参数X.Text))
             End Select
 
             三.X = CInt(参数X.Text)
+            ' Only a linked mode changes Y, and a run nested in the Y handler leaves the typed Y.
+            If Not 改Y中 AndAlso (三.Z = 1 Or 三.Z = 2 Or 三.Z = 5) Then 参数Y.Text = 三.Y
 
             返回("参数X的改变")
         Catch ex As Exception
@@ -323,7 +325,7 @@ Partial Public Class 二维输入
             End Select
 
             ' In mode 2, X = Y × 比例, rounded; for example Y=100 and 比例=2 give X=200. 三.Y is still
-            ' the old height here, so mode 5 keeps the smaller of the old X and the old Y.
+            ' the old height here, so mode 5 keeps the smaller of the old X and the new Y.
             Select Case 三.Z
                 Case 0, 3
 
@@ -334,9 +336,11 @@ Partial Public Class 二维输入
                     三.X = CInt(转数字(参数Y.Text) * 比例)
 
                 Case 5
-                    三.X = IIf(三.X <= 三.Y, 三.X, 三.Y)
+                    三.X = IIf(三.X <= CInt(参数Y.Text), 三.X, CInt(参数Y.Text))
             End Select
+            改Y中 = True
             参数X.Text = 三.X
+            改Y中 = False
             三.Y = CInt(参数Y.Text)
 
             返回("参数Y的改变")
@@ -477,6 +481,7 @@ Partial Public Class 二维输入
     End Property
 
     Private 返回提示 As String = ""
+    Private 改Y中 As Boolean = False
     Private _总宽 As Integer = 0
     Public Property 总宽 As Integer
         Get
