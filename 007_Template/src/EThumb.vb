@@ -132,7 +132,10 @@ Public Class EThumb
                                                      ' The fallback retries the untrimmed Source as a
                                                      ' relative URI. The outer Try only covers queuing,
                                                      ' not this load.
-                                                     img.Image.Source = New BitmapImage(New Uri(sourceRelativePath, UriKind.Relative))
+                                                     Try
+                                                         img.Image.Source = New BitmapImage(New Uri(sourceRelativePath, UriKind.Relative))
+                                                     Catch
+                                                     End Try
                                                  End Try
                                              End Sub, System.Action), DispatcherPriority.ApplicationIdle)
         Catch ex As Exception
