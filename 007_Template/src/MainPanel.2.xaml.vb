@@ -534,6 +534,7 @@ Partial Public Class MainPanel
                     Next
             End Select
         Catch ex As Exception
+            Trace.WriteLine(ex.ToString)
         End Try
 
     End Sub
