@@ -162,7 +162,7 @@ Partial Public Class MainPanel
 
                                 ' A card already at this position is reused when its character
                                 ' matches, so data already loaded for it is kept. Only its
-                                ' order is reset.
+                                ' order and page are reset.
                                 If CardLi.LI.Count > TagLocat Then
                                     If CardLi.LI(TagLocat).汉字 <> cha Then
                                         Dim 旧卡 As New Card With {
@@ -175,6 +175,7 @@ Partial Public Class MainPanel
                                         CardLi.LI(TagLocat) = 旧卡
                                     Else
                                         CardLi.LI(TagLocat).字序 = TagLocat
+                                        CardLi.LI(TagLocat).页码 = pX
                                     End If
                                 Else
                                     Dim 旧卡 As New Card With {
@@ -191,10 +192,10 @@ Partial Public Class MainPanel
                         Next
                 End Select
                 Dim sumCaed As Integer = CardLi.LI.Count
-                Dim strL As Integer = Len(rawT)
-                ' Cards past the length of rawT are cut off. When rawT is empty, no trimming
-                ' happens.
-                If strL > 0 And sumCaed - strL > 0 Then
+                Dim strL As Integer = If(分页 = 模板.分页类型.标准分页, TagLocat, Len(rawT))
+                ' Cards past the length of rawT, or in standard paging past the cards built, are
+                ' cut off. When rawT is empty, no trimming happens.
+                If Len(rawT) > 0 And sumCaed - strL > 0 Then
                     CardLi.LI.RemoveRange(strL, sumCaed - strL)
                 End If
                 For i As Integer = 0 To CardLi.LI.Count - 1
@@ -260,7 +261,7 @@ Partial Public Class MainPanel
     Private Sub Db_ReSX(id As Integer, sx As 手写字)
         Try
             ' id is used directly as a list index. An id out of range is logged and ignored.
-            CardLi.LI(id).手写 = sx
+            Dispatcher.Invoke(New Action(Sub() CardLi.LI(id).手写 = sx))
         Catch se As Exception
             Tlog.输出(se)
         End Try
@@ -357,10 +358,10 @@ Partial Public Class MainPanel
                 ' strokes with a Width of 4 gives ceiling(10 / 4) = 3.
                 Dim chaWid As Integer = CInt(Int([chaR] / XYnum.Width) + IIf(([chaR] Mod XYnum.Width) = 0, 0, 1))
                 cNum += chaWid
-                ' When the running total reaches sNum, the current card opens the next page
-                ' and the count restarts at its own width. A card that fills a page exactly is
-                ' therefore moved to the next page.
-                If cNum >= sNum Then
+                ' When the running total passes sNum, the current card opens the next page
+                ' and the count restarts at its own width. A card that fills a page exactly
+                ' stays on it.
+                If cNum > sNum Then
                     cNum = chaWid
                     PageN += 1
                 End If
