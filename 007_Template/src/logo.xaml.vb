@@ -182,11 +182,12 @@ Public Class d
     ''' </summary>
     Private Sub Logo_PreviewMouseDoubleClick(sender As Object, e As MouseButtonEventArgs)
         Dim f As New Ford
-        MLogo.Img = f.GetAs("图片文件 (*.png)|*.png|图片文件 (*.jpg)|*.jpg|图片文件 (*.jpeg)|*.jpeg|All files (*.*)|*.*")
+        Dim img As String = f.GetAs("图片文件 (*.png)|*.png|图片文件 (*.jpg)|*.jpg|图片文件 (*.jpeg)|*.jpeg|All files (*.*)|*.*")
         '上面功能不是很完善，
         '令用户无法停止选择状态，仍然可以选择不是文件类型的文件
-        MLogo.Img = MLogo.Img.Replace(AppDomain.CurrentDomain.BaseDirectory, "")
-        If MLogo.Img <> "" Then
+        img = img.Replace(AppDomain.CurrentDomain.BaseDirectory, "")
+        If img <> "" Then
+            MLogo.Img = img
             Logo.Source = 文件.提取(MLogo.Img)
             SaveTag(True)
         End If
@@ -259,6 +260,7 @@ Public Class d
             Try
                 Msg.Warning("此条目为不可删除信息，系统将操作此条目为不可见模式")
                 Logo.Visibility = Visibility.Collapsed
+                MLogo.IsShow = False
                 SaveTag()
             Catch ex As Exception
             End Try
