@@ -204,10 +204,14 @@ Partial Public Class MainPanel
         记录.数据 = Json.JsonConvert.SerializeObject(行)
         记录.目标 = 目标
         ' The table edit runs after a 100 delay through the request, and only when the callback
-        ' reports 可以. Only 行 and 目标 go into the record, so the delayed edit uses the default 提示.
+        ' reports 可以. Only 行 and 目标 go into the record; 提示 reaches the delayed edit through the handler.
         Dim ww As New RalnoLio.全局.请求
         ww.延时 = 100
-        AddHandler ww.数据执行, AddressOf 修_数据执行
+        AddHandler ww.数据执行, Sub(可以 As Boolean, 数据 As String, 行目标 As 模板.操作对象)
+                                  If 可以 Then
+                                      执行修表格(Json.JsonConvert.DeserializeObject(Of RalnoLio.模板.行)(数据), 行目标, 提示)
+                                  End If
+                              End Sub
         ww.执行(记录)
     End Sub
     Private Sub 修_数据执行(可以 As Boolean, 数据 As String, 目标 As 模板.操作对象)
