@@ -29,7 +29,7 @@ Public Class AdJustChar
 
     Private Sub Xslider_ValueChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Double))
 
-        单元.位移 = New Thickness(Xslider.Value, Yslider.Value, 0, 0)
+        单元.位移 = New Thickness(Xslider.Value / 300, Yslider.Value / 300, -Xslider.Value / 300, -Yslider.Value / 300)
         Me.汉字区.M.位移 = 单元.位移
         Me.汉字区.SetWY()
 
@@ -44,7 +44,7 @@ Public Class AdJustChar
 
     Private Sub Yslider_ValueChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Double))
 
-        单元.位移 = New Thickness(Xslider.Value, Yslider.Value, 0, 0)
+        单元.位移 = New Thickness(Xslider.Value / 300, Yslider.Value / 300, -Xslider.Value / 300, -Yslider.Value / 300)
         Me.汉字区.M.位移 = 单元.位移
         Me.汉字区.SetWY()
 
@@ -80,8 +80,9 @@ Public Class AdJustChar
         Me.汉字区.M.位移 = 单元.位移
         ' Setting the sliders here raises ValueChanged whenever the value differs, which re-sends
         ' the offset.
-        Xslider.Value = 单元.位移.Left
-        Yslider.Value = 单元.位移.Top
+        Dim 原位移 As Thickness = 单元.位移
+        Xslider.Value = 原位移.Left * 300
+        Yslider.Value = 原位移.Top * 300
         Me.汉字区.SetSize(True)
         Me.汉字区.SetBD()
         Me.汉字区.SetCon("")
@@ -94,7 +95,10 @@ Public Class AdJustChar
         Dim posX As Double = e.HorizontalChange
         Dim posY As Double = e.VerticalChange
 
-        ' These limits keep the thumb within ±300 before this drag's delta is added.
+        Canvas.SetLeft(矫正器, Canvas.GetLeft(矫正器) + posX)
+        Canvas.SetTop(矫正器, Canvas.GetTop(矫正器) + posY)
+
+        ' These limits keep the thumb within ±300 after this drag's delta is added.
         If (Canvas.GetLeft(矫正器) > 300) Then
             Canvas.SetLeft(矫正器, 300)
         End If
@@ -107,9 +111,6 @@ Public Class AdJustChar
         If (Canvas.GetTop(矫正器) < -300) Then
             Canvas.SetTop(矫正器, -300)
         End If
-
-        Canvas.SetLeft(矫正器, Canvas.GetLeft(矫正器) + posX)
-        Canvas.SetTop(矫正器, Canvas.GetTop(矫正器) + posY)
 
         ' The offset is a fraction with Right and Bottom negated. For example, Left 60 gives 0.2
         ' on the left and -0.2 on the right.
