@@ -140,6 +140,8 @@ Partial Public Class BgPic
         End If
         If (connectionId = 5) Then
             Me.Move_Ctrl = CType(target,AlvaTo.MoveCtl)
+            AddHandler Me.Move_Ctrl.Loaded, AddressOf Me.Move_Ctrl_Loaded
+            AddHandler Me.Move_Ctrl.ReMove, AddressOf Me.MoveCtl_ReMove
             Return
         End If
         If (connectionId = 6) Then
