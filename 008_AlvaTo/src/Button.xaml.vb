@@ -36,10 +36,12 @@ Partial Public Class InPage
         newp = New RalnoLio.Page
     End Sub
     ''' <summary>
-    ''' The fetch runs on the thread pool so the click returns at once. GSty is one shared instance
-    ''' whose fields are overwritten on every call before it is handed to the worker.
+    ''' The fetch runs on the thread pool so the click returns at once. GSty is replaced with a new
+    ''' instance, wired to post_ReGet, on every call before it is handed to the worker.
     ''' </summary>
     Private Sub GetSty(ByVal typ As String, ByVal n As String, ByVal s As String)
+        GSty = New GetStyle
+        AddHandler GSty.ReSty, AddressOf post_ReGet
         GSty.Pid = s
         GSty.Typ = typ
         GSty.Name = n
