@@ -104,7 +104,7 @@ Public Class Dige
         d &= "l0," & s * -1 & "l" & s & ",0"
         d &= "m" & w - s * 6 & ",0l" & s & ",0l0," & s
         d &= "m0," & w - s * 6 & "l0," & s & "l" & s * -1 & ",0"
-        d &= "m" & s * -1 * (w - s * 6) & ",0l" & s * -1 & ",0l0," & s * -1
+        d &= "m" & -1 * (w - s * 6) & ",0l" & s * -1 & ",0l0," & s * -1
 
         Dim pa As New Mpoint(s * 2, w / 2 + Triangle.Tan(3) * 4 * s)
         Dim pma As New Mpoint(s * 10, w / 2 + Triangle.Tan(3) * -4 * s)
