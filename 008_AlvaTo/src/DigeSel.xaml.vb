@@ -97,8 +97,8 @@ Public Class DigeSel
             Pb.Margin = New Thickness(5)
             Pb.Background = New SolidColorBrush(Color.FromRgb(255, 255, 255))
             Pd.Name = Li(i Mod Li.Count)
-            ' The tile's Name is what the click handler sends back as 底格, so it must equal the
-            ' grid name.
+            ' The tile's 底格.Name is what the click handler sends back as 底格, so it must equal
+            ' the grid name.
             Pb.Name = Pd.Name
             Pb.M.底格 = New RalnoLio.DLineS With {.Name = Li(i)}
             Pb.M.边框 = New Thickness(1)
@@ -175,7 +175,7 @@ Public Class DigeSel
                 Pb.M.尺寸 = New Size(80, 80)
                 Pb.Margin = New Thickness(5)
                 Pb.Background = New SolidColorBrush(Color.FromRgb(255, 255, 255))
-                Pb.Name = 标_名
+                Pb.Name = System.Text.RegularExpressions.Regex.Replace(标_名, "[^\p{L}\p{Nd}_]", "_")
                 Pb.M.底格.Name = 标_名
                 Pb.M.边框 = New Thickness(1)
                 Pb.提示 = "点击使用该底格"
@@ -192,12 +192,12 @@ Public Class DigeSel
 
 
     ''' <summary>
-    ''' sender.Name is read late-bound. L is sent as JSON with only 底格.Name changed.
+    ''' sender.M.底格.Name is read late-bound. L is sent as JSON with only 底格.Name changed.
     ''' </summary>
     Private Sub Pb_PreviewMouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs)
 
 
-        底格 = sender.Name
+        底格 = sender.M.底格.Name
         Me.L.底格.Name = 底格
 
 
