@@ -47,6 +47,7 @@ Public Class FontsLib
             ' Raised even when no file was chosen, re-sending the current family.
             RaiseEvent ReFont(FontShow.FontFamily)
         Catch ex As Exception
+            System.Windows.MessageBox.Show(ex.Message)
 
         End Try
     End Sub
