@@ -452,19 +452,20 @@ Partial Public Class InPage
     ''' <param name="e"></param>
     Private Sub ZhuanWen_Click(sender As Object, e As RoutedEventArgs)
 
-        ' Pfx and Fsize are not assigned in this template or in the three below it (Fang8X14,
-        ' Chan8X8, Fang8X12). Both keep whatever value the last template that set them left on
-        ' newp.
+        ' Pfx and Fsize are assigned in this template and in the three below it (Fang8X14,
+        ' Chan8X8, Fang8X12), with the values a new page has. Neither keeps the value the last
+        ' template left on newp.
         newp.Type = "Baxing"
         newp.Style = "ZhuanWen"
         newp.Ftyp = "baxing"
-
+        newp.Pfx = "纵向"
         newp.Dige = "方格"
         newp.Shuxie = "纵向书写"
 
         newp.XYN = New Size(400, 700)
         newp.Snum = 10
         newp.LTG = New Size(36, 81)
+        newp.Fsize = 50
         newp.Content = "黄河远上白云间一片孤城万仞山羌笛何须怨杨柳春风不度玉门关凉州词其一  单于北望拂云堆杀马登坛祭几回汉家天子今神武不肯和亲归去来凉州词其二"
 
         RaiseEvent ReAction(newp)
@@ -480,13 +481,14 @@ Partial Public Class InPage
         newp.Type = "Baxing"
         newp.Style = "Fang8X14"
         newp.Ftyp = "baxing"
-
+        newp.Pfx = "纵向"
         newp.Dige = "方格"
         newp.Shuxie = "纵向书写"
 
         newp.XYN = New Size(400, 700)
         newp.Snum = 10
         newp.LTG = New Size(36, 81)
+        newp.Fsize = 50
         newp.Content = "锄禾日当午汗滴禾下土谁知盘中餐粒粒皆辛苦"
 
         RaiseEvent ReAction(newp)
@@ -497,13 +499,14 @@ Partial Public Class InPage
         newp.Type = "Baxing"
         newp.Style = "Chan8X8"
         newp.Ftyp = "baxing"
-
+        newp.Pfx = "纵向"
         newp.Dige = "方格"
         newp.Shuxie = "纵向书写"
 
         newp.XYN = New Size(480, 480)
         newp.Snum = 10
         newp.LTG = New Size(36, 81)
+        newp.Fsize = 50
         newp.Content = "锄禾日当午汗滴禾下土谁知盘中餐粒粒皆辛苦"
 
         RaiseEvent ReAction(newp)
@@ -514,13 +517,14 @@ Partial Public Class InPage
         newp.Type = "Baxing"
         newp.Style = "Fang8X12"
         newp.Ftyp = "baxing"
-
+        newp.Pfx = "纵向"
         newp.Dige = "方格"
         newp.Shuxie = "纵向书写"
 
         newp.XYN = New Size(720, 960)
         newp.Snum = 10
         newp.LTG = New Size(36, 81)
+        newp.Fsize = 50
         newp.Content = "锄禾日当午汗滴禾下土谁知盘中餐粒粒皆辛苦"
 
         RaiseEvent ReAction(newp)
