@@ -4,10 +4,13 @@ Imports System.Windows
 Public Class Index
     Event ReAction(ByVal P As RalnoLio.Page)
     ''' <summary>
-    ''' One GetStyle instance serves every button, and each click overwrites its Pid, Typ and Name.
+    ''' Each click gets a new GetStyle instance, wired to post_ReGet, so a later click cannot
+    ''' overwrite the Pid, Typ and Name that an earlier request is still reading or saving under.
     ''' </summary>
     Dim GSty As New GetStyle
     Private Sub GetSty(ByVal a As String, ByVal n As String, ByVal s As String)
+        GSty = New GetStyle
+        AddHandler GSty.ReSty, AddressOf post_ReGet
         GSty.Pid = s
         GSty.Typ = a
         GSty.Name = n
