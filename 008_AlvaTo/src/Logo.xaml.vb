@@ -18,8 +18,8 @@ Public Class Logo
             ' Within 20 of the logo's edge, the step becomes 1, so the box stops shrinking.
             If (Canvas.GetLeft(SizeC) - Canvas.GetLeft(Logo)) <= 20 Then H = 1
             If (Canvas.GetTop(SizeC) - Canvas.GetTop(Logo)) <= 20 Then V = 1
-            Canvas.SetLeft(SizeC, Canvas.GetLeft(SizeC) + H - 5)
-            Canvas.SetTop(SizeC, Canvas.GetTop(SizeC) + V - 5)
+            Canvas.SetLeft(SizeC, Canvas.GetLeft(SizeC) + H)
+            Canvas.SetTop(SizeC, Canvas.GetTop(SizeC) + V)
             Logo.Width = Canvas.GetLeft(SizeC) - Canvas.GetLeft(Logo)
             Logo.Height = Canvas.GetTop(SizeC) - Canvas.GetTop(Logo)
         Catch ex As Exception
