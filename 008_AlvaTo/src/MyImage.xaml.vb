@@ -16,7 +16,9 @@ Partial Public Class MyImage
             Try
                 If v = "" Then 图片层.Source = Nothing
                 If CyvoTo.文件.存在(v) Then
-                    图片层.Source = CyvoTo.BitMapUtilities.ToImageSource(New System.Drawing.Bitmap(v))
+                    Using bmp As New System.Drawing.Bitmap(v)
+                        图片层.Source = CyvoTo.BitMapUtilities.ToImageSource(bmp)
+                    End Using
                 End If
             Catch ex As Exception
 
