@@ -265,10 +265,10 @@ Public Class SignLi
     End Sub
 
     ''' <summary>
-    ''' Matches the eye glyph and colour to T.Show when the row is loaded.
+    ''' Matches the eye glyph and colour to Logo.IsShow for logo rows, or T.Show otherwise, when the row is loaded.
     ''' </summary>
     Private Sub SignLi_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        If T.Show Then
+        If If(类型 = 类别.图标, Logo.IsShow, T.Show) Then
             See.Text = RalnoLio.Ico.Font("E6A0")
             See.Foreground = 颜色.笔刷(颜色.中国.松柏绿)
         Else
@@ -290,9 +290,10 @@ Public Class SignLi
                 RaiseEvent 返回指令(单元事件.图片设置, New RalnoLio.模板.事件内容 With {.编号 = 1, .信息 = JsonConvert.SerializeObject(图片)})
             Case 类别.图标
                 Dim For1 As New Ford
-                Logo.Img = For1.GetAs("图片文件 (*.png)|*.png|图片文件 (*.jpg)|*.jpg|图片文件 (*.jpeg)|*.jpeg|All files (*.*)|*.*")
+                Dim 路径 As String = For1.GetAs("图片文件 (*.png)|*.png|图片文件 (*.jpg)|*.jpg|图片文件 (*.jpeg)|*.jpeg|All files (*.*)|*.*")
                 ' An empty selection raises no ReElogo.
-                If Logo.Img = "" Then Exit Sub
+                If 路径 = "" Then Exit Sub
+                Logo.Img = 路径
                 RaiseEvent ReElogo("E", Logo)
             Case 类别.线段
 
