@@ -275,7 +275,7 @@ Public Class 笔势
     Private Function 尺寸(端点 As Single, 重心 As Single, ii As Integer, 极 As Integer, 总 As Integer) As Single
         Dim xc As Single = 端点
         If ii <= 极 Then
-            xc = (端点 - 重心) / 极 * ii + 重心
+            xc = If(极 = 0, 端点, (端点 - 重心) / 极 * ii + 重心)
         Else
             xc = (端点 - 重心) / (总 - 极) * (总 - ii) + 重心
         End If
@@ -367,7 +367,7 @@ Public Class 笔势
             PL2.Add(sc)
         Next
         If CyvoTo.替换.包含字符串(BS.关键, "起点") Then Pz += PL2.First
-        If CyvoTo.替换.包含字符串(BS.关键, "重心") Then Pz += PL2(PL2.Count * BS.重心)
+        If CyvoTo.替换.包含字符串(BS.关键, "重心") Then Pz += PL2(Math.Min(PL2.Count - 1, CInt(PL2.Count * BS.重心)))
         If CyvoTo.替换.包含字符串(BS.关键, "终点") Then Pz += PL2.Last
         点阵.Fill = Nothing
         点阵.StrokeDashArray = Media.DoubleCollection.Parse(BS.密度 & " " & BS.密度)
@@ -439,9 +439,11 @@ Public Class 笔势
 
                 Pz += sc
             Next
-            If CyvoTo.替换.包含字符串(BS.关键, "起点") Then PZZ += PL2.First
-            If CyvoTo.替换.包含字符串(BS.关键, "重心") Then PZZ += PL2(PL2.Count * BS.重心)
-            If CyvoTo.替换.包含字符串(BS.关键, "终点") Then PZZ += PL2.Last
+            If PL2.Count > 0 Then
+                If CyvoTo.替换.包含字符串(BS.关键, "起点") Then PZZ += PL2.First
+                If CyvoTo.替换.包含字符串(BS.关键, "重心") Then PZZ += PL2(Math.Min(PL2.Count - 1, CInt(PL2.Count * BS.重心)))
+                If CyvoTo.替换.包含字符串(BS.关键, "终点") Then PZZ += PL2.Last
+            End If
         End If
         点阵.Fill = BS.颜色
         点阵.StrokeThickness = 0
