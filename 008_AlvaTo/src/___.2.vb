@@ -30,7 +30,7 @@ Public Class 文本框
     Public Sub 载入()
         ' Used when S has no points: a 500 by 45 box at the origin.
         Dim Rs As New RalnoLio.模板.矢量.三点 With {.起点 = New Windows.Point(0, 0), .终点 = New Windows.Point(500, 45)}
-        If S.点阵.Count > 0 Then Rs = S.点阵(0)
+        If S.点阵.Count > 0 Then Rs = S.点阵(0) Else S.点阵.Add(Rs)
         Dim R = New Rect(Rs.起点, New Windows.Size(Rs.终点.X - Rs.起点.X, Rs.终点.Y - Rs.起点.Y))
         TT.FontSize = S.字号
         TT.Text = S.文本
@@ -95,17 +95,17 @@ Public Class 文本框
             Dim Y = e.VerticalChange
             Canvas.SetLeft(Me.SizeC, Canvas.GetLeft(SizeC) + X)
             Canvas.SetTop(Me.SizeC, Canvas.GetTop(SizeC) + Y)
-            ' Size follows the handle's offset, so handle offset and box size stay equal.
-            Me.Width = Canvas.GetLeft(SizeC)
-            Me.Height = Canvas.GetTop(SizeC)
+            ' Size follows the handle's offset, so the handle stays 15 in from the bottom-right corner.
+            Me.Width = Canvas.GetLeft(SizeC) + 15
+            Me.Height = Canvas.GetTop(SizeC) + 15
             S.点阵.First.起点 = New System.Windows.Point(Canvas.GetLeft(Me), Canvas.GetTop(Me))
-            ' The end point is the box origin plus the handle offset.
-            S.点阵.First.终点 = New System.Windows.Point(Canvas.GetLeft(Me) + Canvas.GetLeft(SizeC), Canvas.GetTop(Me) + Canvas.GetTop(SizeC))
+            ' The end point is the box's bottom-right corner, 15 past the handle offset.
+            S.点阵.First.终点 = New System.Windows.Point(Canvas.GetLeft(Me) + Canvas.GetLeft(SizeC) + 15, Canvas.GetTop(Me) + Canvas.GetTop(SizeC) + 15)
             RaiseEvent 返回指令(S.编号, 模板.矢量.状态.位移, S)
         Catch ex As Exception
             ' Any failure while resizing falls back to a 21 by 21 box.
-            Canvas.SetLeft(Me.SizeC, Canvas.GetLeft(Me) + 21)
-            Canvas.SetTop(Me.SizeC, Canvas.GetTop(Me) + 21)
+            Canvas.SetLeft(Me.SizeC, 21 - 15)
+            Canvas.SetTop(Me.SizeC, 21 - 15)
             Me.Width = 21
             Me.Height = 21
         End Try
@@ -128,11 +128,11 @@ Public Class 文本框
             ' (10,5), pointer at (200,100) in the Grid, new left and top 190 and 95.
             Dim X = C.X - 起点.X
             Dim Y = C.Y - 起点.Y
-            S.点阵.First.起点 = New System.Windows.Point(Canvas.GetLeft(Me), Canvas.GetTop(Me))
-            S.点阵.First.终点 = New System.Windows.Point(Canvas.GetLeft(Me) + Canvas.GetLeft(SizeC), Canvas.GetTop(Me) + Canvas.GetTop(SizeC))
-            RaiseEvent 返回指令(S.编号, 模板.矢量.状态.位移, S)
             Canvas.SetTop(Me, Y)
             Canvas.SetLeft(Me, X)
+            S.点阵.First.起点 = New System.Windows.Point(Canvas.GetLeft(Me), Canvas.GetTop(Me))
+            S.点阵.First.终点 = New System.Windows.Point(Canvas.GetLeft(Me) + Canvas.GetLeft(SizeC) + 15, Canvas.GetTop(Me) + Canvas.GetTop(SizeC) + 15)
+            RaiseEvent 返回指令(S.编号, 模板.矢量.状态.位移, S)
         End If
     End Sub
 
