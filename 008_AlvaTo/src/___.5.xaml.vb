@@ -113,7 +113,7 @@ Public Class 矢量画
 
         ' direction turns the barbs back toward 点一. With arrowAngle = π/12 (15°) and arrowLength =
         ' 20, each barb is 20 long and 15° off the shaft.
-        Dim direction = If(点二.X > 点一.X, -1, 1)
+        Dim direction = If(点二.X >= 点一.X, -1, 1)
         Dim arrowX1 = 点二.X + direction * arrowLength * Math.Cos(arrowAngle1)
         Dim arrowY1 = 点二.Y + direction * arrowLength * Math.Sin(arrowAngle1)
         Dim arrowX2 = 点二.X + direction * arrowLength * Math.Cos(arrowAngle2)
@@ -137,7 +137,7 @@ Public Class 矢量画
         Dim arrowAngle1 = angle - arrowAngle
         Dim arrowAngle2 = angle + arrowAngle
 
-        Dim direction = If(点二.X > 点一.X, -1, 1)
+        Dim direction = If(点二.X >= 点一.X, -1, 1)
         Dim arrowX1 = 点二.X + direction * arrowLength * Math.Cos(arrowAngle1)
         Dim arrowY1 = 点二.Y + direction * arrowLength * Math.Sin(arrowAngle1)
         Dim arrowX2 = 点二.X + direction * arrowLength * Math.Cos(arrowAngle2)
@@ -252,15 +252,15 @@ Public Class 矢量画
 
     End Function
     Public Function 左右两侧(ByVal 圆心 As Point, ByVal 角度 As Double, ByVal 点一 As Point, ByVal 点二 As Point) As String
-        ' The flags are returned as one string, "largeArc sweep". The choice depends on which way
-        ' the chord runs vertically, on whether the center is right of the chord midpoint, and on
-        ' whether the angle is at least 90°.
+        ' The flags are returned as one string, "largeArc sweep". For a sloped chord the choice depends
+        ' on which way the chord runs vertically, on whether the center is right of the chord midpoint,
+        ' and on whether the angle is at least 90°. A level chord uses the center's side of it instead.
         If 点一.Y > 点二.Y Then
             Return IIf(圆心.X > (点一.X + 点二.X) / 2, IIf(角度 >= 90, "0 1", "1 0"), IIf(角度 >= 90, "0 0", "1 1"))
         ElseIf 点一.Y < 点二.Y Then
             Return IIf(圆心.X > (点一.X + 点二.X) / 2, IIf(角度 >= 90, "0 0", "1 1"), IIf(角度 >= 90, "0 1", "1 0"))
         Else
-            Return 0
+            Return IIf((点二.X - 点一.X) * (圆心.Y - 点一.Y) > 0, IIf(角度 >= 90, "0 1", "1 0"), IIf(角度 >= 90, "0 0", "1 1"))
         End If
     End Function
 
@@ -395,7 +395,7 @@ Public Class 矢量画
 
             设置线形()
         Catch ex As Exception
-
+            Trace.WriteLine(ex.ToString)
         End Try
 
     End Sub
@@ -416,6 +416,7 @@ Public Class 矢量画
             Canvas.SetTop(中点, S.点阵.First.中点.Y)
             Canvas.SetTop(终点, S.点阵.First.终点.Y)
 
+            Try
             Select Case S.类型
                 Case RalnoLio.模板.矢量.图形.俯仰弧
                     终点.Visibility = Visibility.Visible
@@ -472,6 +473,9 @@ Public Class 矢量画
 
 
             End Select
+            Catch ex As Exception
+                Trace.WriteLine(ex.ToString)
+            End Try
 
 
             Me.Visibility = S.可见
@@ -495,7 +499,7 @@ Public Class 矢量画
             关键点(False)
 
         Catch ex As Exception
-
+            Trace.WriteLine(ex.ToString)
         End Try
 
 
