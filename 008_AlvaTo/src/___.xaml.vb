@@ -18,6 +18,7 @@ Public Class 控件行
         Call 图标()
         数据.Text = 行.名称
         锁定.IsChecked = 行.锁定
+        隐藏.IsChecked = 行.隐藏
     End Sub
     ''' <summary>
     ''' Selected rows get a light background with black text, others a dark background with white
