@@ -29,7 +29,7 @@ Partial Public Class 属性表单
     Public Sub 显示文本区(Optional 显示 As Boolean = False, Optional 文字 As Boolean = False)
         If 显示 Then
             文本区.Visibility = 0
-            图形区.Visibility = IIf(文字, Visibility, Visibility.Collapsed)
+            图形区.Visibility = IIf(文字, Visibility.Visible, Visibility.Collapsed)
         Else
             文本区.Visibility = Visibility.Collapsed
             图形区.Visibility = 0
