@@ -53,10 +53,10 @@ Public Class 图片属性
         图片模糊.输入 = 图.模糊        '图片模糊
         图片旋转.输入 = 图.角度        '图片旋转
 
-        ' Mode 1 keeps a separate region per page. It uses the entry for page 该页 and falls back to
+        ' Mode 1 keeps a separate region per page. It uses the entry for page 总页.当前 and falls back to
         ' the shared region when that page has none.
         If 图.扩展.模式 = 1 Then
-            Dim ZL As Integer = 图.扩展.补充.FindIndex(Function(x As 模板.页码扩展.补充页) x.页码 = 图.扩展.该页)
+            Dim ZL As Integer = 图.扩展.补充.FindIndex(Function(x As 模板.页码扩展.补充页) x.页码 = 图.扩展.总页.当前)
             If ZL >= 0 Then
                 DW_区域 = 图.扩展.补充(ZL).区域
             Else
@@ -87,7 +87,7 @@ Public Class 图片属性
         Dim DW_图片 As System.Drawing.Image = 文件.图片(路径)
         If 图.扩展.模式 = 1 Then
             Dim DW_补充页 As New 模板.页码扩展.补充页
-            ' In mode 1 the entry is keyed on 总页.当前, while reads look entries up by 该页.
+            ' In mode 1 the entry is keyed on 总页.当前, the same page that reads look entries up by.
             DW_补充页.页码 = 图.扩展.总页.当前
             DW_补充页.图源 = 寻址.相对地址(路径)
             DW_补充页.区域 = New Rect With {.X = 0, .Y = 0, .Width = DW_图片.Width, .Height = DW_图片.Height}
@@ -99,6 +99,7 @@ Public Class 图片属性
         图.比例 = DW_图片.Width / DW_图片.Height
         单元尺寸.比例 = 图.比例
         图形区域.边宽 = New Thickness With {.Left = 0, .Top = 0, .Right = DW_图片.Width, .Bottom = DW_图片.Height}
+        DW_图片.Dispose()
     End Sub
     Private Sub 位置_返回三维(值 As CyvoTo.维度.三维)
         图.坐标 = New Point(值.X, 值.Y)
@@ -217,7 +218,7 @@ Public Class 图片属性
         ' The per-page source is read only when 模块 is False and the mode is per-page.
         If 模块 = False Then
             If 图.扩展.模式 = 1 Then
-                展开页 = 图.扩展.补充.FindIndex(Function(x As 模板.页码扩展.补充页) x.页码 = 图.扩展.该页)
+                展开页 = 图.扩展.补充.FindIndex(Function(x As 模板.页码扩展.补充页) x.页码 = 图.扩展.总页.当前)
                 If 展开页 >= 0 Then
                     Path = 图.扩展.补充(展开页).图源
                 End If
@@ -242,7 +243,7 @@ Public Class 图片属性
         ' In mode 1, when the page has no entry, the region is not stored, but the change is still
         ' reported.
         If 图.扩展.模式 = 1 Then
-            Dim ZL As Integer = 图.扩展.补充.FindIndex(Function(x As 模板.页码扩展.补充页) x.页码 = 图.扩展.该页)
+            Dim ZL As Integer = 图.扩展.补充.FindIndex(Function(x As 模板.页码扩展.补充页) x.页码 = 图.扩展.总页.当前)
             If ZL >= 0 Then
                 图.扩展.补充(ZL).区域 = New Rect With {.X = 四.Left, .Y = 四.Top, .Width = 四.Right, .Height = 四.Bottom}
             End If
@@ -368,6 +369,7 @@ Public Class 图片属性
     Private Sub 图片属性_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' The handler is attached only on Loaded, so results QQ raises before then have no
         ' listener here.
+        RemoveHandler QQ.数据执行, AddressOf QQ_数据执行
         AddHandler QQ.数据执行, AddressOf QQ_数据执行
     End Sub
 End Class
