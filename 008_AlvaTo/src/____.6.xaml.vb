@@ -23,10 +23,11 @@ Public Class 操作技巧
     End Sub
 
     Public Sub 刷新列表(Kid As Long, Optional 选中 As Boolean = True)
-        ' Any exception ends the whole refresh silently. Elements after a failing one are left as
-        ' they were.
+        ' An element that fails is logged and skipped, and the rest are still refreshed. Any other
+        ' exception ends the refresh silently.
         Try
             M.控件库.ForEach(Sub(x As 控件)
+                                 Try
                                  ' An existing row is reused, so height, 编号, 类型 and the handler
                                  ' are set only once per row. Lock state, name and label are
                                  ' refreshed on every call.
@@ -74,6 +75,9 @@ Public Class 操作技巧
                                          M.行.内容 = IIf(j.参.内容 = "", "模块", j.参.内容)
                                  End Select
                                  M.设置()
+                                 Catch ex As Exception
+                                     Trace.WriteLine(ex.ToString)
+                                 End Try
                              End Sub)
             控件组.ToList().ForEach(Sub(x As 控件行)
                                         If M.控件库.FindIndex(Function(y) y.编号 = x.行.编号) < 0 Then
@@ -137,6 +141,7 @@ Public Class 操作技巧
                                      M = 控件组.Item(l)
                                  End If
                                  M.行.锁定 = x.锁定
+                                 M.行.自定义 = x.名称
                                  Select Case x.类型
                                      Case 控件类型.文字格
                                          Dim j As 行 = JsonConvert.DeserializeObject(Of 行)(x.数据)
@@ -146,7 +151,7 @@ Public Class 操作技巧
                                          M.行.内容 = IIf(j.单字 = "", "笔顺格", j.单字)
                                      Case 控件类型.多边形
                                          Dim j As 图元 = JsonConvert.DeserializeObject(Of 图元)(x.数据)
-                                         M.行.内容 = "矩形"
+                                         M.行.内容 = j.类型.ToString
                                      Case 控件类型.矢量图
                                          Dim j As 图元 = JsonConvert.DeserializeObject(Of 图元)(x.数据)
                                          M.行.内容 = "矢量图"
