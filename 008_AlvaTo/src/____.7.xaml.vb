@@ -15,7 +15,7 @@ Partial Public Class 文字属性
     Dim 属性库 As New List(Of RalnoLio.模板.属性控件)
     ''' <summary>
     ''' Loads every field from 文. The text shown is one slice of the content at index 总量 * (当前页 - 1)
-    ''' + 序号. For example, 总量 3, 当前页 2 and 序号 1 give index 4.
+    ''' + 序号, or at 序号 alone in supplement mode. For example, 总量 3, 当前页 2 and 序号 1 give index 4.
     ''' </summary>
     Public Sub 重载()
         Try
@@ -31,7 +31,7 @@ Partial Public Class 文字属性
 
             If 文字 = "" Then 文字 = " "
 
-            新输入.文字 = CyvoTo.替换.按序号提取文本(文字, 总量 * (当前页 - 1) + 序号)
+            新输入.文字 = CyvoTo.替换.按序号提取文本(文字, If(文.扩展.模式 = RalnoLio.模板.页码扩展.内容模式.补充, 序号, 总量 * (当前页 - 1) + 序号))
             位置.参数 = 文.坐标.ToString
             间距.默认 = 文.间距.ToString
             尺寸.默认 = IIf(文.适应, 0, 1)
@@ -44,7 +44,7 @@ Partial Public Class 文字属性
             Select Case 文.方向
                 Case RalnoLio.模板.流式排列.流向上
                     流式布局.默认 = 0
-                Case RalnoLio.模板.流式排列.顺流向下
+                Case RalnoLio.模板.流式排列.止处回头
                     流式布局.默认 = 1
                 Case Else
                     流式布局.默认 = 2
