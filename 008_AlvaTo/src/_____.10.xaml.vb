@@ -81,11 +81,13 @@ Public Class 拼音组合器
         Me.全拼 = 拼音.新提取(读音)
         Me.全拼.编号 = Me.单元.编号
         For Each i In Me.SLi
-            ' Only the matching button is checked; the shared GroupName unchecks the others. Any
+            ' Only the matching button is checked; every other button is cleared. Any
             ' error from comparing content is swallowed.
             Try
                 If i.Content = Me.全拼.声母 Then
                     i.IsChecked = True
+                Else
+                    i.IsChecked = False
                 End If
             Catch ex As Exception
             End Try
@@ -94,12 +96,17 @@ Public Class 拼音组合器
             Try
                 If i.Content = Me.全拼.韵母 Then
                     i.IsChecked = True
+                Else
+                    i.IsChecked = False
                 End If
             Catch ex As Exception
             End Try
         Next
         ' The tone value indexes DLi directly, so D0 to D4 must stay in tone order 0 to 4. A value
         ' outside that range is swallowed and no tone stays checked.
+        For Each d In Me.DLi
+            d.IsChecked = False
+        Next
         Try
             Me.DLi(Me.全拼.声调).IsChecked = True
         Catch ex As Exception
