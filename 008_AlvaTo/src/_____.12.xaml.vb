@@ -64,6 +64,7 @@ Partial Public Class 模板生成器
             MsgBox("请输入或者选择功能模块")
         Else
             特定名称 = 名称.Text
+            单项 = JsonConvert.DeserializeObject(Of RalnoLio.样式.单项)(JsonConvert.SerializeObject(单项))
             单项.名称 = 名称.Text
             单项.家庭.内容 = 家庭内容.Text
             单项.机构.内容 = 机构内容.Text
@@ -118,10 +119,7 @@ Partial Public Class 模板生成器
         ' content boxes is stored only by the save button.
         Dim 单 As RalnoLio.样式.单项 = JsonConvert.DeserializeObject(Of RalnoLio.样式.单项)(JsonConvert.SerializeObject(单项))
         Dim 序号 As Integer = 功能.列表.FindIndex(Function(x) x.名称 = 特定名称)
-        If 序号 < 0 Then
-            功能.列表.Add(单)
-            刷新列表()
-        Else
+        If 序号 >= 0 Then
             功能.列表.Item(序号).家庭.开放 = 单.家庭.开放
             功能.列表.Item(序号).机构.开放 = 单.机构.开放
         End If
@@ -168,7 +166,7 @@ Partial Public Class 模板生成器
     Private Sub 生成_Click(sender As Object, e As RoutedEventArgs)
         读取()
         准备.权限 = SaveMem()
-        准备.尺寸 = New System.Drawing.Size(准备.模板.Width + 准备.权限.Width + 20, IIf(准备.模板.Height > 准备.权限.Height, 准备.模板.Height, 准备.权限.Height) + 20)
+        准备.尺寸 = New System.Drawing.Size(准备.模板.Width + 准备.权限.Width + 20, IIf(准备.模板.Height > 准备.权限.Height + 90, 准备.模板.Height, 准备.权限.Height + 90) + 20)
         Dim A As New Bitmap(准备.尺寸.Width, 准备.尺寸.Height)
         Dim G As Graphics = Graphics.FromImage(A)
 
@@ -176,7 +174,9 @@ Partial Public Class 模板生成器
         ' 10 px margin at the top and left; the table starts 20 px right of the template and 100
         ' px down, below the logo.
         G.DrawImage(准备.模板, New Drawing.PointF(10, 10))
-        G.DrawRectangle(New Pen(Drawing.Color.Black, 3), New Drawing.Rectangle(10, 10, 准备.模板.Width, 准备.模板.Height))
+        Using 笔 As New Pen(Drawing.Color.Black, 3)
+            G.DrawRectangle(笔, New Drawing.Rectangle(10, 10, 准备.模板.Width, 准备.模板.Height))
+        End Using
         G.DrawImage(My.Resources.dralatro, New Drawing.PointF(准备.模板.Width + 40, 10))
         G.DrawImage(准备.权限, New Drawing.PointF(准备.模板.Width + 20, 100))
         ' Released before saving so the bitmap is no longer being drawn on.
@@ -184,6 +184,7 @@ Partial Public Class 模板生成器
         ' Fixed file name: every run overwrites the previous output. The 我的字帖 folder must already
         ' exist.
         A.Save(AppDomain.CurrentDomain.BaseDirectory & "我的字帖\测试.png ")
+        A.Dispose()
     End Sub
 
     Public Class 资源
@@ -199,7 +200,9 @@ Partial Public Class 模板生成器
         If 文件 <> "" Then
             Dim Des = CyvoTo.EXIF.Img.读PNG(文件)
             准备.信息 = Des
+            Dim 旧 As Drawing.Image = 准备.模板
             准备.模板 = System.Drawing.Image.FromFile(文件)
+            If 旧 IsNot Nothing Then 旧.Dispose()
         End If
     End Sub
     Public Function SaveMem() As Bitmap
@@ -307,7 +310,7 @@ Partial Public Class 模板生成器
     Private Sub 显示_Click(sender As Object, e As RoutedEventArgs)
         读取()
         准备.权限 = SaveMem()
-        准备.尺寸 = New System.Drawing.Size(准备.模板.Width + 准备.权限.Width + 20, IIf(准备.模板.Height > 准备.权限.Height, 准备.模板.Height, 准备.权限.Height) + 20)
+        准备.尺寸 = New System.Drawing.Size(准备.模板.Width + 准备.权限.Width + 20, IIf(准备.模板.Height > 准备.权限.Height + 90, 准备.模板.Height, 准备.权限.Height + 90) + 20)
         Dim A As New Bitmap(准备.尺寸.Width, 准备.尺寸.Height)
         Dim G As Graphics = Graphics.FromImage(A)
         G.Clear(Drawing.Color.White)
