@@ -158,6 +158,8 @@ Partial Public Class 笔画录入器
         Canvas.SetTop(item, Canvas.GetTop(item) + e.VerticalChange)
     End Sub
 
+    Private Tclip As 粘贴板
+
     Private Sub 笔画录入器_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' TestPBOX exists only once the template is applied, which is why it is looked up on
         ' Loaded. 旋转 and NewIMG need it.
@@ -165,7 +167,7 @@ Partial Public Class 笔画录入器
         AddHandler Me.NSL.返回图像, New 新矢量化.返回图像EventHandler(AddressOf Me.ZK_REIMG)
         AddHandler Me.NSL.返回提示, New 新矢量化.返回提示EventHandler(AddressOf Me.收到提示)
         AddHandler Me.NSL.返回矢二, New 新矢量化.返回矢二EventHandler(AddressOf Me.输出矢二)
-        Dim Tclip As New 粘贴板
+        Tclip = New 粘贴板
         AddHandler Tclip.返回数据, New 粘贴板.返回数据EventHandler(AddressOf Me.CB_返回数据)
         Tclip.开始()
 
@@ -382,7 +384,8 @@ Partial Public Class 笔画录入器
                                          End Sub)
             Me.MyWait.Text = "开始进行截图操作"
         Catch ex As Exception
-
+            Trace.WriteLine(ex.ToString)
+            Me.MyWait.Text = ex.Message
         End Try
 
     End Sub
@@ -398,6 +401,12 @@ Partial Public Class 笔画录入器
         ac.信息 = 信息
         ac.编号 = Me.标记号
         RaiseEvent 返回指令(Me.事件, ac)
+    End Sub
+
+    Private Sub 笔画录入器_Closed(sender As Object, e As EventArgs) Handles Me.Closed
+        If Tclip IsNot Nothing Then
+            RemoveHandler Tclip.返回数据, New 粘贴板.返回数据EventHandler(AddressOf Me.CB_返回数据)
+        End If
     End Sub
 
     Private Sub Logo_PreviewMouseWheel(sender As Object, e As MouseWheelEventArgs)
