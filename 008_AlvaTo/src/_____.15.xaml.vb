@@ -72,9 +72,9 @@ Public Class 笔顺选择器
 
                 For Each f As IO.FileInfo In FInfo
                     Str = f.Extension.ToLower
-                    If Str = ".png" Then
-                        ' A name that is not a number throws here. The outer Catch then ends
-                        ' GetZi, so later files and the icon tile are not added.
+                    If Str = ".png" AndAlso IsNumeric(f.Name.Replace(f.Extension, "")) Then
+                        ' A PNG whose name is not a number is skipped, so later files and the
+                        ' icon tile are still added.
                         Dim mm As Long = CLng(f.Name.Replace(f.Extension, ""))
                         Dim PB As New ED_DWB
                         With PB
@@ -122,7 +122,7 @@ Public Class 笔顺选择器
             Wbox.Children.Add(tB)
 
         Catch ex As Exception
-
+            Trace.WriteLine(ex.ToString)
         End Try
 
     End Sub
