@@ -22,8 +22,8 @@ Public Class 组词选择器
     Public Sub SetCi()
         Rem 更新待选词语的 选择状态和排列
         Mbox.Children.Clear()
-        ' Starts with a leading space; selection is tested by substring, so a candidate contained
-        ' in a longer chosen word also shows checked.
+        ' Starts with a leading space; selection is tested by whole space-delimited word, so a
+        ' candidate contained in a longer chosen word does not show checked.
         Dim Shici As String = ""
         For i = 0 To 卡.组词.Count - 1
             Shici = Shici & " " & 卡.组词(i).ZuCi
@@ -39,7 +39,7 @@ Public Class 组词选择器
             c.FontFamily = RalnoLio.模板.字体库.正楷
 
             c.Content = l(i).ZuCi
-            c.IsChecked = IIf(InStr(Shici, c.Content) <> 0, True, False)
+            c.IsChecked = IIf(InStr(Shici & " ", " " & c.Content & " ") <> 0, True, False)
             ' 32 units per character, matching the 32-high box.
             c.Width = 32 * Len(c.Content)
             c.Height = 32
@@ -57,8 +57,8 @@ Public Class 组词选择器
             Dim s As CheckBox = sender
             Dim zu As String = CType(s.Content, String)
             If Not s.IsChecked Then
-                ' Replace removes every occurrence, including one inside a longer word in the box.
-                Input.Text = Input.Text.Replace(zu, "")
+                ' Replace removes only whole space-delimited occurrences, not ones inside a longer word.
+                Input.Text = (" " & Input.Text & " ").Replace(" " & zu & " ", " ")
                 Input.Text = CyvoTo.替换.连续空格(Input.Text)
             Else
                 Input.Text = Input.Text & " " & zu
