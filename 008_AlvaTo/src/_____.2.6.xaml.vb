@@ -8,6 +8,10 @@ Public Class 行列设置器
     Private Sub 确认_Click(sender As Object, e As RoutedEventArgs)
         MyBase.Hide()
 
+        Dim 尺寸 = 页参.XYN
+        尺寸.Width = 行.Text
+        尺寸.Height = 列.Text
+        页参.XYN = 尺寸
         页参.Snum = 页参.XYN.Width * 页参.XYN.Height
         Dim 内容 As New 事件内容
         内容.编号 = 0
