@@ -571,8 +571,8 @@ Public Class 解析设置器
 
         Canvas.SetLeft(RectBox, Canvas.GetLeft(RectBox) + XX)
         Canvas.SetTop(RectBox, Canvas.GetTop(RectBox) + YY)
-        Canvas.SetLeft(Mbox, Canvas.GetLeft(RectBox) + XX)
-        Canvas.SetTop(Mbox, Canvas.GetTop(RectBox) + YY)
+        Canvas.SetLeft(Mbox, Canvas.GetLeft(RectBox))
+        Canvas.SetTop(Mbox, Canvas.GetTop(RectBox))
     End Sub
 
     Private Sub RectBox_PreviewMouseWheel(sender As Object, e As MouseWheelEventArgs)
@@ -952,6 +952,7 @@ Public Class 解析设置器
             列表组.Children.Clear()
             曲组.Clear()
             图组.Clear()
+            文组.Clear()
             图形组.Children.Clear()
             文本组.Children.Clear()
             Canvas.SetLeft(RectBox, Canvas.GetLeft(Mbox))
@@ -1037,7 +1038,7 @@ Public Class 解析设置器
     End Sub
 
     Private Sub 主线号_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
-        解.单元.线框 = 主线号.SelectedIndex * 0.5
+        解.单元.线框 = (主线号.SelectedIndex + 1) * 0.5
         设置文本()
     End Sub
 
