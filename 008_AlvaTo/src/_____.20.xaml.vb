@@ -306,12 +306,14 @@ Public Class 文特格属性
 
                 DD.关闭 = RalnoLio.模板.窗口关闭.隐藏
                 DD.ShowDialog()
-            ' This sets the grid name but raises nothing. The host learns of it only with a later
-            ' serialized event.
+            ' This sets the grid name and sends the serialized state as 底格样式.
             Case RalnoLio.模板.单元事件.自定底格
                 特殊格.格子 = 内容.信息
+                Dim CC As New RalnoLio.模板.事件内容(0)
+                CC.信息 = JsonConvert.SerializeObject(特殊格)
+                RaiseEvent 返回指令(RalnoLio.模板.单元事件.底格样式, CC)
 
-            Case RalnoLio.模板.单元事件.自定义底格设计
+            Case RalnoLio.模板.单元事件.自定义底格设计, RalnoLio.模板.单元事件.内容更新选中单元
                 ' Nothing catches a parse failure here, so a malformed 信息 throws out of the dialog
                 ' callback.
                 Dim BB = JsonConvert.DeserializeObject(Of RalnoLio.模板.行)(内容.信息)
