@@ -38,11 +38,10 @@ Public Class 字号选择器
     End Sub
 
     ''' <summary>
-    ''' Size is MFsize scaled by the window's Tag as a percent. MFsize 45 with Tag 200 gives 90, so
-    ''' Tag must be numeric.
+    ''' Size is MFsize scaled by the slider value as a percent. MFsize 45 with value 200 gives 90.
     ''' </summary>
     Private Sub 滑动缩放_ValueChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Double))
-        当前字号 = MFsize * Me.Tag / 100
+        当前字号 = CInt(MFsize * e.NewValue / 100)
     End Sub
 
     Private Sub 确定_Click(sender As Object, e As RoutedEventArgs)
