@@ -77,7 +77,7 @@ Public Class 文字格属性
     Select Case 数据.单选
       Case 2 : 行.重复 = 重复类型.连续换行
       Case 3 : 行.重复 = 重复类型.第二单元
-      Case 1 : 行.重复 = 重复类型.整篇重复
+      Case 1 : 行.可调 = "-1" : 行.重复 = 重复类型.整篇重复
       ' Whole-text display also sets 可调 to "-1", as 整篇文字 and 整篇重复 do below.
       Case 0
         行.可调 = "-1"
