@@ -58,7 +58,7 @@ Public Class 图片设置器
     Private Sub 纵向缩放_ValueChanged(sender As Object, e As Windows.RoutedPropertyChangedEventArgs(Of Double))
         Try
             Dim Z As Single = 图片高度.Value / 图.尺寸.Height
-            图.缩放 = New System.Windows.Size(Z, IIf(比例, Z, 1))
+            图.缩放 = New System.Windows.Size(IIf(比例, Z, 1), Z)
             If 比例 Then
                 图片宽度.Value = CInt(图.尺寸.Width * Z)
             End If
