@@ -13,8 +13,8 @@ Public Class 图片预览器
         End Set
     End Property
     ''' <summary>
-    ''' Starts as a detached Image. Setting 图片 before Loaded writes to this instance, which is
-    ''' dropped when Loaded swaps in the templated one.
+    ''' Starts as a detached Image. Setting 图片 before Loaded writes to this instance, whose
+    ''' image Loaded carries over when it swaps in the templated one.
     ''' </summary>
     Dim Box As New Image
     Private Sub Logo_DragDelta(sender As Object, e As DragDeltaEventArgs)
@@ -26,7 +26,9 @@ Public Class 图片预览器
     End Sub
 
     Private Sub 图片预览器_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        Dim pending As ImageSource = Box.Source
         Box = Logo.Template.FindName("TestPBOX", Logo)
+        If pending IsNot Nothing Then Box.Source = pending
     End Sub
     Public Sub 赋值(i As ImageSource)
         Test.Source = i
