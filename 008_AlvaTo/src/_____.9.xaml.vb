@@ -147,6 +147,8 @@ Public Class 底格设计器
             Dim G As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(I)
             G.Clear(System.Drawing.Color.White)
             G.DrawImage(L, New System.Drawing.Rectangle(0, 0, 512, 512))
+            G.Dispose()
+            L.Dispose()
             SL.原片 = I
             SL.阈值 = 200
             SL.矢量 = False
@@ -433,6 +435,8 @@ Public Class 底格设计器
                 Dim G As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(L)
                 G.Clear(System.Drawing.Color.White)
                 G.DrawImage(图片, New System.Drawing.Rectangle(0, 0, 512, 512))
+                G.Dispose()
+                图片.Dispose()
                 SL.原片 = L
                 SL.阈值 = 200
                 SL.矢量 = False
@@ -443,7 +447,7 @@ Public Class 底格设计器
 
             End If
         Catch ex As Exception
-
+            CyvoTo.Tlog.输出(ex)
         End Try
     End Sub
 
