@@ -192,7 +192,7 @@ Partial Public Class 模块设计器
                             Me.文字格设置.表格旋转.默认 = Me.文字格设置.行.角度
                             Me.文字格设置.重载()
                         Case RalnoLio.模板.控件类型.文特格
-                            属性全隐(属性类型.未知)
+                            属性全隐(属性类型.文特格)
                             Me.文特格设置.Visibility = Visibility.Visible
                         Case RalnoLio.模板.控件类型.笔顺列
                             属性全隐(属性类型.笔顺格)
@@ -415,6 +415,7 @@ Partial Public Class 模块设计器
                     Me.文字设置.Visibility = Visibility.Hidden
                     Me.矢画图设置.Visibility = Visibility.Hidden
                     Me.模块设置.Visibility = Visibility.Hidden
+                    Me.布局设置.Visibility = Visibility.Hidden
                     Me.图形设置.Visibility = Visibility.Visible
 
                 Case 属性类型.文字
@@ -961,7 +962,7 @@ Partial Public Class 模块设计器
                     End Select
                 End If
             Next
-            a = Math.Min(55, a)
+            a = Math.Max(55, a)
         Catch ex As Exception
             Trace.WriteLine(ex.ToString)
         End Try
@@ -1591,7 +1592,6 @@ Partial Public Class 模块设计器
             ' a warning.
             Dim D As String = New CyvoTo.Ford().GetAs(System.AppDomain.CurrentDomain.BaseDirectory & 文件夹, "模板 (*.jpg)|*.jpg|模板文件 (*.png)|*.png")
             If D <> "" Then
-                模块名 = D
                 Select Case CyvoTo.文件.后缀(D)
                     Case CyvoTo.文件.后缀类型.Png
                         Dim s As String = CyvoTo.EXIF.Img.读PNG(D)
@@ -1602,6 +1602,7 @@ Partial Public Class 模块设计器
                         Y.资源 = CyvoTo.替换.绝对路径(D)
                         Y.数据 = CyvoTo.替换.UT转汉字(s)
                         UL.编辑模块(Y.数据)
+                        模块名 = D
                     Case Else
                         MoluControls.Msg.Warning("该文件不是合格模块文件")
                 End Select
