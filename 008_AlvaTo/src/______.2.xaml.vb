@@ -13,6 +13,8 @@ Public Class 文字输入窗口
     Public Property 追加 As Integer
     Public Property 标记 As Integer
     Public Event 返回指令(指令 As 单元事件, 编号 As 事件内容)
+    Private 默认标题 As String
+    Private 默认按钮 As Object
     Sub New()
 
         事件 = 单元事件.无
@@ -24,6 +26,8 @@ Public Class 文字输入窗口
         ' This call is required by the designer.
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
+        默认标题 = Me.Title
+        默认按钮 = InputOK.Content
 
     End Sub
     Public Property 内容 As String
@@ -60,6 +64,9 @@ Public Class 文字输入窗口
             Case 单元事件.跳转
                 Me.Title = "页面跳转"
                 InputOK.Content = "跳转"
+            Case Else
+                Me.Title = 默认标题
+                InputOK.Content = 默认按钮
         End Select
     End Sub
 
