@@ -32,6 +32,7 @@ Public Class 文字格设置器
     Public Event 返回指令(ByVal 指令 As String)
     Private 拼音 As String = ""
     Private 文本 As String = ""
+    Private 拼音在输入 As Boolean = False
     Private Sub 文字格设置器_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
 
     End Sub
@@ -178,6 +179,7 @@ Public Class 文字格设置器
     Private Sub 文字格设置器_Activated(sender As Object, e As EventArgs) Handles Me.Activated
 
         输入.Text = 行.内容
+        拼音在输入 = 行.元素 = RalnoLio.模板.内容类型.批注
         位置.参数 = 行.坐标.ToString
         行列.参数 = 行.行数 & "," & 行.列数
         单元尺寸.参数 = 行.尺寸.ToString
@@ -246,23 +248,28 @@ Public Class 文字格设置器
     End Sub
 
     ''' <summary>
-    ''' True stores the current input as 拼音 and returns the saved 文本; False does the reverse.
+    ''' When the side changes, True stores the current input as 拼音 and shows the saved 文本 in
+    ''' the input box; False does the reverse. The input box text is returned.
     ''' Each side falls back to a fixed placeholder while nothing is saved, so switching types
     ''' back and forth swaps the two strings.
     ''' </summary>
     Private Function 切换文本拼音(文 As Boolean) As String
-        If 文 Then
-            拼音 = 输入.Text
-            Return IIf(文本 = "", "示例文本", 文本)
-        Else
-            文本 = 输入.Text
-            Return IIf(拼音 = "", "怎么回事", 拼音)
+        If 文 = 拼音在输入 Then
+            If 文 Then
+                拼音 = 输入.Text
+                输入.Text = IIf(文本 = "", "示例文本", 文本)
+            Else
+                文本 = 输入.Text
+                输入.Text = IIf(拼音 = "", "怎么回事", 拼音)
+            End If
+            拼音在输入 = Not 文
         End If
+        Return 输入.Text
     End Function
 
     ''' <summary>
-    ''' Raises no event, so the new element and content reach the editor only with the next
-    ''' reported change or on close.
+    ''' Raises no event itself; swapped text reaches the editor through the input box, and the
+    ''' new element only with the next reported change or on close.
     ''' </summary>
     Private Sub 默认类型_返回选择(数据 As QuaraLor.项目选择.返回数据)
         Select Case 数据.单选
