@@ -847,9 +847,14 @@ Public Class ScrollBox
     End Sub
 
 
+    Private _toutThread As System.Threading.Thread
+
     Private Sub ToutTh()
         Try
+            If _toutThread IsNot Nothing Then Return
             Dim th As New System.Threading.Thread(AddressOf Tout)
+            th.IsBackground = True
+            _toutThread = th
             th.Start()
         Catch ex As Exception
         End Try
@@ -877,8 +882,8 @@ Public Class ScrollBox
         End While
     End Sub
     ''' <summary>
-    ''' Starts the loading poller and the file check on their own threads once the control is
-    ''' loaded.
+    ''' Starts the loading poller, on the first load only, and the file check on their own threads
+    ''' once the control is loaded.
     ''' </summary>
     Private Sub ScrollBox_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ToutTh()
@@ -1188,6 +1193,8 @@ Public Class ScrollBox
             End If
         Catch ex As Exception
             Trace.WriteLine(ex.ToString)
+            SaveAct = False
+            RaiseEvent RePrint("Over", ex.Message)
         End Try
     End Sub
     ''' <summary>
