@@ -567,7 +567,9 @@ Public Class ScrollBox
         If b Then RaiseEvent ReAction("ShowLoading", "页面生成中，请等待……")
     End Sub
     Private Sub ScrollBox_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        RemoveHandler DoE.ReEv, AddressOf DoE_ReEv
         AddHandler DoE.ReEv, AddressOf DoE_ReEv
+        RemoveHandler 打印.返回任务, AddressOf 打印_返回任务
         AddHandler 打印.返回任务, AddressOf 打印_返回任务
     End Sub
     Private Sub Getini()
