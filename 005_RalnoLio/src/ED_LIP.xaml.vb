@@ -144,7 +144,7 @@ Public Class ED_LIP
             Dim p = New Point(LIP.Width, LIP.Height)
             ' This origin and rotation must match the mouse-wheel rotation, so that a reload shows
             ' the same angle.
-            Me.RenderTransformOrigin = New Point(p.X / 20, p.Y / 20)
+            Me.RenderTransformOrigin = New Point(0.5, 0.5)
             Me.RenderTransform = New RotateTransform(行.角度)
         Catch ex As Exception
             Trace.WriteLine(ex.ToString)
@@ -402,7 +402,7 @@ Public Class ED_LIP
                 K.类型 = 模板.控件类型.表格
                 K.数据 = JsonConvert.SerializeObject(行)
                 Dim p = New Point(LIP.Width, LIP.Height)
-                Me.RenderTransformOrigin = New Point(p.X / 20, p.Y / 20)
+                Me.RenderTransformOrigin = New Point(0.5, 0.5)
                 Me.RenderTransform = New RotateTransform(行.角度)
                 RaiseEvent 控件更新(模板.操作类型.角度, K)
                 ' Handled keeps the wheel from scrolling the parent while rotating.
