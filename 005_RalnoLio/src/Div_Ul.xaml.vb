@@ -193,7 +193,7 @@ Partial Public Class Div_Ul
                     P.图 = 图
                     P.加载(2, "", 0)
                     Dim ww As New Size(图.尺寸.Width, 图.尺寸.Height)
-                    P.RenderTransformOrigin = New Point(ww.Width / 20, ww.Height / 20)
+                    P.RenderTransformOrigin = New Point(0.5, 0.5)
                     P.RenderTransform = New System.Windows.Media.RotateTransform(图.角度)
                     P.类型 = DragZoom.锁定分层
                     提取控件("")
@@ -217,7 +217,7 @@ Partial Public Class Div_Ul
                     P.图 = 图
                     P.加载(2, "", 0)
                     Dim ww As New Size(图.尺寸.Width, 图.尺寸.Height)
-                    P.RenderTransformOrigin = New Point(ww.Width / 20, ww.Height / 20)
+                    P.RenderTransformOrigin = New Point(0.5, 0.5)
                     P.RenderTransform = New System.Windows.Media.RotateTransform(图.角度)
                     P.类型 = DragZoom.锁定分层
                     提取控件("")
@@ -240,7 +240,7 @@ Partial Public Class Div_Ul
                 P.图 = 图
                 P.加载(2, "", 0)
                 Dim ww As New Size(图.尺寸.Width, 图.尺寸.Height)
-                P.RenderTransformOrigin = New Point(ww.Width / 20, ww.Height / 20)
+                P.RenderTransformOrigin = New Point(0.5, 0.5)
                 P.RenderTransform = New System.Windows.Media.RotateTransform(图.角度)
                 提取控件("")
         End Select
@@ -356,7 +356,7 @@ Partial Public Class Div_Ul
                     字.赋值()
                 Case 模板.操作对象.角度
                     Dim ww As New Point(文.尺寸.Width, 文.尺寸.Height)
-                    字.RenderTransformOrigin = New Point(ww.X / 20, ww.Y / 20)
+                    字.RenderTransformOrigin = New Point(0.5, 0.5)
                     字.RenderTransform = New System.Windows.Media.RotateTransform(文.角度)
                 Case 模板.操作对象.文字
                     字.赋值()
@@ -441,7 +441,7 @@ Partial Public Class Div_Ul
                     n.赋值()
                 Case 模板.操作对象.角度
                     Dim ww As New Size(n.BS.Width, n.BS.Height)
-                    n.RenderTransformOrigin = New Point(ww.Width / 20, ww.Height / 20)
+                    n.RenderTransformOrigin = New Point(0.5, 0.5)
                     n.RenderTransform = New System.Windows.Media.RotateTransform(行.角度)
                 Case 模板.操作对象.笔顺
                     n.赋值()
