@@ -111,7 +111,7 @@ Partial Public Class Div_Ul
                 Case 模板.操作对象.全部, 模板.操作对象.位置
                     L.加载("", 0)
                     Dim J As Size = New Size(L.LIP.Width, L.LIP.Height)
-                    L.RenderTransformOrigin = New Point(J.Width / (2 * 10), J.Height / (2 * 10))
+                    L.RenderTransformOrigin = New Point(0.5, 0.5)
                     L.RenderTransform = New RotateTransform(行.角度)
                     L.行.特殊格.ForEach(Sub(x) x.背色 = CyvoTo.颜色.可调笔刷)
                     提取控件("")
@@ -129,7 +129,7 @@ Partial Public Class Div_Ul
                     Return
                 Case 模板.操作对象.角度
                     Dim J As Size = New Size(L.LIP.Width, L.LIP.Height)
-                    L.RenderTransformOrigin = New Point(J.Width / (2 * 10), J.Height / (2 * 10))
+                    L.RenderTransformOrigin = New Point(0.5, 0.5)
                     L.RenderTransform = New RotateTransform(行.角度)
                 Case 模板.操作对象.例字
                     L.文字()
