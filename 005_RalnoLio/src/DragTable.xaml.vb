@@ -139,8 +139,8 @@ Partial Public Class DragTable
 
             Body.SetC("")
         Catch ex As Exception
-            ' Any failure while laying out collapses the panel to 32 by 32, the size at which
-            ' dragging stops.
+            ' Any failure while laying out collapses the panel to 32 by 32, the smallest size a
+            ' drag leaves.
             Width = 32
             Height = 32
         End Try
@@ -151,12 +151,11 @@ Partial Public Class DragTable
     End Sub
     Private Sub SCtrl_DragDelta(sender As Object, e As DragDeltaEventArgs)
         Try
-            ' Once the panel is below 32 the thumb stops resizing, so dragging cannot shrink it
-            ' further.
-            If Width < 32 Then Exit Sub
-            If Height < 32 Then Exit Sub
+            ' A drag that would make the panel smaller than 32 is ignored.
             Dim X As Double = e.HorizontalChange
             Dim Y As Double = e.VerticalChange
+            If Canvas.GetLeft(SCtrl) + X - 5 + 28 < 32 Then Exit Sub
+            If Canvas.GetTop(SCtrl) + Y - 5 + 28 < 32 Then Exit Sub
             Canvas.SetLeft(SCtrl, Canvas.GetLeft(SCtrl) + X - 5)
             Canvas.SetTop(SCtrl, Canvas.GetTop(SCtrl) + Y - 5)
             ' 28 is the 18-pixel thumb plus both 5-pixel border strips, which keeps the thumb in
