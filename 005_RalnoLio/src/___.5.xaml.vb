@@ -124,14 +124,14 @@ Public Class 生字卡
         AddHandler np.ReP, AddressOf Np_ReP
         np.Content = lu
         np.Mpoint = New Point(0, -100)
-        ' The vector path is converted on a pool thread; ReInfo below is raised before 矢量 is
-        ' filled in by Np_ReP.
-        ThreadPool.QueueUserWorkItem(AddressOf np.MPath)
         Info.笔顺.笔画 = h.笔顺.笔画
         Info.部首 = h.部首
         Info.结构 = h.结构
         Info.造句 = h.造句
         Info.附加 = h.附加
+        ' The vector path is converted on a pool thread; ReInfo below is raised before 矢量 is
+        ' filled in by Np_ReP.
+        ThreadPool.QueueUserWorkItem(AddressOf np.MPath)
         RaiseEvent ReInfo(Info)
     End Sub
     Private Sub Np_ReP(ByVal p As String)
