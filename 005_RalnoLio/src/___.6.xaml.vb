@@ -108,9 +108,13 @@ Public Class 生字条
         Catch ex As Exception
 
         End Try
+        RemoveHandler _拼音.PreviewMouseDoubleClick, AddressOf Ctr_PreviewMouseDoubleClick
         AddHandler _拼音.PreviewMouseDoubleClick, AddressOf Ctr_PreviewMouseDoubleClick
+        RemoveHandler 拼音.PreviewMouseDoubleClick, AddressOf Ctr_PreviewMouseDoubleClick
         AddHandler 拼音.PreviewMouseDoubleClick, AddressOf Ctr_PreviewMouseDoubleClick
+        RemoveHandler _部首.PreviewMouseDoubleClick, AddressOf Ctr_PreviewMouseDoubleClick
         AddHandler _部首.PreviewMouseDoubleClick, AddressOf Ctr_PreviewMouseDoubleClick
+        RemoveHandler 部首.PreviewMouseDoubleClick, AddressOf Ctr_PreviewMouseDoubleClick
         AddHandler 部首.PreviewMouseDoubleClick, AddressOf Ctr_PreviewMouseDoubleClick
     End Sub
 
