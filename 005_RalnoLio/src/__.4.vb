@@ -244,9 +244,7 @@ Partial Public Class 模板
                     ' 原始字号 and 101 act as "not set" markers that fall back to the row values.
                     S.字号 = IIf(T.字号 = 原始字号, M.字号, T.字号)
                     S.字样 = IIf(T.字样 = 实心字样.默认字, S.字样, T.字样)
-                    ' A sample style inside a special cell gets opacity 1, while an ordinary
-                    ' sample cell gets 100.
-                    S.文字透明 = IIf(T.字样 = 实心字样.示例字, 1, IIf(T.文字透明 = 101, M.文字透明度, T.文字透明))
+                    S.文字透明 = IIf(T.字样 = 实心字样.示例字, 100, IIf(T.文字透明 = 101, M.文字透明度, T.文字透明))
                     S.文字颜色 = IIf(T.字样 = 实心字样.示例字, M.默认字色, IIf(T.文字颜色.Color = 可调笔刷.Color, S.文字颜色, T.文字颜色))
                     S.边框 = 边框取值(S.边框, T.边框)
                     S.底格颜色 = IIf(T.底格颜色.Color = 可调笔刷.Color, M.底格颜色, T.底格颜色)
