@@ -46,6 +46,7 @@ Public Class 操作技巧
                                      M = 控件组.Item(l)
                                  End If
                                  M.行.锁定 = x.锁定
+                                 M.行.隐藏 = x.隐藏
                                  M.行.自定义 = x.名称
                                  Select Case x.类型
                                      Case 控件类型.文字格
@@ -141,6 +142,7 @@ Public Class 操作技巧
                                      M = 控件组.Item(l)
                                  End If
                                  M.行.锁定 = x.锁定
+                                 M.行.隐藏 = x.隐藏
                                  M.行.自定义 = x.名称
                                  Select Case x.类型
                                      Case 控件类型.文字格
