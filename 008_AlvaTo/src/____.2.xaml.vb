@@ -578,6 +578,7 @@ Public Class 全局属性
 	''' are not forwarded.
 	''' </summary>
 	Private Sub 全局属性_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+		RemoveHandler QQ.数据执行, AddressOf QQ_数据执行
 		AddHandler QQ.数据执行, AddressOf QQ_数据执行
 	End Sub
 
