@@ -580,6 +580,7 @@ Public Class 笔顺格属性
 
     Private Sub 笔顺格属性_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         ' 数据执行 has no subscriber until the control is loaded.
+        RemoveHandler QQ.数据执行, AddressOf QQ_数据执行
         AddHandler QQ.数据执行, AddressOf QQ_数据执行
     End Sub
 End Class
