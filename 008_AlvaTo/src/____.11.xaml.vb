@@ -676,6 +676,7 @@ Partial Public Class 模块属性
 	End Sub
 
 	Private Sub 模块属性_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+		RemoveHandler QQ.数据执行, AddressOf QQ_数据执行
 		AddHandler QQ.数据执行, AddressOf QQ_数据执行
 		QQ.延时 = 500
 	End Sub
