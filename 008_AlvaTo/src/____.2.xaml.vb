@@ -66,14 +66,15 @@ Public Class 全局属性
 
 	Private Sub 内容类型_返回选择(数据 As 项目选择.返回数据)
 		If 指令("内容类型") Then
-			' Only 整篇文字 resets 可调 to -1. An index outside 0–3 changes nothing but is still
-			' reported.
+			' 整篇文字 and 整篇重复 reset 可调 to -1, as the command path does. An index outside 0–3
+			' changes nothing but is still reported.
 			Select Case 数据.单选
 				Case 2
 					行.重复 = 重复类型.全文重复
 				Case 3
 					行.重复 = 重复类型.跟写重复
 				Case 1
+					行.可调 = -1
 					行.重复 = 重复类型.整篇重复
 				Case 0
 					行.可调 = -1
