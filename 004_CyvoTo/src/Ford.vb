@@ -180,6 +180,7 @@ Public Class Ford
         Using md5Hash As MD5CryptoServiceProvider = New MD5CryptoServiceProvider()
             ' The copy is named filePath + "e". File.Copy throws if that name already exists.
             File.Copy(filePath, filePath + Convert.ToString("e"))
+            Try
 
             Using fs As FileStream = New FileStream(filePath + Convert.ToString("e"), FileMode.Open)
                 Dim arrbytHashValue() As Byte = md5Hash.ComputeHash(fs)
@@ -191,7 +192,9 @@ Public Class Ford
                 Next
             End Using
 
-            File.Delete(filePath + Convert.ToString("e"))
+            Finally
+                File.Delete(filePath + Convert.ToString("e"))
+            End Try
         End Using
 
         Return sb.ToString()
