@@ -93,20 +93,23 @@ Public Class Md5
 
     ''' <summary>
     ''' Hashes a temporary copy named path &amp; "e". Copy fails if that name exists, and the copy
-    ''' remains if hashing throws.
+    ''' is deleted whether or not hashing succeeds.
     ''' </summary>
     Public Shared Function Md5F(filePath As String) As String
 
         Dim CalculateHash As StringBuilder = New StringBuilder()
         Using md5Provider As System.Security.Cryptography.MD5CryptoServiceProvider = New System.Security.Cryptography.MD5CryptoServiceProvider()
             File.Copy(filePath, filePath & Convert.ToString("e"))
+            Try
             Using fileStream As FileStream = New FileStream(filePath & Convert.ToString("e"), FileMode.Open)
                 Dim hash As Byte() = md5Provider.ComputeHash(fileStream)
                 For i As Int32 = 0 To hash.Length - 1
                     CalculateHash.Append(hash(i).ToString("x2"))
                 Next
             End Using
-            File.Delete(filePath & Convert.ToString("e"))
+            Finally
+                File.Delete(filePath & Convert.ToString("e"))
+            End Try
         End Using
         Return CalculateHash.ToString
     End Function
