@@ -88,4 +88,15 @@ Public Class CyvoToPiecesTests
         P.运行()
         Assert.Equal("翻页,存TIFF,翻页,存TIFF,完成", String.Join(",", 步))
     End Sub
+
+    <Fact>
+    Public Sub 三次_贝塞尔点采集_CalledTwice_GivesOnlyThatCallsPoints()
+        Dim 曲线 As New 贝塞尔.三次({New System.Windows.Point(0, 0), New System.Windows.Point(0, 10), New System.Windows.Point(10, 10), New System.Windows.Point(10, 0)})
+        Dim 个数 As New List(Of Integer)
+        AddHandler 曲线.返回点集, Sub(集) 个数.Add(集.Count)
+        曲线.贝塞尔点采集()
+        曲线.贝塞尔点采集()
+        Assert.Equal(个数(0), 个数(1))
+    End Sub
+
 End Class
