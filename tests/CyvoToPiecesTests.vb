@@ -99,4 +99,25 @@ Public Class CyvoToPiecesTests
         Assert.Equal(个数(0), 个数(1))
     End Sub
 
+    <Fact>
+    Public Sub 下载_OfAMissingFile_DoesNotReportItDone()
+        Dim url = "http://127.0.0.1:" & 空闲端口() & "/"
+        Using l As New HttpListener
+            l.Prefixes.Add(url)
+            l.Start()
+            Dim 服务 = Threading.Tasks.Task.Run(Sub()
+                                                  Dim c = l.GetContext()
+                                                  c.Response.StatusCode = 404
+                                                  c.Response.Close()
+                                              End Sub)
+            Dim d As New 下载 With {.网络 = url & "1.png", .本地 = Path.GetTempFileName()}
+            Dim 完成 As New Threading.ManualResetEventSlim
+            AddHandler d.已完成, Sub(f, n)
+                                  If n = 1000 Then 完成.Set()
+                              End Sub
+            d.开始()
+            Assert.True(服务.Wait(10000))
+            Assert.False(完成.Wait(3000))
+        End Using
+    End Sub
 End Class
