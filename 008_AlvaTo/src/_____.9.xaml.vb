@@ -281,7 +281,9 @@ Public Class 底格设计器
         Dim Na As String = "ZZ" & f.Name.Replace(f.Extension, "")
         ' Ili is keyed by "ZZ" plus the file name without its extension, so each rescan after a
         ' save only adds grids not already shown.
-        If Ili.Find(Function(x) x.Name = Na) Is Nothing Then
+        ' An element name takes only letters, digits and "_", so other characters in the file name become "_".
+        Dim 元素名 As String = System.Text.RegularExpressions.Regex.Replace(Na, "[^\p{L}\p{Nd}_]", "_")
+        If Ili.Find(Function(x) x.Name = 元素名) Is Nothing Then
             Dim Nei As String = CyvoTo.EXIF.Img.读PNG(f.FullName)
             ' Files whose stored path text is shorter than 10 characters get no thumbnail.
             If Nei.Length >= 10 Then
@@ -305,7 +307,7 @@ Public Class 底格设计器
                 AddHandler IMG.MouseEnter, AddressOf DWB_MouseEnter
                 AddHandler IMG.MouseLeave, AddressOf DWB_MouseLeave
                 IMG.Id = i
-                IMG.Name = "ZZ" & f.Name.Replace(f.Extension, "")
+                IMG.Name = 元素名
                 IMG.填充 = Stretch.UniformToFill
                 IMG.数据 = Nei
                 IMG.Width = 100
