@@ -48,11 +48,12 @@ Public Class 底格设计器
 
 
     Private NowPath As String = AppDomain.CurrentDomain.BaseDirectory
+    Private CB As CyvoTo.粘贴板
     Private Sub 底格设计器_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         AddHandler SL.ReBitmap, AddressOf ZK_REIMG
         AddHandler SL.返回重绘, AddressOf 画矢量效果
 
-        Dim CB As New CyvoTo.粘贴板
+        CB = New CyvoTo.粘贴板
         AddHandler CB.返回数据, AddressOf CB_返回数据
         CB.开始()
 
@@ -378,6 +379,12 @@ Public Class 底格设计器
     ''' Hiding and cancelling keeps the window, its thumbnails and handlers for the next use. Any
     ''' other 关闭 value lets it close.
     ''' </summary>
+    Private Sub 底格设计器_Closed(sender As Object, e As EventArgs) Handles Me.Closed
+        If CB IsNot Nothing Then
+            RemoveHandler CB.返回数据, AddressOf CB_返回数据
+        End If
+    End Sub
+
     Private Sub 底格设计器_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         Select Case 关闭
             Case RalnoLio.模板.窗口关闭.隐藏
