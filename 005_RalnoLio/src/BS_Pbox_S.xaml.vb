@@ -106,9 +106,9 @@ Public Class BS_Pbox_S
     End Sub
     Public Sub SetCard(ByVal h As Card)
         For i = 0 To DH.音画.Count - 1
-            ' Cards match by 编号 against list position, and h must be a HanYin or the cast throws.
+            ' Cards match by 编号 against list position.
             ' With no match nothing is replaced, but SetC still reapplies content.
-            If i = CType(h, HanYin).编号 Then
+            If i = h.编号 Then
                 DH.音画(i) = h
             End If
         Next

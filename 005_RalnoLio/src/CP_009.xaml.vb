@@ -58,9 +58,9 @@ Public Class Cp_009
             Dim C2 = 行2.音画(0)
             行1.附加.Add(New 模板.附加内容 With {.标号 = 32, .内容 = C1.词组()})
             行2.附加.Add(New 模板.附加内容 With {.标号 = 32, .内容 = C2.词组()})
-            L1.L.内容 = DirectCast(C1, CyvoTo.HanYin).汉字
+            L1.L.内容 = C1.汉字
             L1.SetC("")
-            L2.L.内容 = DirectCast(C2, CyvoTo.HanYin).汉字
+            L2.L.内容 = C2.汉字
             L2.SetC("")
         Catch ex As Exception
         End Try

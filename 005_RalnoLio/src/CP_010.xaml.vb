@@ -25,8 +25,8 @@ Public Class Cp_010
         笔画.B = B
         TOP.Height = New GridLength(L.尺寸.Height / 2)
         笔画.SetLen()
-        拼音.Text = DirectCast(L.音画(0), CyvoTo.HanYin).读音
-        笔数.Text = "）笔画：" & "(" & DirectCast(L.音画(0), CyvoTo.HanYin).笔顺.笔画 & ")"
+        拼音.Text = L.音画(0).读音
+        笔数.Text = "）笔画：" & "(" & L.音画(0).笔顺.笔画 & ")"
         拼音.FontFamily = 模板.字库.拼音
         练习.L = L
         练习.AddLen(False, "")
@@ -45,15 +45,15 @@ Public Class Cp_010
         练习.SetT("")
     End Sub
     Public Sub SetC()
-        练习.L.内容 = DirectCast(L.音画(0), CyvoTo.HanYin).汉字
+        练习.L.内容 = L.音画(0).汉字
         练习.SetC("")
-        笔画.B.笔划 = New CyvoTo.笔顺库 With {.全笔 = DirectCast(L.音画(0), CyvoTo.HanYin).矢量}
+        笔画.B.笔划 = New CyvoTo.笔顺库 With {.全笔 = L.音画(0).矢量}
         笔画.B.笔划.拆分("Cp_010>>>SetC")
         If L.内容.Trim <> "" Then
             提示.Text = "拼音("
-            拼音.Text = DirectCast(L.音画(0), CyvoTo.HanYin).读音
+            拼音.Text = L.音画(0).读音
 
-            笔数.Text = "）笔画：" & "(" & DirectCast(L.音画(0), CyvoTo.HanYin).笔顺.笔画 & ")"
+            笔数.Text = "）笔画：" & "(" & L.音画(0).笔顺.笔画 & ")"
         Else
             提示.Text = ""
             拼音.Text = ""

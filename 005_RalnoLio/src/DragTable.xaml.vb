@@ -109,15 +109,14 @@ Partial Public Class DragTable
     Dim Ch As String = ""
 
     ''' <summary>
-    ''' The card must be a HanYin. Any other card fails the cast, the error is only traced, and 行
-    ''' may be left partly updated.
+    ''' An error is only traced, and 行 may be left partly updated.
     ''' </summary>
     Public Sub ShowAll(C As Card)
         Try
-            行.内容 = CType(C, HanYin).汉字
+            行.内容 = C.汉字
             行.音画(0) = C
-            行.附加 = 行附加(CType(C, HanYin).附加)
-            行.页码 = CType(C, HanYin).页码
+            行.附加 = 行附加(C.附加)
+            行.页码 = C.页码
 
             Body.SetC("")
             Body.SetT("")
@@ -326,7 +325,7 @@ Partial Public Class DragTable
         Else
             行.页码 -= 1
             Dim C As Card = 行.音画(0)
-            CType(C, HanYin).页码 -= 1
+            C.页码 -= 1
             ' The panel hides itself and raises reCard so the owner can place the card on its new
             ' page.
             Visibility = Visibility.Hidden
@@ -337,7 +336,7 @@ Partial Public Class DragTable
     Private Sub MNext_Click()
         行.页码 += 1
         Dim C As Card = 行.音画(0)
-        CType(C, HanYin).页码 += 1
+        C.页码 += 1
         Visibility = Visibility.Hidden
         RaiseEvent reCard(C)
     End Sub

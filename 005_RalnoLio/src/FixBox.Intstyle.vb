@@ -292,8 +292,7 @@ Partial Public Class FixBox
 
                 IDUL.L.内容 = 替换.提词(行.内容, Pnum + 1, 0)
                 IDUL.L.内容转音画("muban2020040400", 0, 2)
-                ' The CType cast throws if an entry of 行.音画 is not a HanYin.
-                IDUL.L.音画 = 行.音画.FindAll(Function(x) CType(x, HanYin).页码 = Pnum)
+                IDUL.L.音画 = 行.音画.FindAll(Function(x) x.页码 = Pnum)
                 IDUL.L.形态 = 行.形态
                 IDUL.L.底格 = 行.底格
                 IDUL.Setlen()
@@ -1068,9 +1067,8 @@ Partial Public Class FixBox
                     End Select
                 Next
             Case "BhDan"
-                ' Any exception ends this branch silently. For example, a card that is not a
-                ' HanYin makes CType throw, the layout stops at that point and MainGrid.Margin is
-                ' never set.
+                ' Any exception ends this branch silently: the layout stops at that point and
+                ' MainGrid.Margin is never set.
                 Try
                     字数每行 = 1 : 字数每页 = 1
                     g.Width = 行.尺寸.Width * 11
@@ -1123,7 +1121,7 @@ Partial Public Class FixBox
                     Bs.B.形态 = 模板.笔画形态.递加
                     Bs.B.长度 = 20
                     Bs.B.补位 = 100
-                    Bs.B.笔划 = CType(行.卡片(Pnum), HanYin).笔顺
+                    Bs.B.笔划 = 行.卡片(Pnum).笔顺
                     Bs.B.文字颜色 = 颜色.笔刷(颜色.中国.丹)
                     Bs.B.文字透明度 = 行.文字透明度
                     Bs.B.留白 = 模板.留白状态.占位
@@ -1149,7 +1147,7 @@ Partial Public Class FixBox
                     Bs1.B.首笔 = IIf(行.重复 = 模板.重复类型.循环, 18, 0)
                     Bs1.B.留白 = 模板.留白状态.占位
                     Bs1.B.字号 = 行.字号
-                    Bs1.B.笔划 = CType(行.卡片(Pnum), HanYin).笔顺
+                    Bs1.B.笔划 = 行.卡片(Pnum).笔顺
                     Bs1.B.形态 = 模板.笔画形态.递加
                     Bs1.B.长度 = IIf(行.重复 = 模板.重复类型.循环, 144, 12)
                     Bs1.B.补位 = IIf(行.重复 = 模板.重复类型.循环, 200, 12)
@@ -1186,9 +1184,8 @@ Partial Public Class FixBox
                     bsp.B.形态 = 行.形态 : bsp.B.叠加 = 行.叠加 : bsp.B.留白 = 模板.留白状态.占位
 
                     ' The card index counts four groups per page whatever 行.行数 is, e.g. page 2
-                    ' uses cards 8 to 11 for B = 0 to 3. CType throws for a card that is not a
-                    ' HanYin.
-                    bsp.B.字样 = 行.字样 : bsp.B.尺寸 = New Size(60, 60) : bsp.B.笔划 = CType(行.卡片((Pnum * 4 + B)), HanYin).笔顺 : bsp.B.例字颜色 = 行.默认字色
+                    ' uses cards 8 to 11 for B = 0 to 3.
+                    bsp.B.字样 = 行.字样 : bsp.B.尺寸 = New Size(60, 60) : bsp.B.笔划 = 行.卡片((Pnum * 4 + B)).笔顺 : bsp.B.例字颜色 = 行.默认字色
                     bsp.B.文字颜色 = 行.文字颜色 : bsp.B.文字透明度 = 行.文字透明度 : bsp.B.底字透明度 = 20
                     bsp.B.底格 = 行.底格 : bsp.B.底格透明度 = 行.底格透明度 : bsp.B.底格颜色 = 行.底格颜色
                     bsp.B.边框 = 行.内框 : bsp.B.线框颜色 = 行.线框颜色 : bsp.B.线框透明度 = 行.线框透明度

@@ -277,7 +277,7 @@ Public Class FixSub
                     If v = 0 Then
                         DW.M.边框 = New Thickness(0)
                         If F.KuoHao Then
-                            CType(DW.M.卡片, HanYin).汉字 = ToCN("F2E3")
+                            DW.M.卡片.汉字 = ToCN("F2E3")
                             DW.M.字号 = F.FontSize * 2
                             DW.M.字体 = 模板.字库.M图标
                             DW.M.锁定 = 模板.锁定状态.锁定
@@ -287,7 +287,7 @@ Public Class FixSub
                     ElseIf v = F.Row - 1 Then
                         DW.M.边框 = New Thickness(0)
                         If F.KuoHao Then
-                            CType(DW.M.卡片, HanYin).汉字 = ToCN("F2E4")
+                            DW.M.卡片.汉字 = ToCN("F2E4")
                             DW.M.字号 = F.FontSize * 2
                             DW.M.字体 = 模板.字库.M图标
                             DW.M.锁定 = 模板.锁定状态.锁定
@@ -312,7 +312,7 @@ Public Class FixSub
                         Dim s As Integer = F.CellElist(x)
                         If Num = s Then
                             DW.M.锁定 = 模板.锁定状态.锁定
-                            CType(DW.M.卡片, HanYin).汉字 = " "
+                            DW.M.卡片.汉字 = " "
                         End If
                     End If
                 Next

@@ -140,8 +140,7 @@ Public Class GetCh
     End Sub
     Public Sub LiteCA()
         Try
-            ' Card must be a HanYin; otherwise the cast throws and the error is logged.
-            Dim Z As String = CType(Card, HanYin).汉字
+            Dim Z As String = Card.汉字
             Dim post As New List(Of KeyValuePair(Of String, String))
             post.Add(New KeyValuePair(Of String, String)("Action", "Hanzi"))
             post.Add(New KeyValuePair(Of String, String)("Typ", Typ))
@@ -158,7 +157,7 @@ Public Class GetCh
         Dim ch As Hanzi = JsonConvert.DeserializeObject(Of Hanzi)(str)
         ' Stores the outline into the shared Card before raising it, so subscribers receive the
         ' updated instance.
-        CType(Card, HanYin).矢量 = ch.Path
+        Card.矢量 = ch.Path
         RaiseEvent ReCA(Card)
     End Sub
     Private Sub St_ReCh(ByVal Ch As Hanzi)

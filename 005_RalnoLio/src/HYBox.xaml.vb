@@ -330,10 +330,10 @@ Public Class HYBox
     Public Sub SetCard(ByVal h As Card)
         Try
             ' The replaced entry is stored by its 编号, and every cell showing an entry with the
-            ' same 编号 is refreshed. Cards that are not HanYin end in the Catch.
-            CLI(CType(h, CyvoTo.HanYin).编号) = h
+            ' same 编号 is refreshed.
+            CLI(h.编号) = h
             BLi.ForEach(Sub(x)
-                            If CType(x.卡.卡片, CyvoTo.HanYin).编号 = CType(h, CyvoTo.HanYin).编号 Then
+                            If x.卡.卡片.编号 = h.编号 Then
                                 x.卡.卡片 = h
                                 x.SetCon()
                             End If

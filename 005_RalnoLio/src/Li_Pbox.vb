@@ -115,7 +115,7 @@ Public Class Li_Pbox
         Dim con As New 模板.事件内容
         Select Case sb.M.事件
             Case 模板.单元事件.手写选择
-                con.编号 = 替换.手写入址(sb.M.编号, CType(sb.M.卡片, HanYin).汉字, 0)
+                con.编号 = 替换.手写入址(sb.M.编号, sb.M.卡片.汉字, 0)
             Case 模板.单元事件.单元输入
                 sb.单元输入()
                 Return
@@ -278,9 +278,9 @@ Public Class Li_Pbox
 
     ''' <summary>A card read back (by its 编号) replaces that card of the row and every cell showing it.</summary>
     Public Sub 单元格赋值(h As Card)
-        Dim 号 As Integer = CType(h, HanYin).编号
+        Dim 号 As Integer = h.编号
         If 号 >= 0 AndAlso 号 < L.音画.Count Then L.音画(号) = h
-        For Each W In 单元.Where(Function(x) TypeOf x.M.卡片 Is HanYin AndAlso CType(x.M.卡片, HanYin).编号 = 号)
+        For Each W In 单元.Where(Function(x) TypeOf x.M.卡片 Is HanYin AndAlso x.M.卡片.编号 = 号)
             W.M.卡片 = h
             W.SetCon()
         Next
