@@ -303,7 +303,6 @@ Public Class DWB
                 手写组.Height = M.字号 * M.缩放
                 手写组.Opacity = IIf(M.字样 = 模板.实心字样.示例字, 1, IIf(M.字样 = 模板.实心字样.空白字, 0, M.文字透明 / 100))
                 Dim qqq = M.卡片.手写.手写库.Count
-                If qqq > 0 Then Dim q1 = M.卡片.手写.手写库(0).矢量
                 For Each xy In 手写区.Children
                     CType(xy, Path).Visibility = Visibility.Hidden
                 Next

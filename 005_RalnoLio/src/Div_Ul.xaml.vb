@@ -239,7 +239,6 @@ Partial Public Class Div_Ul
                 End If
                 P.图 = 图
                 P.加载(2, "", 0)
-                Dim ww As New Size(图.尺寸.Width, 图.尺寸.Height)
                 P.RenderTransformOrigin = New Point(0.5, 0.5)
                 P.RenderTransform = New System.Windows.Media.RotateTransform(图.角度)
                 提取控件("")
@@ -355,7 +354,6 @@ Partial Public Class Div_Ul
                 Case 模板.操作对象.内容
                     字.赋值()
                 Case 模板.操作对象.角度
-                    Dim ww As New Point(文.尺寸.Width, 文.尺寸.Height)
                     字.RenderTransformOrigin = New Point(0.5, 0.5)
                     字.RenderTransform = New System.Windows.Media.RotateTransform(文.角度)
                 Case 模板.操作对象.文字
@@ -440,7 +438,6 @@ Partial Public Class Div_Ul
                 Case 模板.操作对象.内容
                     n.赋值()
                 Case 模板.操作对象.角度
-                    Dim ww As New Size(n.BS.Width, n.BS.Height)
                     n.RenderTransformOrigin = New Point(0.5, 0.5)
                     n.RenderTransform = New System.Windows.Media.RotateTransform(行.角度)
                 Case 模板.操作对象.笔顺

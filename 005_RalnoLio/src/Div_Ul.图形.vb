@@ -128,7 +128,6 @@ Partial Public Class Div_Ul
                     L.加载("", 0)
                     Return
                 Case 模板.操作对象.角度
-                    Dim J As Size = New Size(L.LIP.Width, L.LIP.Height)
                     L.RenderTransformOrigin = New Point(0.5, 0.5)
                     L.RenderTransform = New RotateTransform(行.角度)
                 Case 模板.操作对象.例字
@@ -548,7 +547,6 @@ Partial Public Class Div_Ul
     End Sub
 
     Public Sub 四周停靠(Optional 提示 As String = "")
-        Dim 尺寸 As New Size(Me.Width, Me.Height)
         Me.M.控件库.ForEach(Sub(X)
                                 Select Case X.类型
                                     Case 模板.控件类型.图元

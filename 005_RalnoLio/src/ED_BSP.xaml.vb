@@ -128,7 +128,6 @@ Public Class ED_BSP
             Canvas.SetLeft(Me, 行.坐标.X)
             Canvas.SetTop(Me, 行.坐标.Y)
 
-            Dim 连 As New CyvoTo.Card
             BS.版本 = Me.版本
             BS.可选 = Me.可选
             行.首行 = True
@@ -473,7 +472,6 @@ Public Class ED_BSP
             End If
 
 
-            Dim 尺寸 = New Point(BS.Width, BS.Height)
             Me.RenderTransformOrigin = New Point(0.5, 0.5)
             Me.RenderTransform = New RotateTransform(行.角度)
 

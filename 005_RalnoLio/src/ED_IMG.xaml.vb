@@ -91,7 +91,6 @@ Public Class ED_IMG
                 C.CenterY = IMG.Height / 2
                 Me.RenderTransform = C
             Else
-                Dim p = New Point(图.尺寸.Width, 图.尺寸.Height)
                 Me.RenderTransformOrigin = New Point(0.5, 0.5)
                 Me.RenderTransform = New RotateTransform(图.角度)
             End If

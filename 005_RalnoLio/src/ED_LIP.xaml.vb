@@ -141,7 +141,6 @@ Public Class ED_LIP
             LIP.L.从属 = 模板.从属类型.自由
             LIP.AddLen(True, "Ed_lip==加载执行:::::::::::::")
             LIP.SetC("加载执行")
-            Dim p = New Point(LIP.Width, LIP.Height)
             ' This origin and rotation must match the mouse-wheel rotation, so that a reload shows
             ' the same angle.
             Me.RenderTransformOrigin = New Point(0.5, 0.5)
@@ -401,7 +400,6 @@ Public Class ED_LIP
                 K.编号 = 行.编号
                 K.类型 = 模板.控件类型.表格
                 K.数据 = JsonConvert.SerializeObject(行)
-                Dim p = New Point(LIP.Width, LIP.Height)
                 Me.RenderTransformOrigin = New Point(0.5, 0.5)
                 Me.RenderTransform = New RotateTransform(行.角度)
                 RaiseEvent 控件更新(模板.操作类型.角度, K)
