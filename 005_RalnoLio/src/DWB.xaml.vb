@@ -302,11 +302,11 @@ Public Class DWB
                 手写组.Width = M.字号 * M.缩放
                 手写组.Height = M.字号 * M.缩放
                 手写组.Opacity = IIf(M.字样 = 模板.实心字样.示例字, 1, IIf(M.字样 = 模板.实心字样.空白字, 0, M.文字透明 / 100))
-                Dim qqq = M.卡片.手写.手写库.Count
+                Dim 手写数 = M.卡片.手写.手写库.Count
                 For Each xy In 手写区.Children
                     CType(xy, Path).Visibility = Visibility.Hidden
                 Next
-                If qqq > 0 Then
+                If 手写数 > 0 Then
                     For Index1 As Integer = 0 To M.卡片.手写.手写库.Count - 1
                         Dim XYZ As New Path
                         XYZ.Name = "SX" & Index1

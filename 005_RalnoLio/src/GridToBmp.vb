@@ -161,26 +161,26 @@ Public Class GridToBmp
     ''' when that setting is 0. Any read or parse failure falls back to 96.
     ''' </summary>
     Public Shared Function getLogPiex() As Single
-        Dim micopad As Single = GetPathPiex()
-        If micopad = 0 Then
-            Dim LogningPix = 96.0F
+        Dim printDpi As Single = GetPrintDpi()
+        If printDpi = 0 Then
+            Dim dpi = 96.0F
             Try
                 Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey("Control Panel\Desktop\WindowMetrics")
                 If Not key Is Nothing Then
                     Dim objValue As Object = key.GetValue("AppliedDPI")
                     ' A missing key or value keeps 96.
                     If objValue IsNot Nothing Then
-                        LogningPix = Single.Parse(objValue.ToString())
+                        dpi = Single.Parse(objValue.ToString())
                     End If
                     key.Close()
                 End If
             Catch ex As Exception
-                LogningPix = 96.0F
+                dpi = 96.0F
                 Tlog.Msg(ex, "易字帖")
             End Try
-            Return LogningPix
+            Return dpi
         Else
-            Return micopad
+            Return printDpi
         End If
     End Function
 
@@ -188,14 +188,14 @@ Public Class GridToBmp
     ''' An empty Print/Dpi setting is reset to 0 but still returns 96 for this call, so the registry
     ''' path only runs once the stored value reads back as 0. A non-numeric setting throws in CInt.
     ''' </summary>
-    Private Shared Function GetPathPiex() As Single
-        Dim LogningPix = 96.0F
+    Private Shared Function GetPrintDpi() As Single
+        Dim dpi = 96.0F
         Dim pd = Setting.Read("Print", "Dpi", 234)
         If pd Is Nothing Or pd.Length <= 0 Then
             Setting.Write("Print", "Dpi", 0)
         Else
-            LogningPix = CInt(pd)
+            dpi = CInt(pd)
         End If
-        Return LogningPix
+        Return dpi
     End Function
 End Class

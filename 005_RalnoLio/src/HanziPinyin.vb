@@ -126,7 +126,7 @@ Public Class HanziPinyin
         Dim PathS = UCase(DES.Decr(z.Path))
         ' A decrypted path with any character above U+00FF counts as a bad result, and that
         ' character is requested again.
-        If viliPath(PathS) Then
+        If IsBadPath(PathS) Then
             Trace.WriteLine(z.Han & "出现了错误")
             GetChar(z.Han)
         Else
@@ -170,7 +170,7 @@ Public Class HanziPinyin
         Dim dtr As String = ""
         Return dtr
     End Function
-    Public Function viliPath(InputStr) As Boolean
+    Public Function IsBadPath(InputStr) As Boolean
         ' Matches any character outside the range 0x00 to 0xFF.
         Dim Pattern$ = "[^\x00-\xff]"
         Dim chars As Boolean = False
