@@ -108,10 +108,9 @@ Public Class HYBox
                         ' Visibility 0 is Visible. Cells hidden by SetCell for being past the
                         ' current grid are skipped.
                         If BLi(i).Visibility = 0 Then
-                            Dim insa = nr
                             Select Case L.重复
                                 Case 重复类型.单行
-                                    BLi(i).卡.卡片 = 替换.提取(CLI.LI, insa)
+                                    BLi(i).卡.卡片 = 替换.提取(CLI.LI, nr)
                                     BLi(i).卡.锁定 = 锁定状态.可调
                                     BLi(i).卡.类型 = IIf(Ftyp = "Han", 模板.字卡类型.汉字可调, IIf(Ftyp = "Yin", 模板.字卡类型.拼音可调, 模板.字卡类型.音字同步))
                                 Case 重复类型.整篇

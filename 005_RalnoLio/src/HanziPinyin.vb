@@ -167,8 +167,7 @@ Public Class HanziPinyin
         RaiseEvent ReHP(LyinH)
     End Sub
     Private Function GetStr() As String
-        Dim dtr As String = ""
-        Return dtr
+        Return ""
     End Function
     Public Function IsBadPath(InputStr) As Boolean
         ' Matches any character outside the range 0x00 to 0xFF.
