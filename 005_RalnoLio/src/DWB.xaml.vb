@@ -107,7 +107,7 @@ Public Class DWB
                 P.Width = M.字号 * 1.5 * M.缩放
                 P.Source = 绝对路径(M.卡片.图片)
             Case 模板.内容类型.矢量
-                W.Visibility = 0
+                W.Visibility = Visibility.Visible
                 W.IsPath = True
                 W.FontFamily = M.字体
                 W.KLine = 0
@@ -1092,7 +1092,7 @@ Public Class DWB
         TextD.SelectionStart = 2
         TextD.FontSize = M.字号 * M.缩放
         TextD.FontFamily = M.字体
-        TextD.Visibility = 0
+        TextD.Visibility = Visibility.Visible
         Tbox.Children.Add(TextD)
     End Sub
     Private Sub T_LostFocus(sender As Object, e As System.Windows.RoutedEventArgs)
@@ -1126,23 +1126,23 @@ Public Class DWB
                 If 选中 = False Then
                     ' The numbers are WPF Visibility values: 0 is Visible, 1 is Hidden and 2 is
                     ' Collapsed.
-                    Cbox.Visibility = 0 : 选中 = True
+                    Cbox.Visibility = Visibility.Visible : 选中 = True
                     RaiseEvent 返回指令(单元事件.一次多选, ST)
                 Else
-                    Cbox.Visibility = 2 : 选中 = False
+                    Cbox.Visibility = Visibility.Collapsed : 选中 = False
                     RaiseEvent 返回指令(单元事件.多选减一, ST)
                 End If
             Else
                 If Keyboard.IsKeyDown(Key.LeftShift) Then
                     If 选中 = False Then
-                        Cbox.Visibility = 0 : 选中 = True
+                        Cbox.Visibility = Visibility.Visible : 选中 = True
                         ST.编号 = M.编号
                         RaiseEvent 返回指令(单元事件.一次整列, ST)
                     End If
                 Else
                     If Keyboard.IsKeyDown(Key.RightShift) Then
                         If 选中 = False Then
-                            Cbox.Visibility = 0 : 选中 = True
+                            Cbox.Visibility = Visibility.Visible : 选中 = True
                             ST.编号 = M.编号
                             RaiseEvent 返回指令(单元事件.一次整行, ST)
                         End If
@@ -1158,24 +1158,24 @@ Public Class DWB
                 End If
             End If
         Else
-            Cbox.Visibility = 1
+            Cbox.Visibility = Visibility.Hidden
         End If
     End Sub
     Public Sub 状态选中()
         Dim ST As New 事件内容
         ST.编号 = M.编号 : ST.信息 = JsonConvert.SerializeObject(M)
-        Cbox.Visibility = 0 : 选中 = True
+        Cbox.Visibility = Visibility.Visible : 选中 = True
         RaiseEvent 返回指令(单元事件.一次多选, ST)
     End Sub
     Public Sub 非选择态()
         ' The mark is cleared without raising an event.
-        Cbox.Visibility = 1 : 选中 = False
+        Cbox.Visibility = Visibility.Hidden : 选中 = False
         失焦()
     End Sub
     Public Sub 取消多选()
         ' Nothing happens while the mark is Hidden.
         If Cbox.Visibility <> Visibility.Hidden Then
-            Cbox.Visibility = 1 : 选中 = False
+            Cbox.Visibility = Visibility.Hidden : 选中 = False
             Dim ST As New 事件内容
             ST.编号 = M.编号 : ST.信息 = JsonConvert.SerializeObject(M)
             RaiseEvent 返回指令(单元事件.多选减一, ST)
@@ -1186,7 +1186,7 @@ Public Class DWB
     Private Sub MainGrid_MouseEnter(sender As Object, e As MouseEventArgs)
         Dim ST As New 事件内容
         ST.编号 = M.编号 : ST.信息 = JsonConvert.SerializeObject(M)
-        If Not 可选 Then Cbox.Visibility = 2
+        If Not 可选 Then Cbox.Visibility = Visibility.Collapsed
     End Sub
     Public Sub 水平镜像(X As Boolean)
         icon.LayoutTransform = New ScaleTransform(IIf(X, -1, 1), 1)

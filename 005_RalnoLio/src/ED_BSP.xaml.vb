@@ -346,9 +346,9 @@ Public Class ED_BSP
 
 #Region "如果不合适修改位置并绘制新的拖动区"
 
-            ' Visibility.Visible is 0, so the handle is redrawn only when it is hidden or
-            ' collapsed and the element is unlocked.
-            If DG.Visibility <> 0 And 锁定 = False Then
+            ' The handle is redrawn only when it is hidden or collapsed and the element is
+            ' unlocked.
+            If DG.Visibility <> Visibility.Visible And 锁定 = False Then
 
                 DG.Visibility = Visibility.Visible
 

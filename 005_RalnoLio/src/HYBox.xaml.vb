@@ -105,9 +105,8 @@ Public Class HYBox
                         Dim nr As Integer = _PNum * XYN.Height + Int(i / L.列数)
                         Dim nc As Integer = _PNum * XYN.Height * L.列数 + i
 
-                        ' Visibility 0 is Visible. Cells hidden by SetCell for being past the
-                        ' current grid are skipped.
-                        If BLi(i).Visibility = 0 Then
+                        ' Cells hidden by SetCell for being past the current grid are skipped.
+                        If BLi(i).Visibility = Visibility.Visible Then
                             Select Case L.重复
                                 Case 重复类型.单行
                                     BLi(i).卡.卡片 = 替换.提取(CLI.LI, nr)
@@ -142,7 +141,7 @@ Public Class HYBox
                         Dim nr As Integer = _PNum * XYN.Height + Int(i / L.列数)
                         Dim nc As Integer = _PNum * XYN.Height * L.列数 + i
 
-                        If BLi(i).Visibility = 0 Then
+                        If BLi(i).Visibility = Visibility.Visible Then
                             Select Case L.重复
                                 Case 重复类型.单行
                                     ' Mod binds tighter than +, so each row draws two entries and
@@ -231,9 +230,9 @@ Public Class HYBox
         Next
         For Each x In BLi
             If x.卡.Id >= Li Then
-                x.Visibility = 1
+                x.Visibility = Visibility.Hidden
             Else
-                x.Visibility = 0
+                x.Visibility = Visibility.Visible
                 Dim mm = x.卡.Id Mod L.列数
                 Dim sx = 特殊(x.卡.编号, L, "")
                 x.卡.边框 = 边框计算(x)
