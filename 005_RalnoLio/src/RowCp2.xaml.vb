@@ -36,7 +36,7 @@ Public Class RowCp2
     End Sub
     Private Sub SetValSub(提示 As String)
         Dim a As Card = L.首项()
-        CType(a, HanYin).编号 = L.文号
+        a.编号 = L.文号
         ' Rows listed in 特殊格 get an empty header instead of the first item.
         If 编号在特格(New 数据.编号(L.页码, L.组号, L.行号).合成, L.特殊格) Then
             Head.Card(New Card, "")
@@ -168,7 +168,7 @@ Public Class RowCp2
     End Sub
     Private NowH As New Card
     Private Sub Win_ReInput(s As String)
-        CType(NowH, HanYin).造句 = s
+        NowH.造句 = s
         RaiseEvent ReHy(NowH)
         L.附加.Add(New 附加内容 With {.标号 = 5, .内容 = s})
         Body.L = 新行(L, 0)
@@ -180,7 +180,7 @@ Public Class RowCp2
     End Sub
 
     Private Sub Body_PreviewMouseRightButtonUp(sender As Object, e As MouseButtonEventArgs)
-        RaiseEvent 返回指令(单元事件.整体输入, New 事件内容(CType(NowH, HanYin).编号))
+        RaiseEvent 返回指令(单元事件.整体输入, New 事件内容(NowH.编号))
     End Sub
 
     Private Sub Body_ReBtn(a As 单元事件)
@@ -189,13 +189,13 @@ Public Class RowCp2
                 Dim Win As New FenmetraControls.MessageBoxI
                 AddHandler Win.ReInput, AddressOf Win_ReInput
                 Win.Title = "输入组词"
-                Win.Input = CType(NowH, HanYin).造句
+                Win.Input = NowH.造句
                 Win.ShowDialog()
         End Select
     End Sub
 
     Private Sub Head_ReHy(h As Card)
-        CType(NowH, HanYin).读音 = CType(h, HanYin).读音
+        NowH.读音 = h.读音
     End Sub
 
     ''' <summary>

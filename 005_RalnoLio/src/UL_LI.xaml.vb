@@ -56,7 +56,7 @@ Public Class UL_LI
                     g.L.首行 = IIf(Int(i / U.外列) = 0, True, IIf(U.外间距 > 0, True, False))
                     g.L.首列 = IIf(i Mod U.外列 = 0, True, IIf(U.外间距 > 0, True, False))
                     ' Row i shows and carries the page's card U.起点 + i, so a pick from it goes back to that card.
-                    行卡(g, CType(替换.提取(U.音画, CInt(U.起点 + i)), HanYin).汉字, U.起点 + i)
+                    行卡(g, 替换.提取(U.音画, U.起点 + i).汉字, U.起点 + i)
                     UL.Children.Add(g)
                     Li.Add(g)
 

@@ -58,12 +58,12 @@ Public Class CpBox
         Select Case Type
             Case "1H", "1K", "2H", "2K", "1HK", "2HK", "1BH"
                 If Lock = True Then
-                    TopBox.Str = CType(Hz, HanYin).读音
+                    TopBox.Str = Hz.读音
                 End If
             Case Else
-                TopBox.Str = CType(Hz, HanYin).读音
+                TopBox.Str = Hz.读音
         End Select
-        BotBox.Str = CType(Hz, HanYin).汉字
+        BotBox.Str = Hz.汉字
     End Set
     Get
         Return Hz
@@ -305,7 +305,7 @@ Public Class CpBox
 
     Private Sub TopBox_PreviewMouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs)
         ' Clicking moves to the next reading and passes the same card object to ReHy handlers.
-        TopBox.Str = CType(Hz, HanYin).Next()
+        TopBox.Str = Hz.Next()
         RaiseEvent ReHy(Hz)
     End Sub
 

@@ -189,11 +189,11 @@ Partial Public Class FixBox
 
         Try
 
-            行.音画(DirectCast(h, CyvoTo.HanYin).编号) = h
+            行.音画(h.编号) = h
             ' Store the card at its 编号 first, then redraw only when it falls on this page. With
             ' 字数每页 = 20, 编号 45 gives Int(2.25) = 2, so only page 2 redraws. Dispatcher.Invoke runs
             ' Set_Card on the UI thread.
-            If Int(DirectCast(h, CyvoTo.HanYin).编号 / 字数每页) = Pnum Then
+            If Int(h.编号 / 字数每页) = Pnum Then
                 Dispatcher.Invoke(New HanziHandler(AddressOf Set_Card), New Object() {h, "Db_ReHy"})
             End If
         Catch ex As Exception
@@ -247,10 +247,10 @@ Partial Public Class FixBox
         Try
             ' Slot within the page, e.g. 45 Mod 20 = 5. If 字数每页 is 0, Mod throws, and the Catch
             ' below logs it.
-            Dim 位置 As Integer = DirectCast(h, CyvoTo.HanYin).编号 Mod 字数每页
+            Dim 位置 As Integer = h.编号 Mod 字数每页
 
 
-            DirectCast(M.M.卡片, CyvoTo.HanYin).汉字 = DirectCast(h, CyvoTo.HanYin).汉字
+            M.M.卡片.汉字 = h.汉字
 
 
             M.SetCon()
@@ -267,7 +267,7 @@ Partial Public Class FixBox
 
                     ' Assigning Pnum goes through the setter, so these styles also run 设置全部 for
                     ' the card's page.
-                    Pnum = DirectCast(h, CyvoTo.HanYin).页码
+                    Pnum = h.页码
 
 
             End Select
@@ -285,7 +285,7 @@ Partial Public Class FixBox
             End Select
             ' Only a card on the current page whose slot exists in CP6Li is pushed, so an
             ' out-of-range slot is skipped, not indexed.
-            If DirectCast(h, CyvoTo.HanYin).页码 = Pnum And 位置 < CP6Li.Count Then
+            If h.页码 = Pnum And 位置 < CP6Li.Count Then
                 CP6Li(位置).SetCard(h)
 
             End If
@@ -331,7 +331,7 @@ Partial Public Class FixBox
 
                               ' Each Cp2 row reloads its text and first 音画 entry from 行.音画 by its
                               ' own 文号, not by the changed card's slot.
-                              C.L.内容 = DirectCast(替换.提取(行.音画, C.L.文号), CyvoTo.HanYin).汉字
+                              C.L.内容 = 替换.提取(行.音画, C.L.文号).汉字
                               C.L.内容转音画("SetCard====Cp2Li")
                               C.L.音画(0) = 替换.提取(行.音画, C.L.文号)
                               C.SetVal()

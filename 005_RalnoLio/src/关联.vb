@@ -153,7 +153,7 @@ Public Class 关联
                             Dim cd As New List(Of CyvoTo.Card)
                             Dim n As Integer
                             For I = 0 To C.音画.Count - 1
-                                If DirectCast(C.音画(I), CyvoTo.HanYin).汉字 = "ϟ" Then
+                                If C.音画(I).汉字 = "ϟ" Then
                                     n += 1
                                 Else
                                     If n = 序号 + (L当前行.扩展.总页.当前 - 1) * L当前行.行列.总数 Then
@@ -178,7 +178,7 @@ Public Class 关联
                             Dim cd As New List(Of CyvoTo.Card)
                             Dim n As Integer
                             For I = 0 To C.音画.Count - 1
-                                If DirectCast(C.音画(I), CyvoTo.HanYin).汉字 = "ϟ" Then
+                                If C.音画(I).汉字 = "ϟ" Then
                                     n += 1
                                 Else
                                     If n = 序号 + (L当前行.扩展.总页.当前 - 1) * L当前行.行列.总数 Then
@@ -267,9 +267,9 @@ Public Class 关联
             End Select
             Dim sk = New CyvoTo.笔顺库
             If 文字.Count > 起点 Then
-                Cx.单字 = DirectCast(文字(起点), CyvoTo.HanYin).汉字
-                Cx.笔势 = DirectCast(文字(起点), CyvoTo.HanYin).笔势
-                Cx.笔顺 = DirectCast(文字(起点), CyvoTo.HanYin).笔顺
+                Cx.单字 = 文字(起点).汉字
+                Cx.笔势 = 文字(起点).笔势
+                Cx.笔顺 = 文字(起点).笔顺
             Else
                 Cx.单字 = " "
                 Cx.笔顺 = sk
@@ -743,8 +743,8 @@ Public Class 关联
             End If
             If 元素.Count >= 起点 Then
                 Dim a1 = 元素(起点 - 1)
-                If DirectCast(a1, CyvoTo.HanYin).读音 = "" Then
-                    a1 = New Dbconn().GetLite("属性>>>>>>>提取内容", DirectCast(元素(起点 - 1), CyvoTo.HanYin).汉字, -1, 0, 2)
+                If a1.读音 = "" Then
+                    a1 = New Dbconn().GetLite("属性>>>>>>>提取内容", 元素(起点 - 1).汉字, -1, 0, 2)
                 End If
                 Cy.卡片 = a1
             End If

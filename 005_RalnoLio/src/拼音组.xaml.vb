@@ -26,14 +26,14 @@ Public Class 拼音组
         Mbox.Width = L.音画.Count * (L.尺寸.Width + L.间距)
         Mbox.Height = L.尺寸.Height
         ' Thead and SCtrl span Mbox plus the first item's 区域.X offset.
-        Thead.Width = Mbox.Width + CType(L.首项, HanYin).区域.X
+        Thead.Width = Mbox.Width + L.首项.区域.X
         Thead.Height = Mbox.Height
         SCtrl.Width = Thead.Width
         SCtrl.Height = Mbox.Height
         Me.Width = Thead.Width
         Me.Height = Mbox.Height
-        SetLeft(Mbox, CType(L.首项, HanYin).区域.X)
-        SetLeft(SCtrl, CType(L.首项, HanYin).区域.X)
+        SetLeft(Mbox, L.首项.区域.X)
+        SetLeft(SCtrl, L.首项.区域.X)
         ' Existing PY_Pbox controls are reused and only the shortfall is created, so PL can be
         ' longer than 音画; the surplus is collapsed below.
         Dim ps As Integer = PL.Count
@@ -97,7 +97,7 @@ Public Class 拼音组
         ' Canvas offsets go back to 0; the final left position leaves only through ReWidth.
         SetLeft(SCtrl, 0)
         SetLeft(Mbox, 0)
-        RaiseEvent ReWidth(CType(L.首项, HanYin).编号, Mbox.Width, L1)
+        RaiseEvent ReWidth(L.首项.编号, Mbox.Width, L1)
     End Sub
 
     Private Sub SCtrl_DragDelta(sender As Object, e As DragDeltaEventArgs)

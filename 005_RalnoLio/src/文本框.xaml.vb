@@ -45,11 +45,11 @@ Public Class 文本框
         Select Case 文.类型
             ' IIf evaluates both branches, so 卡片 must be a HanYin for these types even when 为模 is
             ' false, and 组词() runs up to three times.
-            Case 模板.文本类型.拼音 : 文本 = IIf(文.为模, 文.内容.Replace("X", IIf(CType(文.卡片, HanYin).读音 = "", " ", CType(文.卡片, HanYin).读音)), CType(文.卡片, HanYin).读音)
-            Case 模板.文本类型.笔数 : 文本 = IIf(文.为模, 文.内容.Replace("X", IIf(CType(文.卡片, HanYin).笔顺.笔画 <= 0, "0", CType(文.卡片, HanYin).笔顺.笔画)), CType(文.卡片, HanYin).笔顺.笔画)
+            Case 模板.文本类型.拼音 : 文本 = IIf(文.为模, 文.内容.Replace("X", IIf(文.卡片.读音 = "", " ", 文.卡片.读音)), 文.卡片.读音)
+            Case 模板.文本类型.笔数 : 文本 = IIf(文.为模, 文.内容.Replace("X", IIf(文.卡片.笔顺.笔画 <= 0, "0", 文.卡片.笔顺.笔画)), 文.卡片.笔顺.笔画)
             ' This strips "结构" from the shared card itself, so repeated calls leave it unchanged.
-            Case 模板.文本类型.结构 : CType(文.卡片, HanYin).结构 = CType(文.卡片, HanYin).结构.Replace("结构", "") : 文本 = IIf(文.为模, 文.内容.Replace("X", IIf(CType(文.卡片, HanYin).结构 = "", "-", CType(文.卡片, HanYin).结构)), CType(文.卡片, HanYin).结构)
-            Case 模板.文本类型.部首 : 文本 = IIf(文.为模, 文.内容.Replace("X", IIf(CType(文.卡片, HanYin).部首 = "", "-", CType(文.卡片, HanYin).部首)), CType(文.卡片, HanYin).部首)
+            Case 模板.文本类型.结构 : 文.卡片.结构 = 文.卡片.结构.Replace("结构", "") : 文本 = IIf(文.为模, 文.内容.Replace("X", IIf(文.卡片.结构 = "", "-", 文.卡片.结构)), 文.卡片.结构)
+            Case 模板.文本类型.部首 : 文本 = IIf(文.为模, 文.内容.Replace("X", IIf(文.卡片.部首 = "", "-", 文.卡片.部首)), 文.卡片.部首)
             Case 模板.文本类型.组词 : 文本 = IIf(文.为模, 文.内容.Replace("X", IIf(组词() = "", "-", 组词())), 组词())
             ' Page numbers replace any text chosen above: X in 格式 becomes the current page and Y
             ' the total.

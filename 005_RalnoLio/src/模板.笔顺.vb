@@ -58,13 +58,13 @@ Partial Public Class 模板
         Public Sub 笔势入音画(C As Card, 序列 As Long)
             ' Acts only for the cell whose 编号 matches the given sequence number.
             If 编号 = 序列 Then
-                ' A card that is not HanYin fails the cast, and the exception is swallowed.
+                ' An exception here (C is Nothing, say) is swallowed.
                 Try
                     '笔顺模板暂时只支持单字符输入
                     Select Case 扩展.模式
                         Case 页码扩展.内容模式.统一
-                            笔势.汉字 = CType(C, HanYin).汉字
-                            笔势 = CType(C, HanYin).笔势
+                            笔势.汉字 = C.汉字
+                            笔势 = C.笔势
                         Case 页码扩展.内容模式.单独
                             ' Uses the supplement for the current page, falling back to the last
                             ' one. An empty 补充 makes Last throw.

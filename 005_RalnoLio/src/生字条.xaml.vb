@@ -63,13 +63,13 @@ Public Class 生字条
     ''' </summary>
     Public Sub setCard(c As Card)
         D.卡片 = c
-        B.编号 = CType(c, HanYin).编号
+        B.编号 = c.编号
         Dim des As New MyDes
-        拼音.Content = CType(c, HanYin).读音
-        部首.Content = IIf(CType(c, HanYin).部首 = "", "  ", CType(c, HanYin).部首 & "部")
-        结构.Content = CType(c, HanYin).结构
-        繁体.Content = 数据.字典.繁体(CType(c, HanYin).汉字)
-        Dim hy = CType(c, HanYin).矢量
+        拼音.Content = c.读音
+        部首.Content = IIf(c.部首 = "", "  ", c.部首 & "部")
+        结构.Content = c.结构
+        繁体.Content = 数据.字典.繁体(c.汉字)
+        Dim hy = c.矢量
         SetHua(c)
         Dim dbc As New Dbconn
         dbc.更新部首(c)
@@ -78,7 +78,7 @@ Public Class 生字条
     Private Sub SetHua(h As Card)
         Bsp.B = B
         Bsp.B.线框透明度 = 0
-        Bsp.B.笔划 = CType(h, HanYin).笔顺
+        Bsp.B.笔划 = h.笔顺
         笔画.Content = IIf(Bsp.B.笔划.笔画 = 0, "  ", Bsp.B.笔划.笔画 & " 画")
         Bsp.SetLen()
         Bsp.SetBD()
@@ -248,7 +248,7 @@ Public Class 生字条
     Private Sub Ctr_PreviewMouseDoubleClick(sender As Object, e As MouseButtonEventArgs)
         Dim lab As Controls.Label = CType(sender, Controls.Label)
         Dim n As New 模板.事件内容
-        n.编号 = CType(D.卡片, HanYin).编号
+        n.编号 = D.卡片.编号
         ' The whole unit is passed along as JSON in 信息.
         n.信息 = JsonConvert.SerializeObject(D)
         Select Case lab.Name
