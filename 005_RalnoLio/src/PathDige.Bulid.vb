@@ -77,7 +77,6 @@ Partial Public Class PathDige
 
         Dim D2 As Double = D12 * 2
         Dim D10 As Double = D12 * 10
-        Dim D23 As Double = D0 * 2 / 3
 
         CyvoTo.Triangle.Tan(3)
 
@@ -188,7 +187,6 @@ Partial Public Class PathDige
         Dim Q As Double
         Q = Math.Asin((e.Y - s.Y) / W)
         Dim D As Double = 0
-        Dim SP As CyvoTo.Mpoint = s
         ' When s equals e, W is 0 and the loop never runs, so only the opening move is returned
         ' and Q is never used.
         While D < W

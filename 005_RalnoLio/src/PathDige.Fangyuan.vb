@@ -447,8 +447,6 @@ Partial Public Class PathDige
     Private Function BaMou() As XArr
         Dim Xt As New XArr
 
-        Dim W1 As Double = Bsize.Width
-        Dim H1 As Double = Bsize.Height
         ' R1 is 0.45 of the width, which leaves a 5% margin at each side.
         Dim R1 As Double = Bsize.Width / 2 * 0.9
         Dim Pts As List(Of Windows.Point) = Point16(Bsize, R1)

@@ -138,7 +138,6 @@ Partial Public Class 模板
     End Sub
     Public Shared Function 特殊(编号 As Int64, MM As 行, Optional 提示 As String = "") As 单元
         Dim M = MM
-        Dim Tt = M.音画
         Dim C As New Card
         Dim D As New 编号
         D.分解(编号)

@@ -130,7 +130,6 @@ Partial Public Class 模板
                 Dim G0 = 列表(Y)
                 Dim y1 = 列表.FindIndex(Function(g) g.类型 = 关联.关联类型.文本长度)
                 If y1 >= 0 Then
-                    Dim G1 = 列表(y1)
                     ' Both branches give the same sum. With 输入文本 取值 = 3 and I = 2, the result is
                     ' 5, whether or not a 文本长度 link exists.
                     R = G0.取值 + I

@@ -69,7 +69,6 @@ Public Class 生字条
         部首.Content = IIf(c.部首 = "", "  ", c.部首 & "部")
         结构.Content = c.结构
         繁体.Content = 数据.字典.繁体(c.汉字)
-        Dim hy = c.矢量
         SetHua(c)
         Dim dbc As New Dbconn
         dbc.更新部首(c)
