@@ -45,8 +45,7 @@ Public Class 笔顺组
                 ' Half of 行距 above and below puts 行距 between adjacent boxes.
                 .Margin = New Thickness(0, 行.行距 / 2, 0, 行.行距 / 2)
                 ' 卡片 needs an entry for every box in BSLI, collapsed ones included.
-                Dim c = 行.卡片(i)
-                .B.笔划 = c.笔顺
+                .B.笔划 = 行.卡片(i).笔顺
                 .Visibility = IIf(i < 行.音画.Count, Visibility.Visible, Visibility.Collapsed)
                 .SetLen()
                 .SetBD()

@@ -76,8 +76,7 @@ Public Class 组行
                         ' Phrase cells cycle through 音画. With span 3 and 2 loops, Ids 0-5 take
                         ' items 0,1,2,0,1,2 and Id 6 onward is blank.
                         If PY.卡.Id < L.循环次数 * L.循环跨度 Then
-                            Dim pyiio = PY.卡.Id Mod L.循环跨度
-                            PY.卡.卡片 = L.音画(pyiio)
+                            PY.卡.卡片 = L.音画(PY.卡.Id Mod L.循环跨度)
                             PY.卡.状态 = L.元素
                         Else
                             PY.卡.卡片 = New Card
@@ -228,8 +227,7 @@ Public Class 组行
                             Return Mid(L.内容, hm + 1, 1)
                         Case 模板.内容类型.拼音, 模板.内容类型.单词
                             Dim hj = Split(L.内容, " ")
-                            Dim hd = hj(i Mod hj.Count)
-                            Return hd
+                            Return hj(i Mod hj.Count)
                         Case Else
                             Return Mid(L.内容, 1, 1)
                     End Select
