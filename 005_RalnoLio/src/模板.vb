@@ -222,11 +222,11 @@ Partial Public Class 模板
                     S.特格 = True
                     S.状态 = IIf(T.状态 = 内容类型.未知, M.元素, T.状态)
                     S.底格 = IIf(T.底格.Name = "默认格", M.底格, T.底格)
-                    S.底格透明 = IIf(T.底格透明 = 101, M.底格透明度, T.底格透明)
+                    S.底格透明 = IIf(T.底格透明 = 默认格透, M.底格透明度, T.底格透明)
                     S.属性 = T.属性
                     With S.卡片
                         ' The 原始字 marker, or the 原始内容 attribute, keeps the row's own character.
-                        .汉字 = IIf(T.属性 = 内容属性.原始内容 Or T.卡片.汉字 = "♋", 原字, T.卡片.汉字)
+                        .汉字 = IIf(T.属性 = 内容属性.原始内容 Or T.卡片.汉字 = 原始字, 原字, T.卡片.汉字)
                         .读音 = IIf(T.卡片.读音 = "", C.读音, T.卡片.读音)
                         .音库 = T.卡片.音库
                         .手写 = IIf(T.卡片.手写.矢量 = "", C.手写, T.卡片.手写)
@@ -240,10 +240,10 @@ Partial Public Class 模板
                     S.位移 = T.位移
 
                     S.字体 = IIf(T.字体.Source = 字库.默认字体.Source, M.字体, T.字体)
-                    ' 原始字号 and 101 act as "not set" markers that fall back to the row values.
+                    ' 原始字号 and 默认字透 act as "not set" markers that fall back to the row values.
                     S.字号 = IIf(T.字号 = 原始字号, M.字号, T.字号)
                     S.字样 = IIf(T.字样 = 实心字样.默认字, S.字样, T.字样)
-                    S.文字透明 = IIf(T.字样 = 实心字样.示例字, 100, IIf(T.文字透明 = 101, M.文字透明度, T.文字透明))
+                    S.文字透明 = IIf(T.字样 = 实心字样.示例字, 100, IIf(T.文字透明 = 默认字透, M.文字透明度, T.文字透明))
                     S.文字颜色 = IIf(T.字样 = 实心字样.示例字, M.默认字色, IIf(T.文字颜色.Color = 可调笔刷.Color, S.文字颜色, T.文字颜色))
                     S.边框 = 边框取值(S.边框, T.边框)
                     S.底格颜色 = IIf(T.底格颜色.Color = 可调笔刷.Color, M.底格颜色, T.底格颜色)

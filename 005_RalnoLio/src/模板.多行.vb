@@ -227,10 +227,10 @@ Partial Public Class 模板
     End Class
     Partial Public Class 特格
         Public Property 编号 As Long = 0
-        Public Property 文字 As String = "♋"
+        Public Property 文字 As String = 原始字
         Public Property 属性 As 内容属性 = 内容属性.独立内容
         Public Property 格子 As String = "默认格"
-        Public Property 格透 As Integer = 101
+        Public Property 格透 As Integer = 默认格透
         Public Property 边框 As Thickness = 默认边框
         Public Property 格色 As SolidColorBrush = 可调笔刷
         Public Property 尺寸 As Size = New Size(55, 55)
@@ -238,7 +238,7 @@ Partial Public Class 模板
         Public Property 背透 As Integer = 101
         Public Property 背色 As SolidColorBrush = 透明笔刷
         Public Property 字色 As SolidColorBrush = 笔刷(中国.青葱)
-        Public Property 字透 As Integer = 101
+        Public Property 字透 As Integer = 默认字透
         Public Property 字号 As Double = 原始字号
         Public Property 字距 As Integer = 0
         Public Property 行距 As Integer = 0

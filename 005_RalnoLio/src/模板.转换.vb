@@ -21,7 +21,7 @@ Partial Public Class 模板
                     .底格 = IIf(Te.底格.Name = "默认格", D.底格, Te.底格)
 
                     With .卡片
-                        .汉字 = IIf(Te.卡片.汉字 = "♋", D.卡片.汉字, Te.卡片.汉字)
+                        .汉字 = IIf(Te.卡片.汉字 = 原始字, D.卡片.汉字, Te.卡片.汉字)
                         .图片 = Te.卡片.图片
                         .矢量 = Te.卡片.矢量
                     End With
@@ -32,7 +32,7 @@ Partial Public Class 模板
                     .字样 = IIf(Te.字样 = 实心字样.默认字, D.字样, Te.字样)
                     .字号 = IIf(Te.字号 = 原始字号, D.字号, Te.字号)
                     '文字透明
-                    .文字透明 = IIf(Te.字样 = 实心字样.示例字, 100, IIf(Te.文字透明 = 101, L.文字透明度, Te.文字透明))
+                    .文字透明 = IIf(Te.字样 = 实心字样.示例字, 100, IIf(Te.文字透明 = 默认字透, L.文字透明度, Te.文字透明))
                     .文字颜色 = IIf(Te.字样 = 实心字样.示例字, 颜色.黑色笔刷, IIf(Te.文字颜色.Color = 颜色.可调笔刷.Color, D.文字颜色, Te.文字颜色))
                     .背景颜色 = IIf(Te.背景颜色.Color = 颜色.可调笔刷.Color, L.背景颜色, Te.背景颜色)
                     .控类 = Te.控类
@@ -110,7 +110,7 @@ Partial Public Class 模板
                 ' This reads G whether or not a special cell exists. Without one, G is the blank
                 ' 单元 from above. "♋" is replaced by the first 音画 character, or "" when the row has
                 ' none.
-                .卡片.汉字 = IIf(G.卡片.汉字 = "♋", dv, G.卡片.汉字)
+                .卡片.汉字 = IIf(G.卡片.汉字 = 原始字, dv, G.卡片.汉字)
 
                 ' Sample style gives 100. With a special cell, blank style gives 0, otherwise the
                 ' row opacity. Without one, the row opacity applies only when id is listed in M.可调
@@ -156,7 +156,7 @@ Partial Public Class 模板
                     .字体 = IIf(T.字体.Source = 字库.默认字体.Source, 单元格.M.字体, T.字体)
                     .字号 = IIf(T.字号 = 原始字号, 单元格.M.字号, T.字号)
                     .字样 = IIf(T.字样 = 实心字样.默认字, 单元格.M.字样, T.字样)
-                    .卡片.汉字 = IIf(T.卡片.汉字 = "♋", 单元格.M.卡片.汉字, T.卡片.汉字)
+                    .卡片.汉字 = IIf(T.卡片.汉字 = 原始字, 单元格.M.卡片.汉字, T.卡片.汉字)
                     '文字透明
                     .文字透明 = IIf(T.字样 = 实心字样.示例字, 100, IIf(.字样 = 实心字样.空白字, 0, T.文字透明))
                     '文字颜色
