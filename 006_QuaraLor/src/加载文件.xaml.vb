@@ -26,7 +26,7 @@ Public Class 加载文件
         笔画
         其他
     End Enum
-    Public Property 输入类型 As 数据.输入类型 = CType(0, 数据.输入类型)
+    Public Property 输入类型 As 数据.输入类型 = 数据.输入类型.文本
     Public Property 后缀 As String
         Set(value As String)
             输入后缀.Text = value
@@ -258,19 +258,19 @@ Public Class 加载文件
         End Select
     End Sub
     ''' <summary>
-    ''' Steps by 1 per notch. Type 1 turns 3 into 2 and leaves 0 as 0. Type 4 stops at 1. Type 3 has
-    ''' no floor.
+    ''' Steps by 1 per notch. 数字 turns 3 into 2 and leaves 0 as 0. 正数 stops at 1. 可负 has no
+    ''' floor.
     ''' </summary>
     Private Sub 输入_MouseWheel(sender As Object, e As Input.MouseWheelEventArgs)
         有返回 = True
         Select Case 输入类型
-            Case CType(1, 数据.输入类型) '数值（小于 0 按照表达式取值，大于 0 为常数）
+            Case 数据.输入类型.数字 '数值（小于 0 按照表达式取值，大于 0 为常数）
                 Dim v As Integer = 替换.转数字(输入.Text)
                 输入.Text = IIf(e.Delta > 0, v + 1, IIf(v > 0, v - 1, v))
-            Case CType(4, 数据.输入类型) '大于等于1
+            Case 数据.输入类型.正数 '大于等于1
                 Dim v As Integer = 替换.转数字(输入.Text)
                 输入.Text = IIf(e.Delta > 0, v + 1, IIf(v > 1, v - 1, v))
-            Case CType(3, 数据.输入类型) '任意数值
+            Case 数据.输入类型.可负 '任意数值
                 Dim v As Integer = 替换.转数字(输入.Text)
                 输入.Text = IIf(e.Delta > 0, v + 1, v - 1)
         End Select
