@@ -168,7 +168,7 @@ Class 输入按钮
                                 Dim pt = CyvoTo.EXIF.Img.读PNG(aa)
                                 pt = pt.Replace("(", "")
                                 pt = CyvoTo.替换.UT转汉字(pt)
-                                RaiseEvent 返回指令(209, pt)
+                                RaiseEvent 返回指令(RalnoLio.模板.单元事件.打开数据, pt)
                             Case Else
                                 FenmetraControls.Msg.Warning("该文件不是合格模块文件", 200, Nothing, 14)
                         End Select
@@ -215,7 +215,7 @@ Class 输入按钮
 
     Private Sub 保存_Click(sender As Object, e As RoutedEventArgs)
         Try
-            RaiseEvent 返回指令(208, 输入.Text)
+            RaiseEvent 返回指令(RalnoLio.模板.单元事件.更改, 输入.Text)
 
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -226,7 +226,7 @@ Class 输入按钮
 
     Private Sub 参考_Click(sender As Object, e As RoutedEventArgs)
         Try
-            RaiseEvent 返回指令(210, 输入.Text)
+            RaiseEvent 返回指令(RalnoLio.模板.单元事件.编辑, 输入.Text)
 
         Catch ex As Exception
             MsgBox(ex.Message)
