@@ -276,24 +276,24 @@ Partial Public Class 二维输入
                     End If
             End Select
 
-            ' 三.Z holds a 长宽比 value. 三.X is still the previous width here, so mode 5 sets Y to the
-            ' larger of the old Y and the new X. Modes 0, 3 and values not listed leave Y
+            ' 三.Z holds a 长宽比 value. 三.X is still the previous width here, so 小等 sets Y to the
+            ' larger of the old Y and the new X. 各值, 极值 and values not listed leave Y
             ' unchanged.
             Select Case 三.Z
-                Case 0, 3
+                Case 长宽比.各值, 长宽比.极值
 
-                Case 1 '等值
+                Case 长宽比.等值
 
                     三.Y = 参数X.Text
-                Case 2 '等比
+                Case 长宽比.等比
                     三.Y = CInt(转数字(参数X.Text) / 比例)
-                Case 5
+                Case 长宽比.小等
                     三.Y = IIf(三.Y >= CInt(参数X.Text), 三.Y, CInt(参数X.Text))
             End Select
 
             三.X = CInt(参数X.Text)
             ' Only a linked mode changes Y, and a run nested in the Y handler leaves the typed Y.
-            If Not 改Y中 AndAlso (三.Z = 1 Or 三.Z = 2 Or 三.Z = 5) Then 参数Y.Text = 三.Y
+            If Not 改Y中 AndAlso (三.Z = 长宽比.等值 Or 三.Z = 长宽比.等比 Or 三.Z = 长宽比.小等) Then 参数Y.Text = 三.Y
 
             返回("参数X的改变")
         Catch ex As Exception
@@ -324,18 +324,18 @@ Partial Public Class 二维输入
 
             End Select
 
-            ' In mode 2, X = Y × 比例, rounded; for example Y=100 and 比例=2 give X=200. 三.Y is still
-            ' the old height here, so mode 5 keeps the smaller of the old X and the new Y.
+            ' In 等比, X = Y × 比例, rounded; for example Y=100 and 比例=2 give X=200. 三.Y is still
+            ' the old height here, so 小等 keeps the smaller of the old X and the new Y.
             Select Case 三.Z
-                Case 0, 3
+                Case 长宽比.各值, 长宽比.极值
 
-                Case 1 '等值
+                Case 长宽比.等值
 
                     三.X = 参数Y.Text
-                Case 2
+                Case 长宽比.等比
                     三.X = CInt(转数字(参数Y.Text) * 比例)
 
-                Case 5
+                Case 长宽比.小等
                     三.X = IIf(三.X <= CInt(参数Y.Text), 三.X, CInt(参数Y.Text))
             End Select
             改Y中 = True
@@ -351,7 +351,7 @@ Partial Public Class 二维输入
 
     ''' <summary>
     ''' Option text that matches no case keeps the current mode. 三 is rebuilt from the boxes and
-    ''' reported even when 序号 is out of range. Here, mode 2 divides without rounding.
+    ''' reported even when 序号 is out of range. Here, 等比 divides without rounding.
     ''' </summary>
     Private Sub 选择项_重新选择() Handles 选择项.重新选择
         Try
@@ -361,19 +361,19 @@ Partial Public Class 二维输入
                     Dim 值 = 选择项.列表(序号).Val
                     Select Case 值
                         Case "长宽等值", "等值"
-                            三.Z = 1
+                            三.Z = 长宽比.等值
                         Case "等比", "保持纵横比"
-                            三.Z = 2
+                            三.Z = 长宽比.等比
                         Case "全画幅尺寸", "全幅", "全画幅"
-                            三.Z = 3
+                            三.Z = 长宽比.极值
                         Case "长宽各值", "各值"
-                            三.Z = 0
+                            三.Z = 长宽比.各值
                         Case "自定义", "自定义尺寸"
-                            三.Z = 0
+                            三.Z = 长宽比.各值
                     End Select
                 End If
                 三.X = 转数字(参数X.Text)
-                三.Y = IIf(三.Z = 2, 三.X / 比例, 转数字(参数Y.Text))
+                三.Y = IIf(三.Z = 长宽比.等比, 三.X / 比例, 转数字(参数Y.Text))
 
                 返回("选择项_重新选择")
             End If
