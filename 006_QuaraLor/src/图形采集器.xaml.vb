@@ -32,8 +32,7 @@ Public Class 图形采集器
                 suofang.Value = 100
                 xuanzhuan.Value = 0
 
-                Dim om As String = OPEN.Text
-                NSL.原片 = New Bitmap(om)
+                NSL.原片 = New Bitmap(OPEN.Text)
                 NSL.阈值 = 130
                 NSL.偏转 = 0
                 NSL.地址 = AppDomain.CurrentDomain.BaseDirectory & "Fonts\控笔区\" & Unix.Unix(0) & ".png"
@@ -119,7 +118,6 @@ Public Class 图形采集器
         Dim target As UIElement = TryCast(e.Source, UIElement)
         Canvas.SetLeft(target, Canvas.GetLeft(target) + e.HorizontalChange)
         Canvas.SetTop(target, Canvas.GetTop(target) + e.VerticalChange)
-        Dim X As Double = Canvas.GetLeft(Logo)
     End Sub
     Private Sub 灰度_Click(sender As Object, e As RoutedEventArgs)
         NSL.原片 = 图片处理.反灰度(NSL.原片)
@@ -317,8 +315,7 @@ Public Class 图形采集器
     Private Sub 读粘贴板()
         Try
             ' If the clipboard image is the same as the last one taken, it is not loaded again.
-            Dim n As Boolean = 粘贴板.比较图片(旧缓存)
-            If n Then
+            If 粘贴板.比较图片(旧缓存) Then
                 Exit Sub
             End If
             ' This is set first so that OPEN_TextChanged skips this load.

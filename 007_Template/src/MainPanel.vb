@@ -335,8 +335,7 @@ Partial Public Class MainPanel
             Else
                 For Each roxl As Div_Ul In MainBox.Children
                     ' Every Div_Ul gets a table-page control at the origin for page Pnum + 1.
-                    Dim p As Integer = Pnum + 1
-                    roxl.添加控件(模板.控件类型.表格分页, New Point(0, 0), p)
+                    roxl.添加控件(模板.控件类型.表格分页, New Point(0, 0), Pnum + 1)
                 Next
             End If
         Catch se As Exception

@@ -284,7 +284,6 @@ Public Class d
     End Sub
 
     Private Sub L_MouseEnter(sender As Object, e As MouseEventArgs)
-        Dim u = CType(sender, EThumb)
         DelBtn.Visibility = Visibility.Visible
         当前标签 = CType(sender, EThumb)
         DelBtn.SetValue(Canvas.LeftProperty, Canvas.GetLeft(sender) + 当前标签.ActualWidth)
