@@ -11,8 +11,8 @@ Public Class Mtips
     Public Shared ReadOnly ContentProperty As DependencyProperty
 
     Shared Sub New()
-        IsActiveProperty = DependencyProperty.Register("IsActive", GetType(Boolean), GetType(Mtips), New PropertyMetadata(CType(False, Boolean)))
-        ContentProperty = DependencyProperty.Register("Content", GetType(String), GetType(Mtips), New PropertyMetadata(CType("测试中", String)))
+        IsActiveProperty = DependencyProperty.Register("IsActive", GetType(Boolean), GetType(Mtips), New PropertyMetadata(False))
+        ContentProperty = DependencyProperty.Register("Content", GetType(String), GetType(Mtips), New PropertyMetadata("测试中"))
 
         'This OverrideMetadata call tells the system that this element wants to provide a style that is different than its base class.
         'This style is defined in themes\generic.xaml
