@@ -296,15 +296,15 @@ Partial Public Class MainPanel
                         box.Set_Card(H, "")
                     Next
                 Case "PinYin"
-                    For Each poxd As PYBox In MainBox.Children
+                    For Each box As PYBox In MainBox.Children
                     Next
                 Case "SW"
-                    For Each poold As SWBox In MainBox.Children
-                        poold.SetCard(H)
+                    For Each box As SWBox In MainBox.Children
+                        box.SetCard(H)
                     Next
                 Case "HanYin"
-                    For Each pooxd As HYBox In MainBox.Children
-                        pooxd.SetCard(H)
+                    For Each box As HYBox In MainBox.Children
+                        box.SetCard(H)
                     Next
                 Case "Drag"
                     For Each drbox As DragBox In MainBox.Children
@@ -333,9 +333,9 @@ Partial Public Class MainPanel
             If Ptype <> "Div" Then
                 RaiseEvent 返回指令(模板.单元事件.垂直布局, New 模板.事件内容(0))
             Else
-                For Each roxl As Div_Ul In MainBox.Children
+                For Each box As Div_Ul In MainBox.Children
                     ' Every Div_Ul gets a table-page control at the origin for page Pnum + 1.
-                    roxl.添加控件(模板.控件类型.表格分页, New Point(0, 0), Pnum + 1)
+                    box.添加控件(模板.控件类型.表格分页, New Point(0, 0), Pnum + 1)
                 Next
             End If
         Catch se As Exception
@@ -387,8 +387,8 @@ Partial Public Class MainPanel
             Dim l As Long = New 数据.编号().列值(编号)
             Select Case Ptype
                 Case "Auto"
-                    For Each roxl As AutoBox In MainBox.Children
-                        roxl.选择整列(l)
+                    For Each box As AutoBox In MainBox.Children
+                        box.选择整列(l)
                     Next
                 Case "Baxing"
                     For Each Ctr In MainBox.Children
