@@ -60,18 +60,18 @@ Public Class ColorPick
             Ro.Foreground = New SolidColorBrush(中国色(i).反色)
             Ro.Content = 中国色(i).名称
             ' Each block of 40 buttons forms one ring, 45 longer than the last, and at 9° steps 40
-            ' buttons make a full turn. For i = 45, Mio = 245, the angle is 405° (45° on the
+            ' buttons make a full turn. For i = 45, 半径 = 245, the angle is 405° (45° on the
             ' second ring) and the top is 105.
-            Dim Mio As Double = Int(i / 40) * 45 + 200
-            FenmetraControls.ControlAttachProperty.SetHSize(Ro, Mio)
-            FenmetraControls.ControlAttachProperty.SetFIconMargin(Ro, New Thickness(0, 0, 0, Mio - 60))
+            Dim 半径 As Double = Int(i / 40) * 45 + 200
+            FenmetraControls.ControlAttachProperty.SetHSize(Ro, 半径)
+            FenmetraControls.ControlAttachProperty.SetFIconMargin(Ro, New Thickness(0, 0, 0, 半径 - 60))
             Ro.RenderTransformOrigin = New Point(0.5, 1)
             Ro.RenderTransform = New RotateTransform(i * 9)
             Ro.VerticalAlignment = VerticalAlignment.Top
             Rli.Add(Ro)
             MainBox.Children.Add(Ro)
             Canvas.SetLeft(Ro, 330)
-            Canvas.SetTop(Ro, -Mio + 350)
+            Canvas.SetTop(Ro, -半径 + 350)
         Catch ex As Exception
 
         End Try
