@@ -300,10 +300,10 @@ Public Class 滑块选项
         ' 延迟 must be set before the control loads, or no timer thread starts.
         If 延迟 Then
             计时.名称 = Me.Name
-            Dim foo As New System.Threading.Thread(AddressOf 计时.滚轮)
-            foo.Start()
+            Dim 线程 As New System.Threading.Thread(AddressOf 计时.滚轮)
+            线程.Start()
             ' Clearing the local does not stop the thread.
-            foo = Nothing
+            线程 = Nothing
         End If
     End Sub
     Private Sub 计时_返回滚轮(T As 滚轮状态)
