@@ -13,7 +13,7 @@ Imports Newtonsoft.Json
 ''' Logo editor with a 10x10 resize handle (SizeC) on the logo's bottom-right corner, a dashed
 ''' outline (Border) and a delete button.
 ''' </summary>
-Public Class d
+Public Class LogoEditor
     Public Property 版本 As 软件版本 = 软件版本.ToB
     Public Property MFontf As Media.FontFamily = 字体库.正楷
     Private 当前标签 As New EThumb
