@@ -199,14 +199,14 @@ Public Class LogoEditor
     Private Sub SaveTag(Optional ByVal 自动 As Boolean = False)
         Try
             Dim s As String = AppDomain.CurrentDomain.BaseDirectory & "标注.Eset"
-            Dim mary As 标注 = JsonConvert.DeserializeObject(Of 标注)(替换.学名印注.UTSTR转标注(New MyDes With {.Fname = s}.ReadStrFn))
-            mary.Logo = NLogo
+            Dim 标注数据 As 标注 = JsonConvert.DeserializeObject(Of 标注)(替换.学名印注.UTSTR转标注(New MyDes With {.Fname = s}.ReadStrFn))
+            标注数据.Logo = NLogo
             ' The event number is always 0.
             Dim sid As Long = 0
             Dim sdata As String = JsonConvert.SerializeObject(NLogo)
             RaiseEvent 返回指令(单元事件.翻页, New 事件内容 With {.编号 = sid, .信息 = sdata})
             If Not 自动 Then Exit Sub
-            Dim jss = JsonConvert.SerializeObject(mary)
+            Dim jss = JsonConvert.SerializeObject(标注数据)
             jss = 替换.学名印注.标注转UTSTR(jss)
             Call New MyDes(jss, s).WriteStr()
 
