@@ -86,9 +86,9 @@ Public Class 图形采集器
         ' 0.5.
         PX = Canvas.GetLeft(Logo)
         PY = Canvas.GetTop(Logo)
-        Dim Old As Double = 200 - PX
+        Dim Rpx As Double = 200 - PX
         Dim Rpy As Double = 200 - PY
-        Dim Ol As Double = Old / Logo.Width
+        Dim Ol As Double = Rpx / Logo.Width
         Dim Rl As Double = Rpy / Logo.Height
         Box.RenderTransformOrigin = New Point(Ol, Rl)
         Box.RenderTransform = New RotateTransform(角度)
@@ -242,9 +242,9 @@ Public Class 图形采集器
         Dim PY As Double
         PX = Canvas.GetLeft(Logo)
         PY = Canvas.GetTop(Logo)
-        Dim Old As Double = 200 - PX
+        Dim Rpx As Double = 200 - PX
         Dim Rpy As Double = 200 - PY
-        Dim Ol As Double = Old / Logo.Width
+        Dim Ol As Double = Rpx / Logo.Width
         Dim Rl As Double = Rpy / Logo.Height
         NSL.缩放 = Z
         ' One percent of zoom equals 1/100 of the source size. A 400-pixel-wide source grows or
@@ -276,9 +276,9 @@ Public Class 图形采集器
             Dim Z As Double = Lw / NSL.原片.Width
             Dim Px As Double = Canvas.GetLeft(Logo)
             Dim Py As Double = Canvas.GetTop(Logo)
-            Dim Old As Double = 200 - Px
+            Dim Rpx As Double = 200 - Px
             Dim Rpy As Double = 200 - Py
-            Dim Ol As Double = Old / Logo.Width
+            Dim Ol As Double = Rpx / Logo.Width
             Dim Rl As Double = Rpy / Logo.Height
             NSL.缩放 = Z
             ' Shifting by the step times the frame-centre fraction keeps the point under the frame
