@@ -161,11 +161,11 @@ Class 输入按钮
                 Try
                     ' Only a .png goes on to the host. A .jpg chosen from the filter falls to the
                     ' warning, and an empty path does nothing.
-                    Dim aa = New CyvoTo.Ford().GetAs(AppDomain.CurrentDomain.BaseDirectory & "LIB\SVG\", "模板 (*.jpg)|*.jpg|模板文件 (*.png)|*.png")
-                    If aa <> "" Then
-                        Select Case CyvoTo.文件.后缀(aa)
+                    Dim 路径 = New CyvoTo.Ford().GetAs(AppDomain.CurrentDomain.BaseDirectory & "LIB\SVG\", "模板 (*.jpg)|*.jpg|模板文件 (*.png)|*.png")
+                    If 路径 <> "" Then
+                        Select Case CyvoTo.文件.后缀(路径)
                             Case CyvoTo.文件.后缀类型.png
-                                Dim pt = CyvoTo.EXIF.Img.读PNG(aa)
+                                Dim pt = CyvoTo.EXIF.Img.读PNG(路径)
                                 pt = pt.Replace("(", "")
                                 pt = CyvoTo.替换.UT转汉字(pt)
                                 RaiseEvent 返回指令(RalnoLio.模板.单元事件.打开数据, pt)
@@ -240,13 +240,13 @@ Class 输入按钮
     ''' </summary>
     Private Sub CommandBinding_Executed(sender As Object, e As ExecutedRoutedEventArgs)
         Try
-            Dim bb = Clipboard.GetText()
+            Dim 剪贴文本 = Clipboard.GetText()
 
             Dim reg As New Text.RegularExpressions.Regex("\s")
-            Dim hh = bb
-            If 类型 <> 按钮类型.矢量 Then hh = reg.Replace(bb, "□")
-            输入.SelectedText = hh
-            输入.SelectionStart += Len(hh)
+            Dim 粘贴文本 = 剪贴文本
+            If 类型 <> 按钮类型.矢量 Then 粘贴文本 = reg.Replace(剪贴文本, "□")
+            输入.SelectedText = 粘贴文本
+            输入.SelectionStart += Len(粘贴文本)
             输入.SelectionLength = 0
             ' Marking the paste handled stops the TextBox from also pasting the raw clipboard
             ' text.
