@@ -32,8 +32,7 @@ Public Class 图形采集器
                 suofang.Value = 100
                 xuanzhuan.Value = 0
 
-                Dim om As String = OPEN.Text
-                NSL.原片 = New Bitmap(om)
+                NSL.原片 = New Bitmap(OPEN.Text)
                 NSL.阈值 = 130
                 NSL.偏转 = 0
                 NSL.地址 = AppDomain.CurrentDomain.BaseDirectory & "Fonts\控笔区\" & Unix.Unix(0) & ".png"
@@ -87,9 +86,9 @@ Public Class 图形采集器
         ' 0.5.
         PX = Canvas.GetLeft(Logo)
         PY = Canvas.GetTop(Logo)
-        Dim Old As Double = 200 - PX
+        Dim Rpx As Double = 200 - PX
         Dim Rpy As Double = 200 - PY
-        Dim Ol As Double = Old / Logo.Width
+        Dim Ol As Double = Rpx / Logo.Width
         Dim Rl As Double = Rpy / Logo.Height
         Box.RenderTransformOrigin = New Point(Ol, Rl)
         Box.RenderTransform = New RotateTransform(角度)
@@ -119,7 +118,6 @@ Public Class 图形采集器
         Dim target As UIElement = TryCast(e.Source, UIElement)
         Canvas.SetLeft(target, Canvas.GetLeft(target) + e.HorizontalChange)
         Canvas.SetTop(target, Canvas.GetTop(target) + e.VerticalChange)
-        Dim X As Double = Canvas.GetLeft(Logo)
     End Sub
     Private Sub 灰度_Click(sender As Object, e As RoutedEventArgs)
         NSL.原片 = 图片处理.反灰度(NSL.原片)
@@ -244,9 +242,9 @@ Public Class 图形采集器
         Dim PY As Double
         PX = Canvas.GetLeft(Logo)
         PY = Canvas.GetTop(Logo)
-        Dim Old As Double = 200 - PX
+        Dim Rpx As Double = 200 - PX
         Dim Rpy As Double = 200 - PY
-        Dim Ol As Double = Old / Logo.Width
+        Dim Ol As Double = Rpx / Logo.Width
         Dim Rl As Double = Rpy / Logo.Height
         NSL.缩放 = Z
         ' One percent of zoom equals 1/100 of the source size. A 400-pixel-wide source grows or
@@ -278,9 +276,9 @@ Public Class 图形采集器
             Dim Z As Double = Lw / NSL.原片.Width
             Dim Px As Double = Canvas.GetLeft(Logo)
             Dim Py As Double = Canvas.GetTop(Logo)
-            Dim Old As Double = 200 - Px
+            Dim Rpx As Double = 200 - Px
             Dim Rpy As Double = 200 - Py
-            Dim Ol As Double = Old / Logo.Width
+            Dim Ol As Double = Rpx / Logo.Width
             Dim Rl As Double = Rpy / Logo.Height
             NSL.缩放 = Z
             ' Shifting by the step times the frame-centre fraction keeps the point under the frame
@@ -317,8 +315,7 @@ Public Class 图形采集器
     Private Sub 读粘贴板()
         Try
             ' If the clipboard image is the same as the last one taken, it is not loaded again.
-            Dim n As Boolean = 粘贴板.比较图片(旧缓存)
-            If n Then
+            If 粘贴板.比较图片(旧缓存) Then
                 Exit Sub
             End If
             ' This is set first so that OPEN_TextChanged skips this load.

@@ -161,14 +161,14 @@ Class 输入按钮
                 Try
                     ' Only a .png goes on to the host. A .jpg chosen from the filter falls to the
                     ' warning, and an empty path does nothing.
-                    Dim aa = New CyvoTo.Ford().GetAs(AppDomain.CurrentDomain.BaseDirectory & "LIB\SVG\", "模板 (*.jpg)|*.jpg|模板文件 (*.png)|*.png")
-                    If aa <> "" Then
-                        Select Case CyvoTo.文件.后缀(aa)
+                    Dim 路径 = New CyvoTo.Ford().GetAs(AppDomain.CurrentDomain.BaseDirectory & "LIB\SVG\", "模板 (*.jpg)|*.jpg|模板文件 (*.png)|*.png")
+                    If 路径 <> "" Then
+                        Select Case CyvoTo.文件.后缀(路径)
                             Case CyvoTo.文件.后缀类型.png
-                                Dim pt = CyvoTo.EXIF.Img.读PNG(aa)
+                                Dim pt = CyvoTo.EXIF.Img.读PNG(路径)
                                 pt = pt.Replace("(", "")
                                 pt = CyvoTo.替换.UT转汉字(pt)
-                                RaiseEvent 返回指令(209, pt)
+                                RaiseEvent 返回指令(RalnoLio.模板.单元事件.打开数据, pt)
                             Case Else
                                 FenmetraControls.Msg.Warning("该文件不是合格模块文件", 200, Nothing, 14)
                         End Select
@@ -215,7 +215,7 @@ Class 输入按钮
 
     Private Sub 保存_Click(sender As Object, e As RoutedEventArgs)
         Try
-            RaiseEvent 返回指令(208, 输入.Text)
+            RaiseEvent 返回指令(RalnoLio.模板.单元事件.更改, 输入.Text)
 
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -226,7 +226,7 @@ Class 输入按钮
 
     Private Sub 参考_Click(sender As Object, e As RoutedEventArgs)
         Try
-            RaiseEvent 返回指令(210, 输入.Text)
+            RaiseEvent 返回指令(RalnoLio.模板.单元事件.编辑, 输入.Text)
 
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -240,13 +240,13 @@ Class 输入按钮
     ''' </summary>
     Private Sub CommandBinding_Executed(sender As Object, e As ExecutedRoutedEventArgs)
         Try
-            Dim bb = Clipboard.GetText()
+            Dim 剪贴文本 = Clipboard.GetText()
 
             Dim reg As New Text.RegularExpressions.Regex("\s")
-            Dim hh = bb
-            If 类型 <> 按钮类型.矢量 Then hh = reg.Replace(bb, "□")
-            输入.SelectedText = hh
-            输入.SelectionStart += Len(hh)
+            Dim 粘贴文本 = 剪贴文本
+            If 类型 <> 按钮类型.矢量 Then 粘贴文本 = reg.Replace(剪贴文本, "□")
+            输入.SelectedText = 粘贴文本
+            输入.SelectionStart += Len(粘贴文本)
             输入.SelectionLength = 0
             ' Marking the paste handled stops the TextBox from also pasting the raw clipboard
             ' text.
