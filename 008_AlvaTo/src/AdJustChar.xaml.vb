@@ -13,7 +13,7 @@ Public Class AdJustChar
 
     Public Property 单元 As 模板.单元 = 新单元()
 
-    Public Property 事件 As RalnoLio.模板.单元事件 = 94
+    Public Property 事件 As RalnoLio.模板.单元事件 = RalnoLio.模板.单元事件.调整位移
 
     Public Property 位移 As Point = New Point(0, 0)
 

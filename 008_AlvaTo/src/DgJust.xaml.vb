@@ -30,7 +30,7 @@ Public Class DgJust
     End Sub
 
     Private Sub AdjustL_Click(sender As Object, e As RoutedEventArgs)
-        RaiseEvent 返回指令(84, New 模板.事件内容(0))
+        RaiseEvent 返回指令(模板.单元事件.调整格子, New 模板.事件内容(0))
     End Sub
 
     Private Sub AdjustL_Click_1(sender As Object, e As RoutedEventArgs)
@@ -38,6 +38,6 @@ Public Class DgJust
     End Sub
 
     Private Sub 手动输入_Click(sender As Object, e As RoutedEventArgs)
-        RaiseEvent 返回指令(130, New 模板.事件内容(0))
+        RaiseEvent 返回指令(模板.单元事件.录入框, New 模板.事件内容(0))
     End Sub
 End Class

@@ -921,8 +921,8 @@ Public Class ScrollBox
 
     Private Sub MoBox_MouseDown(sender As Object, e As MouseButtonEventArgs)
         If e.RightButton Then
-            ' Right click cancels placement. 2 is Collapsed.
-            MoBox.Visibility = 2
+            ' Right click cancels placement.
+            MoBox.Visibility = Visibility.Collapsed
             MoPic.Source = Nothing
         Else
 
@@ -957,7 +957,7 @@ Public Class ScrollBox
         End If
     End Sub
     Public Sub 隐藏Mobox()
-        MoBox.Visibility = 2
+        MoBox.Visibility = Visibility.Collapsed
         MoPic.Source = Nothing
     End Sub
 End Class
