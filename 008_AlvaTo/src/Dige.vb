@@ -34,7 +34,6 @@ Public Class Dige
     Private Function BulidTian()
 
         Dim w As Double = Bsize.Width
-        Dim s As Double = w / 4
         Dim d As String = ""
         d &= "M0," & w / 2 & "L" & w & "," & w / 2
         d &= "M" & w / 2 & ",0L" & w / 2 & "," & w
@@ -44,7 +43,6 @@ Public Class Dige
     Private Function BulidMi()
 
         Dim w As Double = Bsize.Width
-        Dim s As Double = w / 4
         Dim d As String = ""
         d &= Xu(New Mpoint(0, 0), New Mpoint(w, w), 3)
         d &= Xu(New Mpoint(0, w), New Mpoint(w, 0), 3)
@@ -57,7 +55,6 @@ Public Class Dige
     Private Function BulidHui()
 
         Dim w As Double = Bsize.Width
-        Dim s As Double = w / 4
         Dim d As String = ""
         d &= Xu(New Mpoint(0, 0), New Mpoint(w, w), 3)
         d &= Xu(New Mpoint(0, w), New Mpoint(w, 0), 3)
@@ -135,7 +132,6 @@ Public Class Dige
 
         Dim d As String = "M" & s.X & "," & s.Y
 
-        Dim pz As New Mpoint(0, 0)
         Dim l As Double = Sqrt((e.Y - s.Y) * (e.Y - s.Y) + (e.X - s.X) * (e.X - s.X))
         Dim j As Double = Asin((e.Y - s.Y) / l)
         Dim i As Double = 0

@@ -163,7 +163,6 @@ Public Class DigeSel
 
         functionFord.BulidMoreFord(文件夹)
         FL = functionFord.GetAllFF(文件夹, True)
-        Dim C As Integer = 0
         For Each item In FL
 
             If item.Extension.ToLower = ".png" Then
@@ -182,8 +181,6 @@ Public Class DigeSel
                 Pb.SetSize(True)
                 Pb.SetBD()
                 WpBox.Children.Add(Pb)
-
-                C = C + 1
             End If
 
         Next

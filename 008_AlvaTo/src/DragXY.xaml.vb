@@ -35,7 +35,6 @@ Public Class DragXY
     ''' </summary>
     Private Sub MainBox_SizeChanged(ByVal sender As Object, ByVal e As System.Windows.SizeChangedEventArgs)
 
-        Dim S = MainBox.RenderSize
 
 
         H0 = MainBox.ActualHeight

@@ -447,8 +447,6 @@ Public Class ScrollBox
             ' scroll range follows the zoom.
             Gbox.Height = CtrlBox.ActualHeight * p
             Gbox.Width = CtrlBox.ActualWidth * p
-            Dim pp As Vector = 坐标 - New Point(0, 0)
-            Dim d As Double = pp.Length
         Catch ex As Exception
 
         End Try
