@@ -43,10 +43,9 @@ Public Class Index
     Private Sub FillP(ByVal str As String)
         Try
             Dim PageJson As RalnoLio.Spage = Newtonsoft.Json.JsonConvert.DeserializeObject(Of RalnoLio.Spage)(New CyvoTo.MyDes().Decr(str).Replace("file:///D:/VS2017/WPF/PrireZa/PrireZa/bin/Release/", "file:///" & AppDomain.CurrentDomain.BaseDirectory.Replace("\", "/")))
-            Dim Pages As RalnoLio.Page = PageJson.Page
             ' Handlers run on the UI thread because FillP is only reached through the dispatcher,
             ' so they may touch WPF elements directly.
-            RaiseEvent ReAction(Pages)
+            RaiseEvent ReAction(PageJson.Page)
         Catch ex As Exception
             ' Any failure lands here with one generic message: decryption, JSON parsing, or a
             ' Nothing result from deserialization, which throws on .Page.

@@ -69,14 +69,12 @@ Public Class SignLi
             Select Case 类型
                 Case 类别.图片
                     TypeIco.Text = RalnoLio.Ico.Font("E63D")
-                    Dim XvT = 图片.图源
                     ' Turns the ">>>::" prefix into the application base directory before taking
                     ' the file name.
-                    Con.Text = 文件.名称(XvT.Replace(">>>::", AppDomain.CurrentDomain.BaseDirectory))
+                    Con.Text = 文件.名称(图片.图源.Replace(">>>::", AppDomain.CurrentDomain.BaseDirectory))
                 Case 类别.图标
                     TypeIco.Text = RalnoLio.Ico.Font("E63D")
-                    Dim XvL = Logo.Img
-                    Con.Text = 文件.名称(XvL)
+                    Con.Text = 文件.名称(Logo.Img)
                 Case 类别.文本
                     TypeIco.Text = RalnoLio.Ico.Font("E69D")
                     Con.Text = T.Content
