@@ -349,7 +349,7 @@ Partial Public Class InPage
                     str = 替换.学名印注.解密后(str)
                     newp = JsonConvert.DeserializeObject(Of RalnoLio.Page)(str)
                     newp.名称 = bh
-                    DirectCast(newp.模组, RalnoLio.基件).名称 = bh
+                    newp.模组.名称 = bh
 
                     If newp.Style = "bihua" Then newp.Font = RalnoLio.模板.字库.单笔
                     Dim 版本 = Setting.Read("Base", "Bulid", "")

@@ -60,11 +60,11 @@ Public Class Weixin
 Handles Me.IsVisibleChanged
         Try
             If Me.Visibility = Windows.Visibility.Hidden Then
-                CType(wbo, UIElement).Visibility = Windows.Visibility.Hidden
+                wbo.Visibility = Windows.Visibility.Hidden
 
                 Me.Topmost = False
             Else
-                CType(wbo, UIElement).Visibility = Windows.Visibility.Visible
+                wbo.Visibility = Windows.Visibility.Visible
                 Me.Topmost = True
             End If
         Catch ex As Exception
