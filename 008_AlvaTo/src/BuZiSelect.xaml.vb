@@ -49,7 +49,7 @@ Public Class BuZiSelect
         Next
     End Sub
 
-    Private Sub Window1_Loaded(sender As Object, e As RoutedEventArgs) Handles MyBase.Loaded
+    Private Sub BuZiSelect_Loaded(sender As Object, e As RoutedEventArgs) Handles MyBase.Loaded
         GetBushou()
 
     End Sub

@@ -92,7 +92,7 @@ Partial Public Class InPage
         RaiseEvent ReAction(newp)
     End Sub
 
-    Private Sub Index_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+    Private Sub InPage_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         获取本地("", 自制)
         获取本地("", 通用, False)
         AddHandler GSty.ReSty, AddressOf post_ReGet

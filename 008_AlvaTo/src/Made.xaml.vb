@@ -18,7 +18,7 @@ Public Class Made
     ''' Runs on every activation, so the page reloads each time; ProxyId replaces the default s
     ''' value.
     ''' </summary>
-    Private Sub donate_Activated(sender As Object, e As EventArgs) Handles Me.Activated
+    Private Sub Made_Activated(sender As Object, e As EventArgs) Handles Me.Activated
         Dim url As String = "http://agent.copybook.example/Made.aspx?s=fenmetra"
         If ProxyId <> "" Then
             url = "http://agent.copybook.example/Made.aspx?s=" & ProxyId

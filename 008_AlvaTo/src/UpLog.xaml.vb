@@ -23,7 +23,7 @@ Public Class UpLog
     ''' <summary>
     ''' The page reloads on every activation, not just the first, with script errors suppressed.
     ''' </summary>
-    Private Sub Weixin_Activated(sender As Object, e As EventArgs) Handles Me.Activated
+    Private Sub UpLog_Activated(sender As Object, e As EventArgs) Handles Me.Activated
         wb.SuppressScriptErrors(True)
         wb.Navigate(New Uri("http://api.copybook.example/embed/uplog.aspx"))
     End Sub

@@ -41,7 +41,7 @@ Public Class 区块设置器
     ''' <summary>
     ''' Cancel and hide so the same instance, with its state, can be shown again.
     ''' </summary>
-    Private Sub 控笔选择器_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
+    Private Sub 区块设置器_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         Hide()
         e.Cancel = True
     End Sub

@@ -509,7 +509,7 @@ Public Class 全局属性
 		End If
 	End Sub
 
-	Private Sub 文字格属性_SizeChanged(sender As Object, e As SizeChangedEventArgs) Handles Me.SizeChanged
+	Private Sub 全局属性_SizeChanged(sender As Object, e As SizeChangedEventArgs) Handles Me.SizeChanged
 		Try
 			新输入.Width = Me.ActualWidth - 15
 		Catch ex As Exception
