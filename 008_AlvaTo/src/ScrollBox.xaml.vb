@@ -925,12 +925,12 @@ Public Class ScrollBox
         Else
 
             Dim p As New Point(0, 0)
-            Dim waves As Point = e.GetPosition(Me)
+            Dim clickPos As Point = e.GetPosition(Me)
             Dim w As New Point(0, VBox.VerticalOffset)
             Dim tran As Point = Gbox.TransformToVisual(VBox).Transform(w)
             ' Converts the click into Gbox coordinates, less a 20-unit offset on each axis.
-            p.X = waves.X - tran.X - 20
-            p.Y = waves.Y - tran.Y - 20 + VBox.VerticalOffset
+            p.X = clickPos.X - tran.X - 20
+            p.Y = clickPos.Y - tran.Y - 20 + VBox.VerticalOffset
             ' 坐标 is stored before the bounds check, so a rejected click still changes it.
             MoP.坐标 = p
             ' Only clicks at least 20 units inside each edge are sent. With an unscrolled Gbox 800
