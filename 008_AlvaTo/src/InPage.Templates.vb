@@ -1,7 +1,6 @@
 Imports Plugin
 Imports System.Windows
 Imports System.Windows.Media
-Imports printf = CyvoTo.替换
 Imports RalnoLio
 Imports FenmetraControls
 Imports CyvoTo
@@ -502,7 +501,7 @@ Partial Public Class InPage
         newp.XYN = New Size(6, 13)
         newp.Snum = 156
         ' Both sides of the cell come from the same 14 mm conversion, so the cell stays square.
-        newp.Csize = New Size(printf.毫米转像素(14), printf.毫米转像素(14))
+        newp.Csize = New Size(替换.毫米转像素(14), 替换.毫米转像素(14))
         newp.Font = Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\楷体.ttf")(0)   '20191015初次加入
         newp.Sign = New 标注()
 
