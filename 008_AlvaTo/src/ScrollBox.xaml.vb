@@ -447,8 +447,6 @@ Public Class ScrollBox
             ' scroll range follows the zoom.
             Gbox.Height = CtrlBox.ActualHeight * p
             Gbox.Width = CtrlBox.ActualWidth * p
-            Dim pp As Vector = 坐标 - New Point(0, 0)
-            Dim d As Double = pp.Length
         Catch ex As Exception
 
         End Try
@@ -921,18 +919,18 @@ Public Class ScrollBox
 
     Private Sub MoBox_MouseDown(sender As Object, e As MouseButtonEventArgs)
         If e.RightButton Then
-            ' Right click cancels placement. 2 is Collapsed.
-            MoBox.Visibility = 2
+            ' Right click cancels placement.
+            MoBox.Visibility = Visibility.Collapsed
             MoPic.Source = Nothing
         Else
 
             Dim p As New Point(0, 0)
-            Dim waves As Point = e.GetPosition(Me)
+            Dim clickPos As Point = e.GetPosition(Me)
             Dim w As New Point(0, VBox.VerticalOffset)
             Dim tran As Point = Gbox.TransformToVisual(VBox).Transform(w)
             ' Converts the click into Gbox coordinates, less a 20-unit offset on each axis.
-            p.X = waves.X - tran.X - 20
-            p.Y = waves.Y - tran.Y - 20 + VBox.VerticalOffset
+            p.X = clickPos.X - tran.X - 20
+            p.Y = clickPos.Y - tran.Y - 20 + VBox.VerticalOffset
             ' 坐标 is stored before the bounds check, so a rejected click still changes it.
             MoP.坐标 = p
             ' Only clicks at least 20 units inside each edge are sent. With an unscrolled Gbox 800
@@ -957,7 +955,7 @@ Public Class ScrollBox
         End If
     End Sub
     Public Sub 隐藏Mobox()
-        MoBox.Visibility = 2
+        MoBox.Visibility = Visibility.Collapsed
         MoPic.Source = Nothing
     End Sub
 End Class
