@@ -271,7 +271,6 @@ Public Class 底格设计器
     End Sub
 
     Private Sub F_ReFile(ByVal i As Integer, ByVal F As IO.FileInfo)
-        Dim a As String = "ZZ" & F.Name.Replace(F.Extension, "")
         Me.Dispatcher.Invoke(New ShowFile(AddressOf 显示图片), New Object() {i, F})
 
 

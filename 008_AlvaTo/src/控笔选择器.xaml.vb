@@ -159,7 +159,6 @@ Public Class 控笔选择器
             Exit Sub
         End If
         Dim p As DWB = TryCast(sender, DWB)
-        Dim m = p.M
 
         内容 = DirectCast(p.M.卡片, HanYin).汉字
         ' Hidden before the event is raised, so the handler runs with the picker already out of

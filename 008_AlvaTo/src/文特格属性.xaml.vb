@@ -62,7 +62,6 @@ Public Class 文特格属性
 
     End Sub
     Private Sub 文字样式_返回选择(数据 As QuaraLor.项目选择.返回数据)
-        Dim CC As New RalnoLio.模板.事件内容(0)
         ' This only updates local state and raises nothing. The host sees the change with the next
         ' serialized event.
         Dim N = 数据.单选

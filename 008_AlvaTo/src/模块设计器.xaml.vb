@@ -1539,7 +1539,6 @@ Partial Public Class 模块设计器
         End Try
     End Sub
     Private Sub GridSplitter_MouseMove(sender As Object, e As MouseEventArgs)
-        Dim mouse = e.LeftButton
     End Sub
     Private Sub Border_PreviewMouseRightButtonUp(sender As Object, e As MouseButtonEventArgs)
         CyvoTo.Tlog.写日志(CyvoTo.Tlog.类名())

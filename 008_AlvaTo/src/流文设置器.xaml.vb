@@ -74,9 +74,6 @@ Partial Public Class 流文设置器
 
     Private Sub 流文设置器_Loaded(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles MyBase.Loaded
         For i As Integer = 0 To 总色.Count - 1
-            Dim t As New ComboBoxItem With {
-                .Content = 总色(i).名称
-                }
             Dim box As New ComboBoxItem With {
                 .Content = 总色(i).名称
                 }

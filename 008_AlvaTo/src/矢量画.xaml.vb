@@ -121,7 +121,6 @@ Public Class 矢量画
 
         Dim px1 = New Point(arrowX1, arrowY1)
         Dim px2 = New Point(arrowX2, arrowY2)
-        Dim points() As Point = {点一, 点二, px1, px2, 点二}
 
         Dim Str As String = "M " & 点一.X & "," & 点一.Y &
 "L" & 点二.X & "," & 点二.Y &

@@ -71,7 +71,6 @@ Class 笔势设置器
     ''' Malformed JSON is only traced.
     ''' </summary>
     Private Sub 手选_返回指令(指令 As 单元事件, 内容 As 事件内容)
-        Dim 编号 As Long = 内容.编号
         Dim json As String = 内容.信息
         Try
             ' 手写字选择器 replies with a card holding the picked 手写字; the cell draws it from its 图像 (DWB.获取手写字).

@@ -692,7 +692,6 @@ Public Class 解析设置器
 
     Private Sub 手选_返回指令(指令 As 模板.单元事件, 内容 As 模板.事件内容)
 
-        Dim L = 内容.编号
         Dim S = 内容.信息
         Try
             Dim MM As Card = JsonConvert.DeserializeObject(Of Card)(S)

@@ -89,7 +89,6 @@ Public Class 部首选择器
     End Sub
     Private Sub DWB_PreviewMouseDoubleClick(sender As Object, e As MouseButtonEventArgs)
         Dim D As DWB = TryCast(sender, DWB)
-        Dim I As New CyvoTo.数据.编号
         Dim A As 事件内容 = New RalnoLio.模板.事件内容
         ' The radical is copied onto the current card, and a stroke also as its character, which
         ' stroke cells draw; both cards must be HanYin or the cast throws.
