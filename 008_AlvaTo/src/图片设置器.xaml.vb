@@ -214,10 +214,10 @@ Public Class 图片设置器
     Private Sub 初始坐标()
         Dim w As Double = 图.尺寸.Width
         Dim h As Double = 图.尺寸.Height
-        Dim ttx As Integer = Math.Sqrt(w * w + h * h)
-        横向位置.Minimum = 0 - ttx
+        Dim 对角线 As Integer = Math.Sqrt(w * w + h * h)
+        横向位置.Minimum = 0 - 对角线
         横向位置.Maximum = 页面.Width
-        纵向位置.Minimum = 0 - ttx
+        纵向位置.Minimum = 0 - 对角线
         纵向位置.Maximum = 页面.Height
     End Sub
     Private Sub 图片设置器_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
@@ -265,13 +265,13 @@ Public Class 图片设置器
     End Sub
 
     Private Sub 初始化_Click(sender As Object, e As RoutedEventArgs)
-        Dim tttx = 图.图源
-        Dim tttC = 图.编号
+        Dim 原图源 = 图.图源
+        Dim 原编号 = 图.编号
         图 = New 模板.图片
-        图.编号 = tttC
-        图.图源 = tttx
-        Me.OPEN.Text = tttx
-        Me.PicView.Source = 寻址.转绝对(tttx)
+        图.编号 = 原编号
+        图.图源 = 原图源
+        Me.OPEN.Text = 原图源
+        Me.PicView.Source = 寻址.转绝对(原图源)
         图.尺寸 = 寻址.图片.尺寸(Me.OPEN.Text)
         初始坐标()
         横向位置.Value = 图.坐标.X
