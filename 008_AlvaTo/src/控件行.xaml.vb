@@ -103,7 +103,7 @@ Public Class 控件行
             C.信息 = Newtonsoft.Json.JsonConvert.SerializeObject(行)
             ' Command codes: 165 select, 199 delete, 200 lock, 201 top, 202 bottom, 203 up, 204
             ' down, 207 hide, 212 rename.
-            RaiseEvent 返回指令(199, C)
+            RaiseEvent 返回指令(RalnoLio.模板.单元事件.删除控件, C)
         End If
 
     End Sub
@@ -127,7 +127,7 @@ Public Class 控件行
         End If
         C.编号 = 行.编号
         C.信息 = Newtonsoft.Json.JsonConvert.SerializeObject(行)
-        RaiseEvent 返回指令(200, C)
+        RaiseEvent 返回指令(RalnoLio.模板.单元事件.控件锁定状态变化, C)
     End Sub
 
     Private Sub 内容_MouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs)
@@ -135,21 +135,21 @@ Public Class 控件行
         Dim C As New RalnoLio.模板.事件内容
         C.编号 = 行.编号
         C.信息 = Newtonsoft.Json.JsonConvert.SerializeObject(行)
-        RaiseEvent 返回指令(165, C)
+        RaiseEvent 返回指令(RalnoLio.模板.单元事件.重命名, C)
     End Sub
     Private Sub 置顶_MouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs)
 
         Dim C As New RalnoLio.模板.事件内容
         C.编号 = 行.编号
         C.信息 = Newtonsoft.Json.JsonConvert.SerializeObject(行)
-        RaiseEvent 返回指令(201, C)
+        RaiseEvent 返回指令(RalnoLio.模板.单元事件.控件置顶, C)
     End Sub
     Private Sub 向上_MouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs)
 
         Dim C As New RalnoLio.模板.事件内容
         C.编号 = 行.编号
         C.信息 = Newtonsoft.Json.JsonConvert.SerializeObject(行)
-        RaiseEvent 返回指令(203, C)
+        RaiseEvent 返回指令(RalnoLio.模板.单元事件.控件上移, C)
     End Sub
 
     Private Sub 向下_MouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs)
@@ -157,7 +157,7 @@ Public Class 控件行
         Dim C As New RalnoLio.模板.事件内容
         C.编号 = 行.编号
         C.信息 = Newtonsoft.Json.JsonConvert.SerializeObject(行)
-        RaiseEvent 返回指令(204, C)
+        RaiseEvent 返回指令(RalnoLio.模板.单元事件.控件下移, C)
 
     End Sub
 
@@ -166,7 +166,7 @@ Public Class 控件行
         Dim C As New RalnoLio.模板.事件内容
         C.编号 = 行.编号
         C.信息 = Newtonsoft.Json.JsonConvert.SerializeObject(行)
-        RaiseEvent 返回指令(202, C)
+        RaiseEvent 返回指令(RalnoLio.模板.单元事件.控件置底, C)
 
     End Sub
 
@@ -200,7 +200,7 @@ Public Class 控件行
         End If
         C.编号 = 行.编号
         C.信息 = Newtonsoft.Json.JsonConvert.SerializeObject(行)
-        RaiseEvent 返回指令(207, C)
+        RaiseEvent 返回指令(RalnoLio.模板.单元事件.控件状态变化, C)
     End Sub
 
     Private Sub 内容_MouseDoubleClick(sender As Object, e As MouseButtonEventArgs)
@@ -216,7 +216,7 @@ Public Class 控件行
         Dim C As New RalnoLio.模板.事件内容
         C.编号 = 行.编号
         C.信息 = Newtonsoft.Json.JsonConvert.SerializeObject(行)
-        RaiseEvent 返回指令(212, C)
+        RaiseEvent 返回指令(RalnoLio.模板.单元事件.控件改名, C)
     End Sub
 
     Private Sub 控件行_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles Me.PreviewMouseUp

@@ -89,7 +89,7 @@ Public Class 控笔选择器
     Dim Pd As New PathDige(New Size(80, 80))
     Public Property 版本 As 软件版本 = 0
     Public Property 对象 As 目标对象 = 0
-    Public Property 事件 As 单元事件 = 29
+    Public Property 事件 As 单元事件 = 单元事件.控笔选择
     Dim 字体 As FontFamily = 字库.单笔
     Property 内容 As String = ""
     Property 标记号 As Long = -1

@@ -36,7 +36,7 @@ Public Class 文本列表
         dic.编号 = Li.Id
         dic.信息 = JsonConvert.SerializeObject(Li)
         ' Code 144 means apply, 142 means edit and 145 means delete.
-        RaiseEvent 返回指令(144, dic)
+        RaiseEvent 返回指令(RalnoLio.模板.单元事件.插入, dic)
 
     End Sub
 
@@ -71,7 +71,7 @@ Public Class 文本列表
         Dim dic As New 事件内容
         dic.编号 = Li.Id
         dic.信息 = JsonConvert.SerializeObject(Li)
-        RaiseEvent 返回指令(145, dic)
+        RaiseEvent 返回指令(RalnoLio.模板.单元事件.移除, dic)
 
     End Sub
 End Class

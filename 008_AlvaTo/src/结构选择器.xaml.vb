@@ -30,7 +30,7 @@ Public Class 结构选择器
         卡片.组号 = tb.组
         内容.信息 = JsonConvert.SerializeObject(卡片)
         ' Command 45 sends the whole card as JSON.
-        RaiseEvent 返回指令(45, 内容)
+        RaiseEvent 返回指令(单元事件.结构选择, 内容)
         MyBase.Hide()
     End Sub
     Private Sub 结构选择器_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
