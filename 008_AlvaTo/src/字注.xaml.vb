@@ -24,7 +24,7 @@ Public Class 字注
             ' note row gets the remaining 30.
             M.尺寸 = New Size(尺寸.Width, 尺寸.Width)
             M.底格 = New RalnoLio.DLineS With {.Name = "米字格"}
-            DirectCast(M.卡片, CyvoTo.HanYin).汉字 = 文字
+            M.卡片.汉字 = 文字
             字.M = M
             字.SetCon("")
             字.SetT()
@@ -43,7 +43,7 @@ Public Class 字注
     ''' </summary>
     Public Sub SetC()
 
-        DirectCast(M.卡片, CyvoTo.HanYin).汉字 = 文字
+        M.卡片.汉字 = 文字
         字.M = M
         字.SetCon("")
     End Sub

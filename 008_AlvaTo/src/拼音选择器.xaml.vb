@@ -27,7 +27,7 @@ Public Class 拼音选择器
     Public Sub SetCard(c As Card)
         CD = c
         Main.Children.Clear()
-        For i = 0 To DirectCast(c, HanYin).音库.Count - 1
+        For i = 0 To c.音库.Count - 1
             Dim rb = New RadioButton
             AddHandler rb.Click, AddressOf RadioButton_Click
             rb.FontFamily = 模板.字库.拼音
@@ -35,8 +35,8 @@ Public Class 拼音选择器
             rb.Height = 50
             rb.FontSize = 32
             rb.Margin = New Thickness(5)
-            rb.Content = DirectCast(c, HanYin).音库.Item(i)
-            If rb.Content = DirectCast(c, HanYin).读音 Then rb.IsChecked = True
+            rb.Content = c.音库.Item(i)
+            If rb.Content = c.读音 Then rb.IsChecked = True
             rb.Style = TryCast(rb.FindResource("PinyinRadioButton"), Style) '设置单选按钮样式为RadioButton
             Main.Children.Add(rb) '将单选按钮添加到窗体中
         Next
@@ -48,7 +48,7 @@ Public Class 拼音选择器
     Private Sub RadioButton_Click(sender As Object, e As RoutedEventArgs)
 
         Dim selectedValue As String = DirectCast(sender, RadioButton).Content.ToString()
-        DirectCast(CD, HanYin).读音 = selectedValue
+        CD.读音 = selectedValue
         RaiseEvent ReCard(CD)
     End Sub
 

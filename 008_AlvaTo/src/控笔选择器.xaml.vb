@@ -50,7 +50,7 @@ Public Class 控笔选择器
             Else
                 ' File tiles switch 状态 to 文件, so a double-click never looks them up in Li.
                 p.M.状态 = RalnoLio.模板.内容类型.文件
-                DirectCast(p.M.卡片, HanYin).图片 = fils(i - Li.Count).FullName
+                p.M.卡片.图片 = fils(i - Li.Count).FullName
             End If
             p.M.边框 = New Thickness(1)
             p.SetSize(False)
@@ -66,7 +66,7 @@ Public Class 控笔选择器
             .底格 = New RalnoLio.DLineS With {.Name = "方格"}
             .字号 = 45
             .字体 = 模板.字体库.M图标
-            DirectCast(.卡片, HanYin).汉字 = CyvoTo.替换.图标输入("F055")
+            .卡片.汉字 = CyvoTo.替换.图标输入("F055")
             .边框 = New Thickness(1)
         End With
 
@@ -122,7 +122,7 @@ Public Class 控笔选择器
     ''' </summary>
     Private Function 单元换字(新 As String) As String
         Dim u As RalnoLio.模板.单元 = JsonConvert.DeserializeObject(Of RalnoLio.模板.单元)(信息)
-        DirectCast(u.卡片, HanYin).汉字 = 新
+        u.卡片.汉字 = 新
         Return JsonConvert.SerializeObject(u)
     End Function
 
@@ -160,7 +160,7 @@ Public Class 控笔选择器
         End If
         Dim p As DWB = TryCast(sender, DWB)
 
-        内容 = DirectCast(p.M.卡片, HanYin).汉字
+        内容 = p.M.卡片.汉字
         ' Hidden before the event is raised, so the handler runs with the picker already out of
         ' view.
         Hide()

@@ -43,14 +43,14 @@ Class 笔势设置器
     End Sub
 
     Private Sub 笔势设置器_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        当前文字.默认 = DirectCast(数据.卡片, HanYin).汉字
+        当前文字.默认 = 数据.卡片.汉字
         AddHandler 手选.返回指令, AddressOf 手选_返回指令
         Dim B1 As New 笔势
         编号 = B1.BS.编号
         AddHandler B1.返回新建, AddressOf B1_返回新建
         笔势组.Add(B1)
         ' An empty mark is added on load so the first click on the canvas draws into it.
-        DirectCast(数据.卡片, HanYin).笔势.笔势库.Add(B1.BS)
+        数据.卡片.笔势.笔势库.Add(B1.BS)
         笔势区.Children.Add(B1)
         刷新列表()
         GetZi()
@@ -75,7 +75,7 @@ Class 笔势设置器
         Try
             ' 手写字选择器 replies with a card holding the picked 手写字; the cell draws it from its 图像 (DWB.获取手写字).
             Dim W As 手写字 = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Card)(json).手写
-            DirectCast(数据.卡片, HanYin).手写 = W
+            数据.卡片.手写 = W
             数据.状态 = 内容类型.手写
             设置文本()
         Catch ex As Exception
@@ -96,7 +96,7 @@ Class 笔势设置器
         B1.添加起点(Pt)
         AddHandler B1.返回新建, AddressOf B1_返回新建
         笔势组.Add(B1)
-        DirectCast(数据.卡片, HanYin).笔势.笔势库.Add(B1.BS)
+        数据.卡片.笔势.笔势库.Add(B1.BS)
         笔势区.Children.Add(B1)
         刷新列表()
         当前(编号)
@@ -123,7 +123,7 @@ Class 笔势设置器
                 ' saved library equal to what is drawn, and the list is rebuilt without its row.
                 Dim zi = 笔势组.Find(Function(x) x.BS.编号 = 编号)
                 If zi IsNot Nothing Then
-                    DirectCast(数据.卡片, HanYin).笔势.笔势库.Remove(zi.BS)
+                    数据.卡片.笔势.笔势库.Remove(zi.BS)
                     笔势区.Children.Remove(zi)
                     笔势组.Remove(zi)
                     刷新列表()
@@ -370,7 +370,7 @@ Class 笔势设置器
         ' The same folder formula is repeated in GetZi and PD_指令. If one changes and the others do
         ' not, saved files are no longer found. In stroke mode the folder is named after the
         ' character converted to strokes.
-        Dim Path As String = AppDomain.CurrentDomain.BaseDirectory & "Fonts\笔势区\" & IIf(数据.状态 = 内容类型.笔画, 替换.汉字转笔画(DirectCast(数据.卡片, HanYin).汉字), DirectCast(数据.卡片, HanYin).汉字) & "\"
+        Dim Path As String = AppDomain.CurrentDomain.BaseDirectory & "Fonts\笔势区\" & IIf(数据.状态 = 内容类型.笔画, 替换.汉字转笔画(数据.卡片.汉字), 数据.卡片.汉字) & "\"
         Dim F As New Ford
         F.BulidMoreFord(Path)
 
@@ -394,7 +394,7 @@ Class 笔势设置器
             ' The last mark with fewer than 4 points is the empty one waiting for the next
             ' drawing, so it is kept out of the saved data. An empty library makes Last throw
             ' here, and the catch then skips the embedding.
-            If DirectCast(R.卡片, HanYin).笔势.笔势库.Last.Points.Count < 4 Then DirectCast(R.卡片, HanYin).笔势.笔势库.RemoveAt(DirectCast(R.卡片, HanYin).笔势.笔势库.Count - 1)
+            If R.卡片.笔势.笔势库.Last.Points.Count < 4 Then R.卡片.笔势.笔势库.RemoveAt(R.卡片.笔势.笔势库.Count - 1)
 
             Trace.WriteLine(Newtonsoft.Json.JsonConvert.SerializeObject(数据))
             EXIF.Img.写PNG(Path & FF, CyvoTo.数据.Json.编码(R))
@@ -421,8 +421,8 @@ Class 笔势设置器
 
             ' With no character, the saved tiles are skipped, but the add tile is still appended
             ' below.
-            If DirectCast(数据.卡片, HanYin).汉字 <> "" Then
-                路径 = AppDomain.CurrentDomain.BaseDirectory & "Fonts\笔势区\" & IIf(数据.状态 = 内容类型.笔画, 替换.汉字转笔画(DirectCast(数据.卡片, HanYin).汉字), DirectCast(数据.卡片, HanYin).汉字)
+            If 数据.卡片.汉字 <> "" Then
+                路径 = AppDomain.CurrentDomain.BaseDirectory & "Fonts\笔势区\" & IIf(数据.状态 = 内容类型.笔画, 替换.汉字转笔画(数据.卡片.汉字), 数据.卡片.汉字)
                 Fw.BulidMoreFord(路径)
                 AllF = Fw.GetAllFF(路径, True) '获取路径下所有的FF文件，顺序排列
 
@@ -462,9 +462,9 @@ Class 笔势设置器
                         D.M.底格 = New DLineS With {.Name = "方格"}
                         D.M.边框 = New Thickness(1)
                         D.M.状态 = 内容类型.图片
-                        DirectCast(D.M.卡片, HanYin).图片 = F.FullName
-                        DirectCast(D.M.卡片, HanYin).解析.图像 = F.FullName
-                        DirectCast(D.M.卡片, HanYin).解析.数据 = ""
+                        D.M.卡片.图片 = F.FullName
+                        D.M.卡片.解析.图像 = F.FullName
+                        D.M.卡片.解析.数据 = ""
 
                         D.SetCon()
                         D.SetSize()
@@ -489,7 +489,7 @@ Class 笔势设置器
                 .底格 = New DLineS With {.Name = "方格"}
                 .字号 = 45
                 .字体 = 模板.字体库.M图标
-                DirectCast(.卡片, HanYin).汉字 = 替换.图标输入("F055")
+                .卡片.汉字 = 替换.图标输入("F055")
                 .边框 = New Thickness(1)
             End With
 
@@ -537,7 +537,7 @@ Class 笔势设置器
     Private Sub PD_指令(C As 操作类型, I As Long)
         Select Case C
             Case 操作类型.删除
-                Dim N As New 寻址.笔势 With {.字序 = I, .汉字 = IIf(数据.状态 = 内容类型.笔画, 替换.汉字转笔画(DirectCast(数据.卡片, HanYin).汉字), DirectCast(数据.卡片, HanYin).汉字)}
+                Dim N As New 寻址.笔势 With {.字序 = I, .汉字 = IIf(数据.状态 = 内容类型.笔画, 替换.汉字转笔画(数据.卡片.汉字), 数据.卡片.汉字)}
                 If FenmetraControls.Msg.询问("是否要删除该笔势数据?", 200, Nothing, 14) Then
                     Try
 
@@ -559,7 +559,7 @@ Class 笔势设置器
                 ' The lower-case ".png" files match on the Windows file system, which ignores
                 ' case.
                 Dim 图片名 As String = I & ".Png"
-                Dim 图片信息 As String = CyvoTo.替换.UT转汉字(CyvoTo.EXIF.Img.读PNG(AppDomain.CurrentDomain.BaseDirectory & "Fonts\笔势区\" & IIf(数据.状态 = 内容类型.笔画, 替换.汉字转笔画(DirectCast(数据.卡片, HanYin).汉字), DirectCast(数据.卡片, HanYin).汉字) & "\" & 图片名))
+                Dim 图片信息 As String = CyvoTo.替换.UT转汉字(CyvoTo.EXIF.Img.读PNG(AppDomain.CurrentDomain.BaseDirectory & "Fonts\笔势区\" & IIf(数据.状态 = 内容类型.笔画, 替换.汉字转笔画(数据.卡片.汉字), 数据.卡片.汉字) & "\" & 图片名))
 
                 If 图片信息.Trim <> "" Then '是楷书笔顺图片，要调用该笔顺图片中的JSON,
                     Dim N As New 单元
@@ -574,18 +574,18 @@ Class 笔势设置器
                 ' 有底字 is what a tile's 使用该笔势 button (ED_Drag.左按钮) sends.
 
                 Dim 图片名 As String = I & ".Png"
-                Dim 图片路径 As String = AppDomain.CurrentDomain.BaseDirectory & "Fonts\笔势区\" & IIf(数据.状态 = 内容类型.笔画, 替换.汉字转笔画(DirectCast(数据.卡片, HanYin).汉字), DirectCast(数据.卡片, HanYin).汉字) & "\" & 图片名
+                Dim 图片路径 As String = AppDomain.CurrentDomain.BaseDirectory & "Fonts\笔势区\" & IIf(数据.状态 = 内容类型.笔画, 替换.汉字转笔画(数据.卡片.汉字), 数据.卡片.汉字) & "\" & 图片名
                 Dim 图片信息 As String = CyvoTo.替换.UT转汉字(CyvoTo.EXIF.Img.读PNG(图片路径))
                 Dim N As New 单元
                 ' Without embedded text, N stays a new 单元.
                 If 图片信息.Trim <> "" Then N = Newtonsoft.Json.JsonConvert.DeserializeObject(Of 单元)(图片信息)
-                DirectCast(数据.卡片, HanYin).笔势 = DirectCast(N.卡片, HanYin).笔势
-                DirectCast(数据.卡片, HanYin).笔势.字号 = N.字号
-                DirectCast(数据.卡片, HanYin).笔势.图像 = CyvoTo.寻址.相对地址(图片路径)
-                DirectCast(数据.卡片, HanYin).笔势.汉字 = DirectCast(N.卡片, HanYin).汉字
+                数据.卡片.笔势 = N.卡片.笔势
+                数据.卡片.笔势.字号 = N.字号
+                数据.卡片.笔势.图像 = CyvoTo.寻址.相对地址(图片路径)
+                数据.卡片.笔势.汉字 = N.卡片.汉字
 
                 ' Records whether the mark was picked in stroke mode, since the folder differs.
-                DirectCast(数据.卡片, HanYin).笔势.笔划 = IIf(数据.状态 = 内容类型.笔画, True, False)
+                数据.卡片.笔势.笔划 = IIf(数据.状态 = 内容类型.笔画, True, False)
 
                 ' 来源编号 goes back with the whole serialized 单元 so the requester can tell which cell
                 ' asked.
@@ -619,7 +619,7 @@ Class 笔势设置器
         数据.背景颜色 = 颜色.透明笔刷
 
 
-        DirectCast(数据.卡片, HanYin).笔顺.落笔 = 100
+        数据.卡片.笔顺.落笔 = 100
         主.M = 数据
         主.M.线框 = 10
         主.SetT()
@@ -634,7 +634,7 @@ Class 笔势设置器
 
     Public Sub 新建()
         With 数据
-            DirectCast(.卡片, HanYin).汉字 = 当前文字.默认
+            .卡片.汉字 = 当前文字.默认
             .位移 = New Thickness(0)
         End With
         载入()
@@ -643,7 +643,7 @@ Class 笔势设置器
 
     Public Sub 新字(字 As String)
         ' The old character's marks are cleared before the switch, so 新建 starts without them.
-        DirectCast(数据.卡片, HanYin).笔势.笔势库.Clear()
+        数据.卡片.笔势.笔势库.Clear()
         If 字 = "" Then 字 = " "
         当前文字.默认 = 字.Trim
         GetZi()
@@ -658,8 +658,8 @@ Class 笔势设置器
 
             ' Each stored BS is wrapped in a new 笔势 that shares the same object, so edits go
             ' straight into the card data.
-            For i As Integer = 0 To DirectCast(数据.卡片, HanYin).笔势.笔势库.Count - 1
-                Dim N As New 笔势() With {.BS = DirectCast(数据.卡片, HanYin).笔势.笔势库(i)}
+            For i As Integer = 0 To 数据.卡片.笔势.笔势库.Count - 1
+                Dim N As New 笔势() With {.BS = 数据.卡片.笔势.笔势库(i)}
                 笔势组.Add(N)
                 笔势区.Children.Add(N)
                 刷新列表()
@@ -670,8 +670,8 @@ Class 笔势设置器
         End Try
 
         ' The last stored mark becomes the selected one.
-        If DirectCast(数据.卡片, HanYin).笔势.笔势库.Count > 0 Then
-            编号 = DirectCast(数据.卡片, HanYin).笔势.笔势库.Last.编号
+        If 数据.卡片.笔势.笔势库.Count > 0 Then
+            编号 = 数据.卡片.笔势.笔势库.Last.编号
 
             当前(编号)
         End If
@@ -704,7 +704,7 @@ Class 笔势设置器
                 If CyvoTo.mFont.Name(Z.字体) = "手写字" Then
 
 
-                    Dim XH As Long = CyvoTo.替换.手写入址(0, DirectCast(主.M.卡片, HanYin).汉字, 0)
+                    Dim XH As Long = CyvoTo.替换.手写入址(0, 主.M.卡片.汉字, 0)
 
                     手选.大编号 = XH
 
@@ -731,7 +731,7 @@ Class 笔势设置器
                     End If
                 Case Else
                     ' Reloads only when the text really changed and is not empty.
-                    If DirectCast(数据.卡片, HanYin).汉字 <> 内容 AndAlso 内容 <> "" Then
+                    If 数据.卡片.汉字 <> 内容 AndAlso 内容 <> "" Then
                         Trace.WriteLine("内容==========" & 内容)
                         新建()
 
@@ -984,7 +984,7 @@ Class 笔势设置器
                 编号 = B1.BS.编号
                 AddHandler B1.返回新建, AddressOf B1_返回新建
                 笔势组.Add(B1)
-                DirectCast(数据.卡片, HanYin).笔势.笔势库.Add(B1.BS)
+                数据.卡片.笔势.笔势库.Add(B1.BS)
                 笔势区.Children.Add(B1)
                 刷新列表()
                 当前(编号)

@@ -30,7 +30,7 @@ Public Class 组词选择器
         Next
         Me.Input.Text = Shici
         Dim data As New Dbconn
-        Dim l As List(Of CyvoTo.Card.Zu) = data.GetCi("组词选择器>>>>>SetCi", CType(卡, CyvoTo.HanYin).汉字, -1, 0)
+        Dim l As List(Of CyvoTo.Card.Zu) = data.GetCi("组词选择器>>>>>SetCi", 卡.汉字, -1, 0)
 
         For i = 0 To l.Count - 1
             Dim c As New CheckBox

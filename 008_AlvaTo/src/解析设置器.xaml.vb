@@ -427,9 +427,9 @@ Public Class 解析设置器
         Else
             主字.IsReadOnly = True
         End If
-        CType(解.单元.卡片, HanYin).解析.数据 = ""
-        If CType(解.单元.卡片, HanYin).汉字 = "" Then
-            CType(解.单元.卡片, HanYin).汉字 = (汉字)
+        解.单元.卡片.解析.数据 = ""
+        If 解.单元.卡片.汉字 = "" Then
+            解.单元.卡片.汉字 = (汉字)
         End If
         主.M = 解.单元
         主.SetT()
@@ -445,7 +445,7 @@ Public Class 解析设置器
     ''' </summary>
     Private Sub 背格()
         背.M = 模板.新单(解.单元)
-        Dim M As HanYin = CType(背.M.卡片, HanYin)
+        Dim M As HanYin = 背.M.卡片
         M.汉字 = Chr(32)
         背.M.底格 = New DLineS With {.Name = "回字格"}
         M.汉字 = ""
@@ -472,7 +472,7 @@ Public Class 解析设置器
         Next
         系统字体()
         主颜色.SelectedIndex = 总色.FindIndex(Function(x) x.名称 = "朱砂")
-        主字.Text = CType(解.单元.卡片, HanYin).汉字
+        主字.Text = 解.单元.卡片.汉字
         属性.M = 解.单元
         属性.设置()
     End Sub
@@ -666,15 +666,15 @@ Public Class 解析设置器
         Dim fi As New Ford
         Dim Path As String = fi.GetAs(AppDomain.CurrentDomain.BaseDirectory & "Img", "图片文件 (*.png)|*.png|图片文件 (*.jpg)|*.jpg|图片文件 (*.jpeg)|*.jpeg")
         If Path = "" Then Return
-        CType(解.单元.卡片, HanYin).图片 = Path
-        CType(解.单元.卡片, HanYin).解析.图像 = Path
+        解.单元.卡片.图片 = Path
+        解.单元.卡片.解析.图像 = Path
         解.单元.状态 = 模板.内容类型.汉字图片
         主.M = 解.单元
         主.SetCon("")
     End Sub
 
     Private Sub 手写_Click(sender As Object, e As RoutedEventArgs)
-        Dim L = 替换.手写入址(0, CType(主.M.卡片, HanYin).汉字, 0)
+        Dim L = 替换.手写入址(0, 主.M.卡片.汉字, 0)
         手选.大编号 = L
         手选.事件 = 手写字选择器.版本.新版210522
         手选.ShowDialog()
@@ -695,8 +695,8 @@ Public Class 解析设置器
         Dim S = 内容.信息
         Try
             Dim MM As Card = JsonConvert.DeserializeObject(Of Card)(S)
-            CType(解.单元.卡片, HanYin).手写.图像 = CType(MM, HanYin).手写.图像
-            CType(解.单元.卡片, HanYin).手写.矢量 = CType(MM, HanYin).手写.矢量
+            解.单元.卡片.手写.图像 = MM.手写.图像
+            解.单元.卡片.手写.矢量 = MM.手写.矢量
             解.单元.状态 = 模板.内容类型.汉字手写
             设置文本()
         Catch ex As Exception
@@ -735,7 +735,7 @@ Public Class 解析设置器
         曲组.ForEach(Sub(x) x.关键点(False))
         ' Analyses live in Fonts\解析字\<character>\, or under the stroke name when the unit is in
         ' stroke state. GetZi and PD_指令 build the same path.
-        Dim dirPath As String = AppDomain.CurrentDomain.BaseDirectory + "Fonts\解析字\" & IIf(解.单元.状态 = 模板.内容类型.汉字笔画, 替换.汉字转笔画(CType(解.单元.卡片, HanYin).汉字), CType(解.单元.卡片, HanYin).汉字) & "\"
+        Dim dirPath As String = AppDomain.CurrentDomain.BaseDirectory + "Fonts\解析字\" & IIf(解.单元.状态 = 模板.内容类型.汉字笔画, 替换.汉字转笔画(解.单元.卡片.汉字), 解.单元.卡片.汉字) & "\"
         Dim fi As New Ford
         fi.BulidMoreFord(dirPath)
 
@@ -762,9 +762,9 @@ Public Class 解析设置器
             If IsNothing(Wbox) Then Return
             Dim fi As New Ford
             Wbox.Children.Clear()
-            If CType(解.单元.卡片, HanYin).汉字 <> "" Then
-                汉字 = CType(解.单元.卡片, HanYin).汉字
-                Dim dir As String = AppDomain.CurrentDomain.BaseDirectory + "Fonts\解析字\" & IIf(解.单元.状态 = 模板.内容类型.汉字笔画, 替换.汉字转笔画(CType(解.单元.卡片, HanYin).汉字), CType(解.单元.卡片, HanYin).汉字)
+            If 解.单元.卡片.汉字 <> "" Then
+                汉字 = 解.单元.卡片.汉字
+                Dim dir As String = AppDomain.CurrentDomain.BaseDirectory + "Fonts\解析字\" & IIf(解.单元.状态 = 模板.内容类型.汉字笔画, 替换.汉字转笔画(解.单元.卡片.汉字), 解.单元.卡片.汉字)
                 fi.BulidMoreFord(dir)
                 Dim DL = fi.GetAllFF(dir, True)
                 Dim index As Integer = 0
@@ -799,9 +799,9 @@ Public Class 解析设置器
                         DD.M.底格 = New DLineS() With {.Name = "方格"}
                         DD.M.边框 = New Thickness(1)
                         DD.M.状态 = 模板.内容类型.汉字图片
-                        CType(DD.M.卡片, HanYin).图片 = 文件.FullName
-                        CType(DD.M.卡片, HanYin).解析.图像 = 文件.FullName
-                        CType(DD.M.卡片, HanYin).解析.数据 = ""
+                        DD.M.卡片.图片 = 文件.FullName
+                        DD.M.卡片.解析.图像 = 文件.FullName
+                        DD.M.卡片.解析.数据 = ""
                         DD.SetCon()
                         DD.SetSize()
                         DD.SetBD()
@@ -826,7 +826,7 @@ Public Class 解析设置器
                 .底格 = New DLineS() With {.Name = "方格"}
                 .字号 = 45
                 .字体 = 模板.字体库.M图标
-                CType(.卡片, HanYin).汉字 = 替换.图标输入("F055")
+                .卡片.汉字 = 替换.图标输入("F055")
                 .边框 = New Thickness(1)
             End With
 
@@ -848,7 +848,7 @@ Public Class 解析设置器
             Case 模板.操作类型.删除字卡, 模板.操作类型.删除 ' 删除 is what a tile's frame delete (ED_Drag.DelBtn) sends.
                 Dim M As New 寻址.解析
                 M.字序 = CInt(I)
-                M.汉字 = IIf(解.单元.状态 = 模板.内容类型.汉字笔画, 替换.汉字转笔画(CType(解.单元.卡片, HanYin).汉字), CType(解.单元.卡片, HanYin).汉字)
+                M.汉字 = IIf(解.单元.状态 = 模板.内容类型.汉字笔画, 替换.汉字转笔画(解.单元.卡片.汉字), 解.单元.卡片.汉字)
                 Dim R = Msg.询问("是否要删除该解析数据?", 200, Nothing, 14)
                 If R = False Then Return
 
@@ -868,7 +868,7 @@ Public Class 解析设置器
             Case 模板.操作类型.读取条目
                 Try
                     Dim F = CStr(I) + ".Png"
-                    Dim PATH As String = AppDomain.CurrentDomain.BaseDirectory + "Fonts\解析字\" & IIf(解.单元.状态 = 模板.内容类型.汉字笔画, 替换.汉字转笔画(CType(解.单元.卡片, HanYin).汉字), CType(解.单元.卡片, HanYin).汉字) & "\" & F
+                    Dim PATH As String = AppDomain.CurrentDomain.BaseDirectory + "Fonts\解析字\" & IIf(解.单元.状态 = 模板.内容类型.汉字笔画, 替换.汉字转笔画(解.单元.卡片.汉字), 解.单元.卡片.汉字) & "\" & F
                     Dim DD = EXIF.Img.读PNG(PATH)
                     If DD <> "" Then
                         ' An empty "{}" payload means the file carries no analysis. It is deleted
@@ -893,7 +893,7 @@ Public Class 解析设置器
             ' closed. 有底字 is what a tile's 使用此解析数据 button (ED_Drag.左按钮) sends.
             Case 模板.操作类型.确认解析, 模板.操作类型.使用解析, 模板.操作类型.有底字
                 Dim F = CStr(I) + ".Png"
-                Dim PATH As String = AppDomain.CurrentDomain.BaseDirectory + "Fonts\解析字\" & IIf(解.单元.状态 = 模板.内容类型.汉字笔画, 替换.汉字转笔画(CType(解.单元.卡片, HanYin).汉字), CType(解.单元.卡片, HanYin).汉字) & "\" & F
+                Dim PATH As String = AppDomain.CurrentDomain.BaseDirectory + "Fonts\解析字\" & IIf(解.单元.状态 = 模板.内容类型.汉字笔画, 替换.汉字转笔画(解.单元.卡片.汉字), 解.单元.卡片.汉字) & "\" & F
                 Dim DD = EXIF.Img.读PNG(PATH)
                 If DD <> "" Then
                     If DD = "{}" Then
@@ -902,9 +902,9 @@ Public Class 解析设置器
                     Else
                         Dim MD = 替换.UT转汉字(DD)
                         Trace.WriteLine("明文：：：：：" + MD)
-                        CType(解.单元.卡片, HanYin).解析.数据 = MD
-                        CType(解.单元.卡片, HanYin).图片 = PATH
-                        CType(解.单元.卡片, HanYin).解析.图像 = PATH
+                        解.单元.卡片.解析.数据 = MD
+                        解.单元.卡片.图片 = PATH
+                        解.单元.卡片.解析.图像 = PATH
                         Dim JSON = JsonConvert.DeserializeObject(Of 解析字)(MD)
                         解.矢量 = JSON.矢量
                         Trace.WriteLine(1)
@@ -1010,7 +1010,7 @@ Public Class 解析设置器
     Public Sub 新建()
         解.矢量.Clear()
         Dim M = 解.单元
-        CType(M.卡片, HanYin).汉字 = (主字.Text.Trim)
+        M.卡片.汉字 = (主字.Text.Trim)
         M.字号 = 900
         M.位移 = New Thickness(0)
         载入()
@@ -1077,7 +1077,7 @@ Public Class 解析设置器
 
     Private Sub UL_返回指令(指令 As 模板.单元事件, 内容 As 模板.事件内容)
         Dim DWB = JsonConvert.DeserializeObject(Of 模板.单元)(内容.信息)
-        主字.Text = CType(DWB.卡片, HanYin).汉字
+        主字.Text = DWB.卡片.汉字
     End Sub
 
     ''' <summary>

@@ -39,7 +39,7 @@ Partial Public Class 造句输入器
     Private Sub SetJu()
         ' 卡 must hold a HanYin; the property setter calls this, so assigning another card type
         ' fails here.
-        Input.Text = CType(卡, CyvoTo.HanYin).造句
+        Input.Text = 卡.造句
     End Sub
     ''' <summary>
     ''' Cancelling the close keeps this instance alive so it can be shown again; the dialog is only
@@ -54,7 +54,7 @@ Partial Public Class 造句输入器
         Hide()
         Dim ci As String = Input.Text
         Trace.WriteLine(CyvoTo.Tlog.类名 & ci)
-        CType(卡, CyvoTo.HanYin).造句 = ci
+        卡.造句 = ci
         ' Listeners get the same card object that was just edited, plus 编号 and 序号 unchanged.
         RaiseEvent ReCard(卡, 编号, 序号)
     End Sub

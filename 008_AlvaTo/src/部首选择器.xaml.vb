@@ -82,7 +82,7 @@ Public Class 部首选择器
         S.SetCon("")
         S.SetSize(False)
         S.SetBD()
-        If CType(S.M.卡片, HanYin).偏旁.自带 = False Then
+        If S.M.卡片.偏旁.自带 = False Then
             手写部首库.Add(S)
         End If
         Mbox.Children.Add(S)
@@ -92,8 +92,8 @@ Public Class 部首选择器
         Dim A As 事件内容 = New RalnoLio.模板.事件内容
         ' The radical is copied onto the current card, and a stroke also as its character, which
         ' stroke cells draw; both cards must be HanYin or the cast throws.
-        CType(卡片, HanYin).部首 = CType(D.M.卡片, HanYin).部首
-        If 类 = 内容类型.单笔拆解 Then CType(卡片, HanYin).汉字 = CType(D.M.卡片, HanYin).汉字
+        卡片.部首 = D.M.卡片.部首
+        If 类 = 内容类型.单笔拆解 Then 卡片.汉字 = D.M.卡片.汉字
         A.信息 = JsonConvert.SerializeObject(卡片)
         A.编号 = 编号
         A.序号 = 序号
