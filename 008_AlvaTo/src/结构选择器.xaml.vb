@@ -41,7 +41,7 @@ Public Class 结构选择器
             For Each Rb As RadioButton In Rbox.Children
                 ' The first button whose caption contains the current structure gets checked, and
                 ' any exception leaves the selection unchanged.
-                If Rb.Content.ToString.Trim.IndexOf(卡片.结构.ToString.ToString) >= 0 Then
+                If Rb.Content.ToString.Trim.IndexOf(卡片.结构) >= 0 Then
                     Rb.IsChecked = True
                     Exit For
                 End If
