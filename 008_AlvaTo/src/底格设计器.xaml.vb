@@ -241,8 +241,7 @@ Public Class 底格设计器
 
     End Sub
     Private Sub PathShow(p As String)
-        Dim C As String = p
-        CyvoTo.EXIF.Img.写PNG(NowPath, C)
+        CyvoTo.EXIF.Img.写PNG(NowPath, p)
         GetDF()
 
     End Sub

@@ -243,8 +243,7 @@ Public Class 矢量画
             ' Acos returns NaN instead of throwing when rounding pushes the ratio just outside
             ' -1..1, so the Catch does not cover that case. For vertex (0,0), arms (1,0) and
             ' (0,1), the result is 90.
-            Dim Z = Math.Acos(numerator / denominator) * 180 / 3.1415926535897
-            Return Z
+            Return Math.Acos(numerator / denominator) * 180 / 3.1415926535897
         Catch ex As Exception
             Return 0
         End Try
