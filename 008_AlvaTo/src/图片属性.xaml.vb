@@ -55,7 +55,7 @@ Public Class 图片属性
 
         ' Mode 1 keeps a separate region per page. It uses the entry for page 总页.当前 and falls back to
         ' the shared region when that page has none.
-        If 图.扩展.模式 = 1 Then
+        If 图.扩展.模式 = 模板.页码扩展.内容模式.单独 Then
             Dim ZL As Integer = 图.扩展.补充.FindIndex(Function(x As 模板.页码扩展.补充页) x.页码 = 图.扩展.总页.当前)
             If ZL >= 0 Then
                 DW_区域 = 图.扩展.补充(ZL).区域
@@ -85,7 +85,7 @@ Public Class 图片属性
     ''' </summary>
     Private Sub 更新图源(路径 As String)
         Dim DW_图片 As System.Drawing.Image = 文件.图片(路径)
-        If 图.扩展.模式 = 1 Then
+        If 图.扩展.模式 = 模板.页码扩展.内容模式.单独 Then
             Dim DW_补充页 As New 模板.页码扩展.补充页
             ' In mode 1 the entry is keyed on 总页.当前, the same page that reads look entries up by.
             DW_补充页.页码 = 图.扩展.总页.当前
@@ -217,7 +217,7 @@ Public Class 图片属性
         Dim 展开页 As Integer = -1
         ' The per-page source is read only when 模块 is False and the mode is per-page.
         If 模块 = False Then
-            If 图.扩展.模式 = 1 Then
+            If 图.扩展.模式 = 模板.页码扩展.内容模式.单独 Then
                 展开页 = 图.扩展.补充.FindIndex(Function(x As 模板.页码扩展.补充页) x.页码 = 图.扩展.总页.当前)
                 If 展开页 >= 0 Then
                     Path = 图.扩展.补充(展开页).图源
@@ -231,9 +231,9 @@ Public Class 图片属性
     Private Sub 内容模式_返回指令(指令 As String)
         Select Case 指令
             Case "统一"
-                图.扩展.模式 = 0
+                图.扩展.模式 = 模板.页码扩展.内容模式.统一
             Case "独自"
-                图.扩展.模式 = 1
+                图.扩展.模式 = 模板.页码扩展.内容模式.单独
         End Select
         返回("内容模式")
     End Sub
@@ -242,7 +242,7 @@ Public Class 图片属性
     Private Sub 图形区域_返回边框(四 As Thickness)
         ' In mode 1, when the page has no entry, the region is not stored, but the change is still
         ' reported.
-        If 图.扩展.模式 = 1 Then
+        If 图.扩展.模式 = 模板.页码扩展.内容模式.单独 Then
             Dim ZL As Integer = 图.扩展.补充.FindIndex(Function(x As 模板.页码扩展.补充页) x.页码 = 图.扩展.总页.当前)
             If ZL >= 0 Then
                 图.扩展.补充(ZL).区域 = New Rect With {.X = 四.Left, .Y = 四.Top, .Width = 四.Right, .Height = 四.Bottom}
