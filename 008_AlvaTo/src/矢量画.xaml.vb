@@ -121,7 +121,6 @@ Public Class 矢量画
 
         Dim px1 = New Point(arrowX1, arrowY1)
         Dim px2 = New Point(arrowX2, arrowY2)
-        Dim points() As Point = {点一, 点二, px1, px2, 点二}
 
         Dim Str As String = "M " & 点一.X & "," & 点一.Y &
 "L" & 点二.X & "," & 点二.Y &
@@ -244,8 +243,7 @@ Public Class 矢量画
             ' Acos returns NaN instead of throwing when rounding pushes the ratio just outside
             ' -1..1, so the Catch does not cover that case. For vertex (0,0), arms (1,0) and
             ' (0,1), the result is 90.
-            Dim Z = Math.Acos(numerator / denominator) * 180 / 3.1415926535897
-            Return Z
+            Return Math.Acos(numerator / denominator) * 180 / 3.1415926535897
         Catch ex As Exception
             Return 0
         End Try
