@@ -15,12 +15,12 @@ Module Cfg
         Using Md5Hash As System.Security.Cryptography.MD5CryptoServiceProvider = New System.Security.Cryptography.MD5CryptoServiceProvider
             System.IO.File.Copy(filePath, filePath & Convert.ToString("e"))
             Try
-            Using fs As New System.IO.FileStream(filePath & Convert.ToString("e"), System.IO.FileMode.Open)
-                Dim btData As Byte() = Md5Hash.ComputeHash(fs)
-                For i As Integer = 0 To btData.Length - 1
-                    strb.Append(btData(i).ToString("x2"))
-                Next
-            End Using
+                Using fs As New System.IO.FileStream(filePath & Convert.ToString("e"), System.IO.FileMode.Open)
+                    Dim btData As Byte() = Md5Hash.ComputeHash(fs)
+                    For i As Integer = 0 To btData.Length - 1
+                        strb.Append(btData(i).ToString("x2"))
+                    Next
+                End Using
             Finally
                 System.IO.File.Delete(filePath & Convert.ToString("e"))
             End Try
