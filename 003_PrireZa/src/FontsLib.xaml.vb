@@ -21,14 +21,14 @@ Public Class FontsLib
             If nameText.ContainsKey(System.Windows.Markup.XmlLanguage.GetLanguage("zh-cn")) Then
                 Dim sourceFontName As String = Nothing
                 If nameText.TryGetValue(System.Windows.Markup.XmlLanguage.GetLanguage("zh-cn"), sourceFontName) Then
-                    DirectCast(SysFont, ComboBox).Items.Add(sourceFontName)
+                    SysFont.Items.Add(sourceFontName)
                     MyFlib.Add(New MyFont With {.Name = sourceFontName, .Font = f})
                 End If
             End If
         Next
         '加载大小
         For i = 24 To 220 Step 2
-            DirectCast(FontSize, ComboBox).Items.Add(i)
+            FontSize.Items.Add(i)
         Next
     End Sub
 
@@ -36,7 +36,7 @@ Public Class FontsLib
         ' Each listed name was added together with a MyFont, so Find matches; on duplicate names
         ' the first wins.
         FontShow.FontFamily = MyFlib.Find(Function(x) As Boolean
-                                              If x.Name = DirectCast(SysFont, ComboBox).SelectedValue Then Return True Else Return False
+                                              If x.Name = SysFont.SelectedValue Then Return True Else Return False
                                           End Function).Font
 
         RaiseEvent ReFont(FontShow.FontFamily)

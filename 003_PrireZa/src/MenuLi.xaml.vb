@@ -32,7 +32,7 @@ Partial Public Class MenuLi
         Dim Par = Split(L, ",")
         ' An empty item or any other prefix adds nothing.
         For i = 0 To UBound(Par)
-            Dim Tp = CStr(Par(i))
+            Dim Tp = Par(i)
             Select Case Left(Tp, 2)
                 Case "R_"
                     Dim t As String = Right(Tp, Len(Tp) - 2)
