@@ -791,7 +791,7 @@ Public Class ScrollBox
 
             Next
         Catch ex As Exception
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
         End Try
     End Sub
     Public Sub ModiBg()
@@ -806,7 +806,7 @@ Public Class ScrollBox
 
             Next
         Catch ex As Exception
-            Trace.Write(ex.Message.ToString)
+            Trace.Write(ex.Message)
         End Try
     End Sub
     Public Sub ModiPcount(ByVal n As Integer)
@@ -819,7 +819,7 @@ Public Class ScrollBox
 
             Next
         Catch ex As Exception
-            Trace.Write(ex.Message.ToString)
+            Trace.Write(ex.Message)
         End Try
     End Sub
     ''' <summary>
@@ -989,7 +989,7 @@ Public Class ScrollBox
             RaiseEvent RePrint("Over", "")
 
         Catch ex As Exception
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
         End Try
 
     End Sub

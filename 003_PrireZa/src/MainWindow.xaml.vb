@@ -447,7 +447,7 @@ Public Class MainWindow
                 FileTypeRegister.RegisterFileType(info)
             End If
         Catch ex As Exception
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
         End Try
 
 
@@ -647,7 +647,7 @@ End If
         sf.RestoreDirectory = True
         If (sf.ShowDialog) Then
 
-            Dim path = sf.FileName.ToString
+            Dim path = sf.FileName
             Dim j As New MyJson
             j.Obj = Com.NewP
             j.Path = path
@@ -668,7 +668,7 @@ End If
                 Index_ReAction("Open")
             End If
         Catch ex As Exception
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
         End Try
     End Sub
     Private Sub Open_Click(sender As Object, e As RoutedEventArgs)

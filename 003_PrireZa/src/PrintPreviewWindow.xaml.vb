@@ -45,7 +45,7 @@ Partial Public Class PrintPreviewWindow
                 renderer.Render(doc, data)
             End If
         Catch ex As Exception
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
         End Try
         Return doc
     End Function

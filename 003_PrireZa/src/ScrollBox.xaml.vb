@@ -819,7 +819,7 @@ Public Class ScrollBox
                 End If
             Next
         Catch ex As Exception
-            Trace.Write(ex.Message.ToString)
+            Trace.Write(ex.Message)
         End Try
     End Sub
     Public Sub ModiPcount(ByVal n As Integer)
@@ -830,7 +830,7 @@ Public Class ScrollBox
                 End If
             Next
         Catch ex As Exception
-            Trace.Write(ex.Message.ToString)
+            Trace.Write(ex.Message)
         End Try
     End Sub
     ''' <summary>
@@ -1050,7 +1050,7 @@ Public Class ScrollBox
                 End If
                 RaiseEvent RePrint("Over", "")
             Catch ex As Exception
-                MsgBox(ex.Message.ToString)
+                MsgBox(ex.Message)
             End Try
         Else
             MsgBox("非公众号绑定用户，将不再提供字帖打印及图片保存功能，请体谅，谢谢合作")
