@@ -2,7 +2,7 @@ Imports CyvoTo
 
 Module Com
 
-    Public IS0A4 As System.Printing.PageMediaSize = printing.LocalPrintServer.GetDefaultPrintQueue.GetPrintCapabilities.PageMediaSizeCapability.FirstOrDefault(Function(x) x.PageMediaSizeName.HasValue AndAlso x.PageMediaSizeName.Value = 8)
+    Public IS0A4 As System.Printing.PageMediaSize = printing.LocalPrintServer.GetDefaultPrintQueue.GetPrintCapabilities.PageMediaSizeCapability.FirstOrDefault(Function(x) x.PageMediaSizeName.HasValue AndAlso x.PageMediaSizeName.Value = Printing.PageMediaSizeName.ISOA4)
 #Region "Public"
     Public IsEveing As Boolean = False
     Public CheckF As String = New MyDes().decrypt("VpLfPZx6vgJtmlUm+K4XHQ28s7IXvsWZ")
