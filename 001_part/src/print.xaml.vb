@@ -24,13 +24,11 @@ Partial Public Class PrintWindow
 #End Region
 
     Private Sub Print_Click(sender As Object, e As RoutedEventArgs)
-        Dim Pc As Int32 = PrintPn.SelectedIndex
-        RaiseEvent ReAct("Print", Pc)
+        RaiseEvent ReAct("Print", PrintPn.SelectedIndex)
     End Sub
 
     Private Sub PrintView_Click(sender As Object, e As RoutedEventArgs)
-        Dim Pc As Int32 = PrintPn.SelectedIndex
-        RaiseEvent ReAct("save", Pc)
+        RaiseEvent ReAct("save", PrintPn.SelectedIndex)
     End Sub
 
     Private Sub Print_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing

@@ -443,7 +443,6 @@ Public Class MainWindow
                 info.ExePath = AppDomain.CurrentDomain.BaseDirectory + AppDomain.CurrentDomain.FriendlyName
                 info.ExtendName = ".ezt"
                 info.IconPath = AppDomain.CurrentDomain.BaseDirectory + "Ezt.ico"
-                Dim registerobj As New FileTypeRegister
                 FileTypeRegister.RegisterFileType(info)
             End If
         Catch ex As Exception
