@@ -179,10 +179,10 @@ Public Class Ford
         Dim sb As StringBuilder = New StringBuilder
         Using md5Hash As MD5CryptoServiceProvider = New MD5CryptoServiceProvider()
             ' The copy is named filePath + "e". File.Copy throws if that name already exists.
-            File.Copy(filePath, filePath + Convert.ToString("e"))
+            File.Copy(filePath, filePath + "e")
             Try
 
-            Using fs As FileStream = New FileStream(filePath + Convert.ToString("e"), FileMode.Open)
+            Using fs As FileStream = New FileStream(filePath + "e", FileMode.Open)
                 Dim arrbytHashValue() As Byte = md5Hash.ComputeHash(fs)
 
                 For i As Integer = 0 To arrbytHashValue.Length - 1
@@ -193,7 +193,7 @@ Public Class Ford
             End Using
 
             Finally
-                File.Delete(filePath + Convert.ToString("e"))
+                File.Delete(filePath + "e")
             End Try
         End Using
 

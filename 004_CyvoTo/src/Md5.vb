@@ -99,16 +99,16 @@ Public Class Md5
 
         Dim CalculateHash As StringBuilder = New StringBuilder()
         Using md5Provider As System.Security.Cryptography.MD5CryptoServiceProvider = New System.Security.Cryptography.MD5CryptoServiceProvider()
-            File.Copy(filePath, filePath & Convert.ToString("e"))
+            File.Copy(filePath, filePath & "e")
             Try
-            Using fileStream As FileStream = New FileStream(filePath & Convert.ToString("e"), FileMode.Open)
+            Using fileStream As FileStream = New FileStream(filePath & "e", FileMode.Open)
                 Dim hash As Byte() = md5Provider.ComputeHash(fileStream)
                 For i As Int32 = 0 To hash.Length - 1
                     CalculateHash.Append(hash(i).ToString("x2"))
                 Next
             End Using
             Finally
-                File.Delete(filePath & Convert.ToString("e"))
+                File.Delete(filePath & "e")
             End Try
         End Using
         Return CalculateHash.ToString
