@@ -72,10 +72,10 @@ Public Class EXIF
                         If extName = "PNG" Then
                             Dim writer As InPlaceBitmapMetadataWriter = frame.CreateInPlaceBitmapMetadataWriter()
                             If writer.TrySave() Then
-                                writer.SetQuery("/Text/Description", CType(comments, Object))
+                                writer.SetQuery("/Text/Description", comments)
                             End If
                             Dim pngEncoder As BitmapEncoder = New PngBitmapEncoder()
-                            pngEncoder.Frames.Add(BitmapFrame.Create(CType(frame, BitmapSource), frame.Thumbnail, writer, frame.ColorContexts))
+                            pngEncoder.Frames.Add(BitmapFrame.Create(frame, frame.Thumbnail, writer, frame.ColorContexts))
                             Using fs As Stream = File.Open(imageFlePath, FileMode.Create, FileAccess.ReadWrite)
                                 ''保存图片
                                 pngEncoder.Save(fs)
@@ -83,11 +83,11 @@ Public Class EXIF
                         Else
                             Dim metadata As BitmapMetadata = TryCast(frame.Metadata.Clone(), BitmapMetadata)
                             If metadata IsNot Nothing Then
-                                metadata.SetQuery("/app1/ifd/exif:{uint=37510}", CType(comments, Object))
+                                metadata.SetQuery("/app1/ifd/exif:{uint=37510}", comments)
 
                                 Dim jpegEncoder As JpegBitmapEncoder = New JpegBitmapEncoder()
                                 '新建图片编码器
-                                jpegEncoder.Frames.Add(BitmapFrame.Create(CType(frame, BitmapSource), frame.Thumbnail, metadata, frame.ColorContexts))
+                                jpegEncoder.Frames.Add(BitmapFrame.Create(frame, frame.Thumbnail, metadata, frame.ColorContexts))
                                 Using fs As Stream = File.Open(imageFlePath, FileMode.Create, FileAccess.ReadWrite)
                                     ''保存图片
                                     jpegEncoder.Save(fs)
@@ -117,14 +117,14 @@ Public Class EXIF
             If frame IsNot Nothing Then
                 Dim metadata As BitmapMetadata = TryCast(frame.Metadata.Clone(), BitmapMetadata)
                 If metadata IsNot Nothing Then
-                    metadata.SetQuery("/Text/Description", CType(comments, Object))
+                    metadata.SetQuery("/Text/Description", comments)
 
                     Dim pngEncoder As PngBitmapEncoder = New PngBitmapEncoder()
 
                     '新建图片编码器
 
                     Dim savex As String = AppDomain.CurrentDomain.BaseDirectory & "123.png"
-                    pngEncoder.Frames.Add(BitmapFrame.Create(CType(frame, BitmapSource), frame.Thumbnail, metadata, frame.ColorContexts))
+                    pngEncoder.Frames.Add(BitmapFrame.Create(frame, frame.Thumbnail, metadata, frame.ColorContexts))
                     Using fs As Stream = File.Open(imageFlePath, FileMode.Create, FileAccess.ReadWrite)
                         ''保存图片
                         pngEncoder.Save(fs)
@@ -196,11 +196,11 @@ Public Class EXIF
                     Dim metadata As BitmapMetadata = TryCast(frame.Metadata.Clone(), BitmapMetadata)
                     If metadata IsNot Nothing Then
 
-                        metadata.SetQuery("/app1/ifd/exif:{uint=37510}", CType(comments, Object))
+                        metadata.SetQuery("/app1/ifd/exif:{uint=37510}", comments)
 
                         Dim jpegEncoder As JpegBitmapEncoder = New JpegBitmapEncoder()
                         '新建图片编码器
-                        jpegEncoder.Frames.Add(BitmapFrame.Create(CType(frame, BitmapSource), frame.Thumbnail, metadata, frame.ColorContexts))
+                        jpegEncoder.Frames.Add(BitmapFrame.Create(frame, frame.Thumbnail, metadata, frame.ColorContexts))
                         '输出到文件。
                         Using fs As Stream = File.Open(imageFlePath, FileMode.Create, FileAccess.ReadWrite)
                             ''保存图片
