@@ -52,7 +52,6 @@ Public Class UpDate
         End Try
     End Sub
     Private Sub myWebclient_DownloadProgressChanged(ByVal sender As Object, ByVal e As DownloadProgressChangedEventArgs)
-        Dim toFilesize As Double = e.TotalBytesToReceive
         m_lngDocSize = e.BytesReceived
         Dim fValue As Integer = e.ProgressPercentage
         RaiseEvent RePro(FileName, fValue)

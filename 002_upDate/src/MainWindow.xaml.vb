@@ -50,7 +50,6 @@ Public Class MainWindow
     End Sub
 
     Private Sub post_ReGet(ByVal s As String)
-        Dim md As New MFLI
         Dim ars = mJson.Ge(s)
         Dim FS = Ford.DownF(ars, AppDomain.CurrentDomain.BaseDirectory)
         StarUp(FS)

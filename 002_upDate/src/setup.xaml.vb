@@ -70,7 +70,6 @@ Public Class SetUp
         oT.Start()
     End Sub
     Private Sub post_ReGet(ByVal s As String)
-        Dim F As New MFLI
         Dim FL As List(Of String) = Ford.DownF(mJson.Ge(s), 安装位置)
         StarUp(FL)
     End Sub
