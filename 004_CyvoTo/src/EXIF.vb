@@ -39,7 +39,6 @@ Public Class EXIF
             Try
                 Dim srcBitmap As Image = Image.FromFile(p)
                 Dim item As PropertyItem = srcBitmap.GetPropertyItem(id)
-                Dim rawValue As Byte() = item.Value
                 Dim text As String = System.Text.Encoding.GetEncoding("ascii").GetString(item.Value)
                 srcBitmap.Dispose()
                 Return text
@@ -123,7 +122,6 @@ Public Class EXIF
 
                     '新建图片编码器
 
-                    Dim savex As String = AppDomain.CurrentDomain.BaseDirectory & "123.png"
                     pngEncoder.Frames.Add(BitmapFrame.Create(frame, frame.Thumbnail, metadata, frame.ColorContexts))
                     Using fs As Stream = File.Open(imageFlePath, FileMode.Create, FileAccess.ReadWrite)
                         ''保存图片

@@ -114,7 +114,6 @@ Public Class Text
         Try
             ' A missing file returns silently, and no RunOver is raised.
             If Not FordFn.blnFileExist(FileName) Then Exit Sub
-            Dim MyR As New 替换
             Dim sr As System.IO.StreamReader = New System.IO.StreamReader(FileName)
             Dim chars As String = ""
             Do

@@ -26,7 +26,6 @@ Public Class Unix
         Return newDate2
     End Function
     Public Shared Function NowToStr() As String
-        Dim stz = Now
         Dim strt As String = Format(Now, "yyyyMMddhhmmss")
         Return strt
     End Function

@@ -45,9 +45,7 @@ Public Class UpData
         myWebclient.DownloadFileAsync(New Uri(strURL), DiskPath)
     End Sub
     Private Sub MyWebclient_DownloadProgressChanged(ByVal sender As Object, ByVal e As System.Net.DownloadProgressChangedEventArgs)
-        Dim num1 As Double = CDbl(e.TotalBytesToReceive)
         m_lngDocSize = CLng(e.BytesReceived)
-        Dim bfVal As Integer = e.ProgressPercentage
 
     End Sub
     Private Sub myWebclient_DownloadFileCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)

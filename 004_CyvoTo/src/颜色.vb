@@ -276,7 +276,6 @@ Public Class 颜色
         Dim bytes(eptr - 1) As Byte
         System.Runtime.InteropServices.Marshal.Copy(ptr, bytes, 0, eptr)
         Dim bytes_len As Integer = bytes.Length
-        Dim rrr As Byte = CInt(255)
         For i As Integer = 0 To bytes_len - 1 Step 4
             Try
                 If bytes(i + 2) > 50 And bytes(i + 1) < 128 And bytes(i) < 128 Then
