@@ -45,7 +45,7 @@ Public Class UpData
         myWebclient.DownloadFileAsync(New Uri(strURL), DiskPath)
     End Sub
     Private Sub MyWebclient_DownloadProgressChanged(ByVal sender As Object, ByVal e As System.Net.DownloadProgressChangedEventArgs)
-        m_lngDocSize = CLng(e.BytesReceived)
+        m_lngDocSize = e.BytesReceived
 
     End Sub
     Private Sub myWebclient_DownloadFileCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)

@@ -153,13 +153,13 @@ Public Class 颜色
         ' The tolerance is fixed at 255, which is the largest possible difference. A pixel keeps
         ' its colour only when at least one channel differs from the target by the full 255, for
         ' example a target channel of 0 against a pixel channel of 255.
-        Dim ddd As Byte = CInt(255)
-        Dim r255 As Byte = CInt(R)
-        Dim g255 As Byte = CInt(G)
-        Dim b255 As Byte = CInt(B)
-        Dim rr255 As Byte = CInt(RR)
-        Dim gg255 As Byte = CInt(GG)
-        Dim bb255 As Byte = CInt(BB)
+        Dim ddd As Byte = 255
+        Dim r255 As Byte = R
+        Dim g255 As Byte = G
+        Dim b255 As Byte = B
+        Dim rr255 As Byte = RR
+        Dim gg255 As Byte = GG
+        Dim bb255 As Byte = BB
         ' GDI+ stores 32-bit pixels in memory as blue, green, red, then the fourth byte.
         For i As Integer = 0 To bytes_len - 1 Step 4
             Try
@@ -199,7 +199,7 @@ Public Class 颜色
             System.Runtime.InteropServices.Marshal.Copy(ptr, bytes, 0, eptr)
             Dim bytes_len As Integer = bytes.Length
             ' R is narrowed to Byte, so it must be 0 to 255.
-            Dim ddd As Byte = CInt(R)
+            Dim ddd As Byte = R
             Dim r255 As Byte = C.R
             Dim g255 As Byte = C.G
             Dim b255 As Byte = C.B
