@@ -153,7 +153,7 @@ Public Class 颜色
         ' The tolerance is fixed at 255, which is the largest possible difference. A pixel keeps
         ' its colour only when at least one channel differs from the target by the full 255, for
         ' example a target channel of 0 against a pixel channel of 255.
-        Dim ddd As Byte = 255
+        Dim 容差 As Byte = 255
         Dim r255 As Byte = R
         Dim g255 As Byte = G
         Dim b255 As Byte = B
@@ -163,7 +163,7 @@ Public Class 颜色
         ' GDI+ stores 32-bit pixels in memory as blue, green, red, then the fourth byte.
         For i As Integer = 0 To bytes_len - 1 Step 4
             Try
-                If 颜色.ABS(bytes(i), b255) < ddd AndAlso 颜色.ABS(bytes(i + 1), g255) < ddd AndAlso 颜色.ABS(bytes(i + 2), r255) < ddd Then
+                If 颜色.ABS(bytes(i), b255) < 容差 AndAlso 颜色.ABS(bytes(i + 1), g255) < 容差 AndAlso 颜色.ABS(bytes(i + 2), r255) < 容差 Then
                     bytes(i) = bb255
                     bytes(i + 1) = gg255
                     bytes(i + 2) = rr255
@@ -199,13 +199,13 @@ Public Class 颜色
             System.Runtime.InteropServices.Marshal.Copy(ptr, bytes, 0, eptr)
             Dim bytes_len As Integer = bytes.Length
             ' R is narrowed to Byte, so it must be 0 to 255.
-            Dim ddd As Byte = R
+            Dim 容差 As Byte = R
             Dim r255 As Byte = C.R
             Dim g255 As Byte = C.G
             Dim b255 As Byte = C.B
             For i As Integer = 0 To bytes_len - 1 Step 4
                 Try
-                    If 颜色.ABS(bytes(i), b255) < ddd AndAlso 颜色.ABS(bytes(i + 1), g255) < ddd AndAlso 颜色.ABS(bytes(i + 2), r255) < ddd Then
+                    If 颜色.ABS(bytes(i), b255) < 容差 AndAlso 颜色.ABS(bytes(i + 1), g255) < 容差 AndAlso 颜色.ABS(bytes(i + 2), r255) < 容差 Then
                         bytes(i) = b255
                         bytes(i + 1) = g255
                         bytes(i + 2) = r255
