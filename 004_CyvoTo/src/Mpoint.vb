@@ -26,8 +26,8 @@ Public Class Pimg
 
     Private Function CompareTo(obj As Object) As Integer Implements IComparable.CompareTo
         If TypeOf obj Is Pimg Then
-            Dim peerPerson As Pimg = TryCast(obj, Pimg)
-            Return Ni.CompareTo(peerPerson.Ni)
+            Dim other As Pimg = TryCast(obj, Pimg)
+            Return Ni.CompareTo(other.Ni)
         Else
             ' Nothing also fails the TypeOf test and lands here.
             Throw New ArgumentException("Object to compare to is not a Person object")
