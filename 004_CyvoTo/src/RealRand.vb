@@ -16,7 +16,7 @@ Public Class RealRand
     Dim diff As Long = CLng(maxExclusiveValue) - minValue
     ' Largest multiple of diff within UInteger. Draws at or above it are redrawn so Mod stays
     ' unbiased. For diff 10 this is 4294967290.
-    Dim upperBound = CLng((UInteger.MaxValue \ diff) * diff)
+    Dim upperBound = (UInteger.MaxValue \ diff) * diff
 
     Dim ui As UInteger
     Do
