@@ -33,8 +33,8 @@ Public Class Win32
         End Sub
 
         Public Sub New(ByVal pt As POINT)
-            X = Convert.ToInt32(pt.X)
-            Y = Convert.ToInt32(pt.Y)
+            X = pt.X
+            Y = pt.Y
         End Sub
     End Structure
 End Class
