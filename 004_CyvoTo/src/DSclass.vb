@@ -79,7 +79,7 @@ Public Class 矢量化2404
     Public Sub 剪裁()
         Try
             Try
-                矢量.公差 = Convert.ToDouble(公差)
+                矢量.公差 = 公差
             Catch ex As Exception
                 公差 = 矢量.公差
             End Try
@@ -110,7 +110,7 @@ Public Class 矢量化2404
             矢量.Clear()
             曲线.Clear()
             Try
-                矢量.公差 = Convert.ToDouble(公差)
+                矢量.公差 = 公差
             Catch ex As Exception
                 公差 = 矢量.公差
             End Try
@@ -137,7 +137,7 @@ Public Class 矢量化2404
         ' 公差 maps straight to the tracer; if conversion fails the property is reset from the
         ' tracer's value.
         Try
-            矢量.公差 = Convert.ToDouble(公差)
+            矢量.公差 = 公差
         Catch ex As Exception
             公差 = 矢量.公差
         End Try

@@ -38,7 +38,7 @@ Public Class 新矢量化
     Public Sub 剪裁()
         Try
 
-            turdsize = Convert.ToInt32(忽略)
+            turdsize = 忽略
             Try
                 alphamax = Convert.ToDouble(角阈)
             Catch
@@ -98,7 +98,7 @@ Public Class 新矢量化
     Public Sub 生成()
         RaiseEvent 返回提示("开始初始化操作")
 
-        turdsize = Convert.ToInt32(忽略)
+        turdsize = 忽略
 
         Try
             alphamax = Convert.ToDouble(角阈)
