@@ -10,23 +10,23 @@ Public Class Vector
     End Sub
 
     Sub New(ByVal L As Double, ByVal A As Double)
-        Dim myy As Double = Triangle.Cos(A) * L
-        Dim myx As Double = Triangle.Sin(A) * L
-        Epoint = New Mpoint((SPoint.X + myy), (SPoint.Y + myx))
+        Dim myx As Double = Triangle.Cos(A) * L
+        Dim myy As Double = Triangle.Sin(A) * L
+        Epoint = New Mpoint((SPoint.X + myx), (SPoint.Y + myy))
 
     End Sub
     Public Shared Function NPoint(ByVal s As Mpoint, ByVal L As Double, ByVal A As Double, Optional ByVal T As String = "A") As Mpoint
         Dim myx, myy As Double
         Select Case T
             Case "A"
-                myy = Triangle.Cos(A) * L
-                myx = Triangle.Sin(A) * L
+                myx = Triangle.Cos(A) * L
+                myy = Triangle.Sin(A) * L
             Case Else
-                myy = Math.Cos(A) * L
-                myx = Math.Sin(A) * L
+                myx = Math.Cos(A) * L
+                myy = Math.Sin(A) * L
         End Select
 
-        Return New Mpoint((s.X + myy), (s.Y + myx))
+        Return New Mpoint((s.X + myx), (s.Y + myy))
 
     End Function
 
