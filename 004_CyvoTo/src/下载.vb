@@ -15,10 +15,6 @@ Public Class 下载
     End Sub
 
     Private Sub myWebclient_DownloadProgressChanged(ByVal sender As Object, ByVal e As System.Net.DownloadProgressChangedEventArgs)
-        Dim X As Double
-        X = e.TotalBytesToReceive
-        Dim ReLong As Long
-        ReLong = e.BytesReceived
         Dim bfVal As Integer = e.ProgressPercentage
         RaiseEvent 已完成(本地, bfVal)
     End Sub
