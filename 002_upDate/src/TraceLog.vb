@@ -28,7 +28,7 @@ Public Class Tlog
         WriteLine(L)
     End Sub
     Public Shared Sub Msg(e As Exception, Optional msgFrom As String = "易字帖")
-        MsgBox(e.Message.ToString & vbCrLf & "更多详情请查看日志文件", , msgFrom)
+        MsgBox(e.Message & vbCrLf & "更多详情请查看日志文件", , msgFrom)
         WriteLine(e.ToString)
     End Sub
 End Class

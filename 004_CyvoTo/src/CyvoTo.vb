@@ -343,7 +343,7 @@ Public Class MyJson
             End If
             sff = a.ReadStrFn
         Catch ex As Exception
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
         End Try
         Return sff
     End Function

@@ -36,7 +36,7 @@ Public Class Encryptor
                 csStream.Write(bt, 0, bt.Length)
                 Return True
             Catch ex As Exception
-                MsgBox(ex.Message.ToString)
+                MsgBox(ex.Message)
                 Return False
             Finally
                 If (Not csStream Is Nothing) Then

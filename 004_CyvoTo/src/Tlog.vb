@@ -64,7 +64,7 @@ Public Class Tlog
 
             ' The message box blocks the calling thread until it is dismissed. The full exception
             ' is still written to the log afterwards.
-            MsgBox(e.Message.ToString & vbCrLf & "更多详情请查看日志文件", MsgBoxStyle.OkOnly, msgFrom)
+            MsgBox(e.Message & vbCrLf & "更多详情请查看日志文件", MsgBoxStyle.OkOnly, msgFrom)
             WriteLine(e.ToString)
         End If
 
