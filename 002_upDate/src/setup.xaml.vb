@@ -75,14 +75,14 @@ Public Class SetUp
     End Sub
     Private Sub StarUp(ByVal F As List(Of String))
         Try
-            Dim xp As New UpDate
-            AddHandler xp.RePro, AddressOf up_RePro
-            AddHandler xp.ReAct, AddressOf up_ReAct
-            xp.SoftMain = "易字帖.exe"
-            xp.Website = "http://api.updates.example/updata"
-            xp.Files = F
-            xp.BulidPath = 安装位置
-            xp.Run()
+            Dim up As New UpDate
+            AddHandler up.RePro, AddressOf up_RePro
+            AddHandler up.ReAct, AddressOf up_ReAct
+            up.SoftMain = "易字帖.exe"
+            up.Website = "http://api.updates.example/updata"
+            up.Files = F
+            up.BulidPath = 安装位置
+            up.Run()
         Catch ex As Exception
             Process.Start("易字帖.exe")
             End
