@@ -233,7 +233,7 @@ Public Class 数据
         Public Shared Function 提取(s As String) As String
             s = If(s, "")
             If s.StartsWith("(") OrElse s.StartsWith("{") OrElse s.StartsWith("[") OrElse s.StartsWith("muban") Then Return 替换.UT转汉字(s.TrimStart("("c))
-            Return New MyDes().decrypt(s, 0)
+            Return New MyDes().decrypt(s, MyDes.编码类型.默认)
         End Function
     End Class
 End Class
