@@ -134,7 +134,7 @@ Public Class 矢量化2404
         Catch ex As Exception
             角阈 = 矢量.角阈
         End Try
-        ' 公差 maps straight to the tracer; if conversion fails the property is reset from the
+        ' 公差 maps straight to the tracer; if setting it fails the property is reset from the
         ' tracer's value.
         Try
             矢量.公差 = 公差

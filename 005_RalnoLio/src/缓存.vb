@@ -3,7 +3,7 @@ Imports CyvoTo
 ''' <summary>
 ''' What the program keeps in memory once read: the dictionary cards (卡库), the readings of each
 ''' character (ReadHY) and the cards now being filled (NowHY), and the glyph data decoded from the Fonts
-''' folders, keyed by character (or image path for 手写库) with the time of last use.
+''' folders, keyed by character (or image path for 手写库, folder path for 解析库) with the time of last use.
 ''' </summary>
 Public Module 缓存
     Public 卡库 As New List(Of 卡)
