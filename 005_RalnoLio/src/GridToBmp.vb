@@ -17,43 +17,34 @@ Public Class GridToBmp
     Public Event Re(s As String)
     Public Sub RenderVisaulToBitmap(path As String, vsual As Grid, dpi As Integer)
         Using fs As FileStream = New FileStream(path, FileMode.Create)
-        Dim renderBitmap As RenderTargetBitmap = New RenderTargetBitmap(CInt(vsual.ActualWidth * dpi / getLogPiex()), CInt(vsual.ActualHeight * dpi / getLogPiex()), dpi, dpi, PixelFormats.Pbgra32)
-        renderBitmap.Render(vsual)
-        Dim pngImage As PngBitmapEncoder = New PngBitmapEncoder()
-        pngImage.Frames.Add(BitmapFrame.Create(renderBitmap))
-        pngImage.Save(fs)
-
-        fs.Close()
-        fs.Dispose()
+            Dim renderBitmap As RenderTargetBitmap = New RenderTargetBitmap(CInt(vsual.ActualWidth * dpi / getLogPiex()), CInt(vsual.ActualHeight * dpi / getLogPiex()), dpi, dpi, PixelFormats.Pbgra32)
+            renderBitmap.Render(vsual)
+            Dim pngImage As PngBitmapEncoder = New PngBitmapEncoder()
+            pngImage.Frames.Add(BitmapFrame.Create(renderBitmap))
+            pngImage.Save(fs)
         End Using
         ' Raised only after the stream is closed, so a listener can open the file straight away.
         RaiseEvent Re("over")
     End Sub
     Public Sub RenderVisaulToJpeg(path As String, vsual As Grid, dpi As Integer)
         Using fs As FileStream = New FileStream(path, FileMode.Create)
-        Dim logp As Single = getLogPiex()
-        ' The divisor is read once here and used for both dimensions.
-        Dim renderBitmap As RenderTargetBitmap = New RenderTargetBitmap(CInt(vsual.ActualWidth * dpi / logp), CInt(vsual.ActualHeight * dpi / logp), dpi, dpi, PixelFormats.Pbgra32)
-        renderBitmap.Render(vsual)
-        Dim pngImage As JpegBitmapEncoder = New JpegBitmapEncoder()
-        pngImage.Frames.Add(BitmapFrame.Create(renderBitmap))
-        pngImage.Save(fs)
-
-        fs.Close()
-        fs.Dispose()
+            Dim logp As Single = getLogPiex()
+            ' The divisor is read once here and used for both dimensions.
+            Dim renderBitmap As RenderTargetBitmap = New RenderTargetBitmap(CInt(vsual.ActualWidth * dpi / logp), CInt(vsual.ActualHeight * dpi / logp), dpi, dpi, PixelFormats.Pbgra32)
+            renderBitmap.Render(vsual)
+            Dim pngImage As JpegBitmapEncoder = New JpegBitmapEncoder()
+            pngImage.Frames.Add(BitmapFrame.Create(renderBitmap))
+            pngImage.Save(fs)
         End Using
         RaiseEvent Re("over")
     End Sub
     Public Function VisaulToBitmap(path As String, vsual As Grid, dpi As Integer) As Boolean
         Using fs As FileStream = New FileStream(path, FileMode.Create)
-        Dim renderBitmap As RenderTargetBitmap = New RenderTargetBitmap(CInt(vsual.ActualWidth * dpi / getLogPiex()), CInt(vsual.ActualHeight * dpi / getLogPiex()), dpi, dpi, PixelFormats.Pbgra32)
-        renderBitmap.Render(vsual)
-        Dim pngImage As PngBitmapEncoder = New PngBitmapEncoder()
-        pngImage.Frames.Add(BitmapFrame.Create(renderBitmap))
-        pngImage.Save(fs)
-
-        fs.Close()
-        fs.Dispose()
+            Dim renderBitmap As RenderTargetBitmap = New RenderTargetBitmap(CInt(vsual.ActualWidth * dpi / getLogPiex()), CInt(vsual.ActualHeight * dpi / getLogPiex()), dpi, dpi, PixelFormats.Pbgra32)
+            renderBitmap.Render(vsual)
+            Dim pngImage As PngBitmapEncoder = New PngBitmapEncoder()
+            pngImage.Frames.Add(BitmapFrame.Create(renderBitmap))
+            pngImage.Save(fs)
         End Using
         ' Always returns True. Any failure surfaces as an exception instead.
         Return True
