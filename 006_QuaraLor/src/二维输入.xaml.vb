@@ -293,7 +293,11 @@ Partial Public Class 二维输入
 
             三.X = CInt(参数X.Text)
             ' Only a linked mode changes Y, and a run nested in the Y handler leaves the typed Y.
-            If Not 改Y中 AndAlso (三.Z = 长宽比.等值 Or 三.Z = 长宽比.等比 Or 三.Z = 长宽比.小等) Then 参数Y.Text = 三.Y
+            If Not 改Y中 AndAlso (三.Z = 长宽比.等值 Or 三.Z = 长宽比.等比 Or 三.Z = 长宽比.小等) Then
+                改X中 = True
+                参数Y.Text = 三.Y
+                改X中 = False
+            End If
 
             返回("参数X的改变")
         Catch ex As Exception
@@ -326,21 +330,24 @@ Partial Public Class 二维输入
 
             ' In 等比, X = Y × 比例, rounded; for example Y=100 and 比例=2 give X=200. 三.Y is still
             ' the old height here, so 小等 keeps the smaller of the old X and the new Y.
-            Select Case 三.Z
-                Case 长宽比.各值, 长宽比.极值
+            ' A run nested in the X handler keeps the typed X, so rounding cannot rewrite it.
+            If Not 改X中 Then
+                Select Case 三.Z
+                    Case 长宽比.各值, 长宽比.极值
 
-                Case 长宽比.等值
+                    Case 长宽比.等值
 
-                    三.X = 参数Y.Text
-                Case 长宽比.等比
-                    三.X = CInt(转数字(参数Y.Text) * 比例)
+                        三.X = 参数Y.Text
+                    Case 长宽比.等比
+                        三.X = CInt(转数字(参数Y.Text) * 比例)
 
-                Case 长宽比.小等
-                    三.X = IIf(三.X <= CInt(参数Y.Text), 三.X, CInt(参数Y.Text))
-            End Select
-            改Y中 = True
-            参数X.Text = 三.X
-            改Y中 = False
+                    Case 长宽比.小等
+                        三.X = IIf(三.X <= CInt(参数Y.Text), 三.X, CInt(参数Y.Text))
+                End Select
+                改Y中 = True
+                参数X.Text = 三.X
+                改Y中 = False
+            End If
             三.Y = CInt(参数Y.Text)
 
             返回("参数Y的改变")
@@ -482,6 +489,7 @@ Partial Public Class 二维输入
 
     Private 返回提示 As String = ""
     Private 改Y中 As Boolean = False
+    Private 改X中 As Boolean = False
     Private _总宽 As Integer = 0
     Public Property 总宽 As Integer
         Get
