@@ -141,8 +141,8 @@ Public Class ED_Drag
             Return
         End If
         Try
-            ' Below 32 the width is clamped on the layer and in Dv.尺寸; a short height only clamps
-            ' Dv.尺寸. The change is reported and this drag step is dropped.
+            ' Below 32 the width or height is clamped on the layer and in Dv.尺寸. The change is
+            ' reported and this drag step is dropped.
             If 拖动层.Width < 32 Then
                 拖动层.Width = 32
                 Dv.尺寸 = New Size(32, Dv.尺寸.Height)
@@ -150,6 +150,7 @@ Public Class ED_Drag
                 Return
             End If
             If 拖动层.Height < 32 Then
+                拖动层.Height = 32
                 Dv.尺寸 = New Size(Dv.尺寸.Width, 32)
                 ReDvSub("SizeC_DragDelta::拖动层.Height < 32")
                 Return
