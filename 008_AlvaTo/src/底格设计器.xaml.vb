@@ -294,8 +294,9 @@ Public Class 底格设计器
                             .填充 = CyvoTo.颜色.可调笔刷
                        }
 
+                ' The grid takes the thumbnail's name, which MyImage sends back as the grid to use.
                 Dim D As New RalnoLio.DLineS With {
-                   .Name = Na}
+                   .Name = 元素名}
                 D.Item.Add(s)
                 ' Each new grid is also added to 底格缓存器.列表 before its thumbnail is shown.
                 RalnoLio.底格缓存器.列表.Add(D)
