@@ -374,16 +374,16 @@ Public Class 底格设计器
         GetDF()
     End Sub
 
-    ''' <summary>
-    ''' Hiding and cancelling keeps the window, its thumbnails and handlers for the next use. Any
-    ''' other 关闭 value lets it close.
-    ''' </summary>
     Private Sub 底格设计器_Closed(sender As Object, e As EventArgs) Handles Me.Closed
         If CB IsNot Nothing Then
             RemoveHandler CB.返回数据, AddressOf CB_返回数据
         End If
     End Sub
 
+    ''' <summary>
+    ''' Hiding and cancelling keeps the window, its thumbnails and handlers for the next use. Any
+    ''' other 关闭 value lets it close.
+    ''' </summary>
     Private Sub 底格设计器_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         Select Case 关闭
             Case RalnoLio.模板.窗口关闭.隐藏
