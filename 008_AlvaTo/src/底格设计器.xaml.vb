@@ -294,8 +294,9 @@ Public Class 底格设计器
                             .填充 = CyvoTo.颜色.可调笔刷
                        }
 
+                ' The grid takes the thumbnail's name, which MyImage sends back as the grid to use.
                 Dim D As New RalnoLio.DLineS With {
-                   .Name = Na}
+                   .Name = 元素名}
                 D.Item.Add(s)
                 ' Each new grid is also added to 底格缓存器.列表 before its thumbnail is shown.
                 RalnoLio.底格缓存器.列表.Add(D)
@@ -373,16 +374,16 @@ Public Class 底格设计器
         GetDF()
     End Sub
 
-    ''' <summary>
-    ''' Hiding and cancelling keeps the window, its thumbnails and handlers for the next use. Any
-    ''' other 关闭 value lets it close.
-    ''' </summary>
     Private Sub 底格设计器_Closed(sender As Object, e As EventArgs) Handles Me.Closed
         If CB IsNot Nothing Then
             RemoveHandler CB.返回数据, AddressOf CB_返回数据
         End If
     End Sub
 
+    ''' <summary>
+    ''' Hiding and cancelling keeps the window, its thumbnails and handlers for the next use. Any
+    ''' other 关闭 value lets it close.
+    ''' </summary>
     Private Sub 底格设计器_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         Select Case 关闭
             Case RalnoLio.模板.窗口关闭.隐藏
