@@ -207,17 +207,13 @@ Partial Public Class MainPanel
         ' reports 可以. Only 行 and 目标 go into the record; 提示 reaches the delayed edit through the handler.
         Dim ww As New RalnoLio.全局.请求
         ww.延时 = 100
-        AddHandler ww.数据执行, Sub(可以 As Boolean, 数据 As String, 行目标 As 模板.操作对象)
-                                  If 可以 Then
-                                      执行修表格(Json.JsonConvert.DeserializeObject(Of RalnoLio.模板.行)(数据), 行目标, 提示)
-                                  End If
-                              End Sub
+        AddHandler ww.数据执行, Sub(可以 As Boolean, 数据 As String, 行目标 As 模板.操作对象) 修_数据执行(可以, 数据, 行目标, 提示)
         ww.执行(记录)
     End Sub
-    Private Sub 修_数据执行(可以 As Boolean, 数据 As String, 目标 As 模板.操作对象)
+    Private Sub 修_数据执行(可以 As Boolean, 数据 As String, 目标 As 模板.操作对象, 提示 As String)
         If 可以 Then
             Dim tt As RalnoLio.模板.行 = Json.JsonConvert.DeserializeObject(Of RalnoLio.模板.行)(数据)
-            执行修表格(tt, 目标)
+            执行修表格(tt, 目标, 提示)
         End If
     End Sub
     Private Sub 执行修表格(行 As RalnoLio.模板.行, 目标 As RalnoLio.模板.操作对象, Optional 提示 As String = "")
