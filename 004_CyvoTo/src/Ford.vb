@@ -181,17 +181,15 @@ Public Class Ford
             ' The copy is named filePath + "e". File.Copy throws if that name already exists.
             File.Copy(filePath, filePath + "e")
             Try
+                Using fs As FileStream = New FileStream(filePath + "e", FileMode.Open)
+                    Dim arrbytHashValue() As Byte = md5Hash.ComputeHash(fs)
 
-            Using fs As FileStream = New FileStream(filePath + "e", FileMode.Open)
-                Dim arrbytHashValue() As Byte = md5Hash.ComputeHash(fs)
-
-                For i As Integer = 0 To arrbytHashValue.Length - 1
-                    ' "x2" gives two lowercase hex digits per byte, so 16 MD5 bytes become 32
-                    ' characters.
-                    sb.Append(arrbytHashValue(i).ToString("x2"))
-                Next
-            End Using
-
+                    For i As Integer = 0 To arrbytHashValue.Length - 1
+                        ' "x2" gives two lowercase hex digits per byte, so 16 MD5 bytes become 32
+                        ' characters.
+                        sb.Append(arrbytHashValue(i).ToString("x2"))
+                    Next
+                End Using
             Finally
                 File.Delete(filePath + "e")
             End Try

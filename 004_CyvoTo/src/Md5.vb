@@ -101,12 +101,12 @@ Public Class Md5
         Using md5Provider As System.Security.Cryptography.MD5CryptoServiceProvider = New System.Security.Cryptography.MD5CryptoServiceProvider()
             File.Copy(filePath, filePath & "e")
             Try
-            Using fileStream As FileStream = New FileStream(filePath & "e", FileMode.Open)
-                Dim hash As Byte() = md5Provider.ComputeHash(fileStream)
-                For i As Int32 = 0 To hash.Length - 1
-                    CalculateHash.Append(hash(i).ToString("x2"))
-                Next
-            End Using
+                Using fileStream As FileStream = New FileStream(filePath & "e", FileMode.Open)
+                    Dim hash As Byte() = md5Provider.ComputeHash(fileStream)
+                    For i As Int32 = 0 To hash.Length - 1
+                        CalculateHash.Append(hash(i).ToString("x2"))
+                    Next
+                End Using
             Finally
                 File.Delete(filePath & "e")
             End Try
