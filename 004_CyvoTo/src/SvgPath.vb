@@ -388,7 +388,7 @@ Public Class SvgPath
             ' so x 221 becomes 64.74609375. The / operator always divides in floating point, so
             ' the ratio is not truncated to 0.
             X = Nsize.Width / OSize.Width * X
-            Y = Nsize.Width / OSize.Width * Y
+            Y = Nsize.Height / OSize.Height * Y
             Return reStr()
         End Function
         Public Shadows Function Move() As String
