@@ -725,9 +725,9 @@ Public Class SvgPath
         End Function
         Public Shadows Function Zoom() As String
             X = Nsize.Width / OSize.Width * X
-            Y = Nsize.Width / OSize.Width * Y
+            Y = Nsize.Height / OSize.Height * Y
             EX = Nsize.Width / OSize.Width * EX
-            EY = Nsize.Width / OSize.Width * EY
+            EY = Nsize.Height / OSize.Height * EY
             Return reStr()
         End Function
         Public Shadows Function Move() As String
