@@ -508,7 +508,7 @@ Public Class SvgPath
             Return reStr()
         End Function
         Public Shadows Function Zoom() As String
-            Y = Nsize.Width / OSize.Width * Y
+            Y = Nsize.Height / OSize.Height * Y
             Return reStr()
         End Function
         Public Shadows Function Move() As String
@@ -554,8 +554,8 @@ Public Class SvgPath
         Public Shadows Function Zoom() As String
             RX = Nsize.Width / OSize.Width * RX
             X = Nsize.Width / OSize.Width * X
-            Y = Nsize.Width / OSize.Width * Y
-            RY = Nsize.Width / OSize.Width * RY
+            Y = Nsize.Height / OSize.Height * Y
+            RY = Nsize.Height / OSize.Height * RY
             Return reStr()
         End Function
         Public Shadows Function Move() As String
@@ -616,11 +616,11 @@ Public Class SvgPath
         End Function
         Public Shadows Function Zoom() As String
             X1 = Nsize.Width / OSize.Width * X1
-            Y1 = Nsize.Width / OSize.Width * Y1
+            Y1 = Nsize.Height / OSize.Height * Y1
             X2 = Nsize.Width / OSize.Width * X2
-            Y2 = Nsize.Width / OSize.Width * Y2
+            Y2 = Nsize.Height / OSize.Height * Y2
             ENDX = Nsize.Width / OSize.Width * ENDX
-            ENDY = Nsize.Width / OSize.Width * ENDY
+            ENDY = Nsize.Height / OSize.Height * ENDY
             Return reStr()
         End Function
         Public Shadows Function Move() As String
@@ -674,9 +674,9 @@ Public Class SvgPath
         End Function
         Public Shadows Function Zoom() As String
             X2 = Nsize.Width / OSize.Width * X2
-            Y2 = Nsize.Width / OSize.Width * Y2
+            Y2 = Nsize.Height / OSize.Height * Y2
             EX = Nsize.Width / OSize.Width * EX
-            EY = Nsize.Width / OSize.Width * EY
+            EY = Nsize.Height / OSize.Height * EY
             Return reStr()
         End Function
         Public Shadows Function Move() As String
@@ -769,7 +769,7 @@ Public Class SvgPath
         End Function
         Public Shadows Function Zoom() As String
             X = Nsize.Width / OSize.Width * X
-            Y = Nsize.Width / OSize.Width * Y
+            Y = Nsize.Height / OSize.Height * Y
             Return reStr()
         End Function
         Public Shadows Function Move() As String
