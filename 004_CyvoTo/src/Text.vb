@@ -114,22 +114,23 @@ Public Class Text
         Try
             ' A missing file returns silently, and no RunOver is raised.
             If Not FordFn.blnFileExist(FileName) Then Exit Sub
-            Dim sr As System.IO.StreamReader = New System.IO.StreamReader(FileName)
-            Dim chars As String = ""
-            Do
+            Using sr As System.IO.StreamReader = New System.IO.StreamReader(FileName)
+                Dim chars As String = ""
+                Do
 
-                System.Threading.Thread.Sleep(1)
-                ' Setting _IsStop from another thread ends the read before the next line. RunOver
-                ' is still raised afterwards.
-                If StopRun Then Exit Do
-                chars = sr.ReadLine
-                If Not chars Is Nothing Then
-                    RaiseEvent Restr(chars)
+                    System.Threading.Thread.Sleep(1)
+                    ' Setting _IsStop from another thread ends the read before the next line. RunOver
+                    ' is still raised afterwards.
+                    If StopRun Then Exit Do
+                    chars = sr.ReadLine
+                    If Not chars Is Nothing Then
+                        RaiseEvent Restr(chars)
 
-                End If
-                System.Threading.Thread.Sleep(ThSleep)
+                    End If
+                    System.Threading.Thread.Sleep(ThSleep)
 
-            Loop Until chars Is Nothing
+                Loop Until chars Is Nothing
+            End Using
             RaiseEvent MyEvent("RunOver", "")
         Catch ex As Exception
             System.Diagnostics.Trace.WriteLine(ex.ToString)
