@@ -155,21 +155,22 @@ Public Class Text
     ''' </summary>
     Public Sub GetByL()
         Try
-            Dim sr As System.IO.StreamReader = New System.IO.StreamReader(FileName)
+            Using sr As System.IO.StreamReader = New System.IO.StreamReader(FileName)
 
-            Dim chars As String = ""
-            Do
+                Dim chars As String = ""
+                Do
 
 
-                If StopRun Then Exit Do
-                chars = sr.ReadLine
-                If Not chars Is Nothing Then
-                    RaiseEvent Restr(chars)
+                    If StopRun Then Exit Do
+                    chars = sr.ReadLine
+                    If Not chars Is Nothing Then
+                        RaiseEvent Restr(chars)
 
-                End If
-                System.Threading.Thread.Sleep(ThSleep)
+                    End If
+                    System.Threading.Thread.Sleep(ThSleep)
 
-            Loop Until chars Is Nothing
+                Loop Until chars Is Nothing
+            End Using
             RaiseEvent MyEvent("RunOver", "")
         Catch ex As Exception
 
