@@ -142,7 +142,7 @@ Public Class MyDes
     Public Function Encr(ByVal s) As String
         mSkey = MD5Y(Unix(Now().ToString), 16)
         Dim dt = encrypt(s)
-        Dim head = Asc(Left(dt, 1))
+        Dim head = Math.Min(Asc(Left(dt, 1)), Len(dt))
         Return Left(dt, head) + mSkey + Right(dt, Len(dt) - head)
     End Function
     Public Function Decr(s) As String
@@ -151,7 +151,7 @@ Public Class MyDes
                 Return s
             Else
                 Dim dt As String
-                Dim head = Asc(Left(s, 1))
+                Dim head = Math.Min(Asc(Left(s, 1)), Len(s) - 16)
                 mSkey = Mid(s, head + 1, 16)
                 dt = Left(s, head) + Right(s, Len(s) - head - 16)
                 Return decrypt(dt)
@@ -166,7 +166,7 @@ Public Class MyDes
                 Return s
             Else
                 Dim dt As String
-                Dim head = Asc(Left(s, 1))
+                Dim head = Math.Min(Asc(Left(s, 1)), Len(s) - 16)
                 mSkey = Mid(s, head + 1, 16)
                 dt = Left(s, head) + Right(s, Len(s) - head - 16)
                 Return decrypt(dt)
