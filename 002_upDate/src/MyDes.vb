@@ -90,14 +90,14 @@ Public Class MyDes
     Public Function Encr(ByVal s) As String
         Skey = MD5Y(Unix(Now.ToString), 16)
         Dim s1 = encrypt(s)
-        Dim m As Integer = Asc(Left(s1, 1))
+        Dim m As Integer = Math.Min(Asc(Left(s1, 1)), Len(s1))
         Return Left(s1, m) & Skey & Right(s1, Len(s1) - m)
     End Function
 
     Public Function Decr(ByVal s) As String
         Try
             If Len(s) <= 8 Then Return s
-            Dim m As Integer = Asc(Left(s, 1))
+            Dim m As Integer = Math.Min(Asc(Left(s, 1)), Len(s) - 16)
             Skey = Mid(s, m + 1, 16)
             Dim s1 As String
             s1 = Left(s, m) & Right(s, Len(s) - m - 16)
