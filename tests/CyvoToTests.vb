@@ -18,6 +18,7 @@ Public Class CyvoToTests
         Assert.Equal("永字八法", d.decrypt(hex))
         Dim b64 = d.encrypt("永字八法", MyDes.编码类型.Base64)
         Assert.Equal("永字八法", d.decrypt(b64, MyDes.编码类型.Base64))
+        Assert.Equal("NOPATH", New MyDes().Decr(d.Encr("NOPATH")))
     End Sub
 
     <Fact>
@@ -54,6 +55,10 @@ Public Class CyvoToTests
         AddHandler p.ReP, Sub(t) 结果 = t
         p.ZPath()
         Assert.Equal("M 100 50L 50 0Z", 结果)
+        p = New SvgPath With {.Content = "M 1024,1024 Q 1024 512 512 1024 Z", .Nsize = New Size(100, 50)}
+        AddHandler p.ReP, Sub(t) 结果 = t
+        p.ZPath()
+        Assert.Equal("M 100 50Q 100 25 50 50Z", 结果)
     End Sub
 
     <Fact>
