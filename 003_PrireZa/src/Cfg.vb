@@ -13,7 +13,7 @@ Module Cfg
     Function GetFileMd5Code(filePath As String) As String
         Dim strb As New Text.StringBuilder
         Using Md5Hash As System.Security.Cryptography.MD5CryptoServiceProvider = New System.Security.Cryptography.MD5CryptoServiceProvider
-            System.IO.File.Copy(filePath, filePath & "e")
+            System.IO.File.Copy(filePath, filePath & "e", True)
             Try
                 Using fs As New System.IO.FileStream(filePath & "e", System.IO.FileMode.Open)
                     Dim btData As Byte() = Md5Hash.ComputeHash(fs)
