@@ -27,13 +27,15 @@ Public Class EXIF
     End Enum
     Public Class Img
         Public Shared Sub SetExif(ByVal p As String, ByVal id As Integer, ByVal value As String)
-            Dim srcBitmap As Image = Image.FromFile(p)
+            Dim srcBitmap As Image = Image.FromStream(New MemoryStream(System.IO.File.ReadAllBytes(p)))
             Dim item As PropertyItem = srcBitmap.PropertyItems(0)
             item.Id = id
             item.Type = Type.PropertyTagTypeByte
             item.Value = System.Text.Encoding.GetEncoding("ascii").GetBytes(value)
             item.Len = item.Value.Length
             srcBitmap.SetPropertyItem(item)
+            srcBitmap.Save(p)
+            srcBitmap.Dispose()
         End Sub
         Public Shared Function GetExif(ByVal p As String, ByVal id As Integer) As String
             Try
