@@ -72,7 +72,7 @@ Namespace CyvoTo
             u.音库 = 音库
             u.笔顺 = 笔顺
             ' Only the fields set here move across; 页码, 词数 and 词长 keep Card defaults.
-            u.组词 = JsonConvert.DeserializeObject(Of List(Of Card.Zu))(组词)
+            u.组词 = If(JsonConvert.DeserializeObject(Of List(Of Card.Zu))(组词), New List(Of Card.Zu))
             Return u
         End Function
 
@@ -98,7 +98,7 @@ Namespace CyvoTo
 
         ''' <summary>
         ''' This list hides the inherited string 组词. Conversion moves it through that string as
-        ''' JSON, so the string must hold a serialized List(Of Zu).
+        ''' JSON, so the string must hold a serialized List(Of Zu), or be empty for no groups.
         ''' </summary>
         Public Property 组词 As New List(Of Card.Zu)
         Public Function 词组() As String
