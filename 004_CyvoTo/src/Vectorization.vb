@@ -331,7 +331,7 @@ Public Class 矢量化
                 Dim scale As Single = 1.0
 
                 If 矢量 Then
-                    scale = Me.缩放 + 1
+                    scale = Me.缩放
                 End If
 
                 For pp = 0 To p.Length - 1
