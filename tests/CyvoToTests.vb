@@ -75,6 +75,16 @@ Public Class CyvoToTests
         Assert.Equal("M10 10 L30 10 L30 30 L10 30 L10 10 Z", 路径)
         ' The traced picture itself is left as it was.
         Assert.Equal(Color.Black.ToArgb, bm.GetPixel(15, 15).ToArgb)
+        ' With corner marks on, they sit on the traced corners: 位图区 draws the 40 x 40 crop at 512, so (10, 10) lands at 128.
+        v.角点 = True
+        v.填充 = False
+        v.截区 = New Rectangle(0, 0, 40, 40)
+        v.地址 = Path.Combine(临时目录(), "角点.png")
+        v.生成()
+        v.位图区()
+        Using 图 As New Bitmap(v.地址)
+            Assert.Equal(Color.Yellow.ToArgb, 图.GetPixel(128, 128).ToArgb)
+        End Using
     End Sub
 
     <Fact>
