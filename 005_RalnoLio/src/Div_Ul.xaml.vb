@@ -267,7 +267,7 @@ Partial Public Class Div_Ul
                                 Select Case x.类型
                                     Case 模板.控件类型.图片
                                         Try
-                                            Dim 序号 = 图片组.FindIndex(Function(Y) Y.图.全幅)
+                                            Dim 序号 = 图片组.FindIndex(Function(Y) Y.图.编号 = x.编号 AndAlso Y.图.全幅)
                                             If 序号 < 0 Then Return
                                             Dim 图 = JsonConvert.DeserializeObject(Of 模板.图片)(x.数据)
                                             Dim 页 As New ED_IMG
