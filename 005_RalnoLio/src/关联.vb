@@ -223,6 +223,7 @@ Public Class 关联
                         文字 = New List(Of CyvoTo.Card)
                     End If
                     起点 = Int(锚点) + 序号 * L当前行.长度
+                    If 关联.提取长度(C, L当前行) = 0 Then 长度 = 文字.Count - 起点
                 Case 模板.页码扩展.内容模式.分页
                     页码 = L当前行.扩展.总页.当前
                 Case 模板.页码扩展.内容模式.统一
