@@ -29,8 +29,8 @@ Partial Public Class Cell
             ' Rounded before the /100, so MM keeps two decimals, unlike the whole number set on
             ' activation.
             Dim Z = CInt(CyvoTo.打印纸.PXMM(OSize.Width * CellSize.Value * 10)) / 100
-            ' Writing MM runs MM_TextChanged at once and replaces Nsize with a square size, so
-            ' that square is what gets sent below.
+            ' Writing MM runs MM_TextChanged at once and replaces Nsize with the size that width
+            ' gives in OSize's proportions, so that size is what gets sent below.
             MM.Text = Z
             Dim CO As New 模板.事件内容
             ' 1 marks a live update while sliding; confirming sends 0.
@@ -86,7 +86,7 @@ Partial Public Class Cell
             ' PX and Nsize unchanged.
             Dim Z As Integer = CInt(CyvoTo.打印纸.CMPX(CDbl(MM.Text) / 10))
             PX.Text = Z
-            Nsize = New Size(Z, Z)
+            Nsize = New Size(Z, CInt(Z * OSize.Height / OSize.Width))
         Catch ex As Exception
             Trace.WriteLine(ex.ToString)
         End Try
