@@ -206,7 +206,10 @@ Public Class 表格设置器
 
         '********************************************************************************
         页参.Snum = 页参.XYN.Width * 页参.XYN.Height '按照新的行列数设置格子数量
-        页参.Csize = New Size(毫米转像素(CInt(格宽.Text)), 毫米转像素(CInt(格长.Text)))
+        Try
+            页参.Csize = New Size(毫米转像素(CInt(格宽.Text)), 毫米转像素(CInt(格长.Text)))
+        Catch ex As Exception
+        End Try
         页参.Cli.Clear()
 
         Dim xx As New RalnoLio.模板.事件内容
