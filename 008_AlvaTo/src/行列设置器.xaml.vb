@@ -9,8 +9,11 @@ Public Class 行列设置器
         MyBase.Hide()
 
         Dim 尺寸 = 页参.XYN
-        尺寸.Width = 行.Text
-        尺寸.Height = 列.Text
+        Try
+            尺寸.Width = 行.Text
+            尺寸.Height = 列.Text
+        Catch ex As Exception
+        End Try
         页参.XYN = 尺寸
         页参.Snum = 页参.XYN.Width * 页参.XYN.Height
         Dim 内容 As New 事件内容
