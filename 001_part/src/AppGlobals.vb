@@ -2,18 +2,7 @@ Imports System.Printing
 Imports System.Windows
 Imports RalnoLio
 Module AppGlobals
-  Public DefaultA4Size As PageMediaSize = 默认A4()
-  ''' <summary>
-  ''' The default printer's ISO A4. With no default printer, or one without A4, A4's own size in 1/96 inch.
-  ''' </summary>
-  Private Function 默认A4() As PageMediaSize
-    Dim A4 As New PageMediaSize(PageMediaSizeName.ISOA4, 210 / 25.4 * 96, 297 / 25.4 * 96)
-    Try
-      Return If(LocalPrintServer.GetDefaultPrintQueue().GetPrintCapabilities().PageMediaSizeCapability.FirstOrDefault(Function(x) x.PageMediaSizeName.GetValueOrDefault() = PageMediaSizeName.ISOA4), A4)
-    Catch ex As Exception
-      Return A4
-    End Try
-  End Function
+  Public DefaultA4Size As PageMediaSize = CyvoTo.打印纸.默认A4()
   Public IsEveing As Boolean = False
   Public CheckF As String = New CyvoTo.MyDes().decrypt("")
   Public FontMdb As String = "Font.Fenmetra"

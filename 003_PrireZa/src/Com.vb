@@ -2,18 +2,7 @@ Imports CyvoTo
 
 Module Com
 
-    Public IS0A4 As System.Printing.PageMediaSize = 默认A4()
-    ''' <summary>
-    ''' The default printer's ISO A4. With no default printer, or one without A4, A4's own size in 1/96 inch.
-    ''' </summary>
-    Private Function 默认A4() As System.Printing.PageMediaSize
-        Dim A4 As New System.Printing.PageMediaSize(Printing.PageMediaSizeName.ISOA4, 210 / 25.4 * 96, 297 / 25.4 * 96)
-        Try
-            Return If(printing.LocalPrintServer.GetDefaultPrintQueue.GetPrintCapabilities.PageMediaSizeCapability.FirstOrDefault(Function(x) x.PageMediaSizeName.HasValue AndAlso x.PageMediaSizeName.Value = Printing.PageMediaSizeName.ISOA4), A4)
-        Catch ex As Exception
-            Return A4
-        End Try
-    End Function
+    Public IS0A4 As System.Printing.PageMediaSize = 打印纸.默认A4()
 #Region "Public"
     Public IsEveing As Boolean = False
     Public CheckF As String = New MyDes().decrypt("VpLfPZx6vgJtmlUm+K4XHQ28s7IXvsWZ")

@@ -69,6 +69,19 @@ Public Class 打印纸
         Return p
     End Function
 
+    ''' <summary>
+    ''' The default printer's ISO A4, which 001's and 003's globals take when they load. With no default printer, or one
+    ''' without A4, A4's own size in 1/96 inch.
+    ''' </summary>
+    Public Shared Function 默认A4() As PageMediaSize
+        Dim 理论A4 As New PageMediaSize(PageMediaSizeName.ISOA4, 210 / 25.4 * 96, 297 / 25.4 * 96)
+        Try
+            Return If(LocalPrintServer.GetDefaultPrintQueue().GetPrintCapabilities().PageMediaSizeCapability.FirstOrDefault(Function(x) x.PageMediaSizeName.GetValueOrDefault() = PageMediaSizeName.ISOA4), 理论A4)
+        Catch ex As Exception
+            Return 理论A4
+        End Try
+    End Function
+
     Overloads Shared Function A4() As 纸张
         Dim p = New 纸张
         ' 全局默认A4大小为纸张幅面的理论尺寸
