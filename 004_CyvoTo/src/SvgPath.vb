@@ -86,7 +86,7 @@ Public Class SvgPath
     End Sub
 
     ''' <summary>
-    ''' One parsed command: Key is its letter and Arr its number strings, or Nothing when no numbers
+    ''' One parsed command: Key is its letter and Arr its numbers, or Nothing when no numbers
     ''' followed.
     ''' </summary>
     Private Class Act
@@ -235,10 +235,13 @@ Public Class SvgPath
         text = text.Replace(",", " ")
         text = text.Replace("-", " -")
         text = Regex.Replace(text, "\s+", " ")
+        ' A path's first m is absolute, as in SVG, so it is written M.
+        text = Regex.Replace(text, "^\s*m", "M")
         Return text
     End Function
     ''' <summary>
-    ''' Splits one match into its letter and its number strings. A bare letter leaves Arr as
+    ''' Splits one match into its letter and its numbers, read with a dot as the decimal point
+    ''' whatever the system's culture. A bare letter leaves Arr as
     ''' Nothing. Only Z and z reach the Case Else branches, which never read Arr. The trailing space
     ''' of a match is trimmed so the last item is not empty.
     ''' </summary>
@@ -248,7 +251,7 @@ Public Class SvgPath
         If text.Length > 1 Then
             text = Mid(text, 2, Len(text) - 1)
             text = Trim(text)
-            result.Arr = Split(text, " ")
+            result.Arr = Array.ConvertAll(Split(text, " "), Function(n) Double.Parse(n, Globalization.CultureInfo.InvariantCulture))
         End If
         Return result
     End Function
@@ -284,76 +287,85 @@ Public Class SvgPath
     End Function
     Private Shadows Function MirY(ByVal text As String) As String
         Dim cmd As Act = Arr(text)
+        ' A lowercase command holds offsets, which a mirror negates: they are mirrored in a box of
+        ' size 0.
+        Dim 框 As Size = If(cmd.Key = LCase(cmd.Key), New Size(0, 0), OSize)
         Select Case cmd.Key
             Case "M", "m"
-                Return New SvgPath.M(cmd) With {.OSize = OSize, .Nsize = Nsize}.MirY
+                Return New SvgPath.M(cmd) With {.OSize = 框, .Nsize = Nsize}.MirY
             Case "L", "l"
-                Return New SvgPath.L(cmd) With {.OSize = OSize, .Nsize = Nsize}.MirY
+                Return New SvgPath.L(cmd) With {.OSize = 框, .Nsize = Nsize}.MirY
             Case "Q", "q"
-                Return New SvgPath.Q(cmd) With {.OSize = OSize, .Nsize = Nsize}.MirY
+                Return New SvgPath.Q(cmd) With {.OSize = 框, .Nsize = Nsize}.MirY
             Case "H", "h"
-                Return New SvgPath.H(cmd) With {.OSize = OSize, .Nsize = Nsize}.MirY
+                Return New SvgPath.H(cmd) With {.OSize = 框, .Nsize = Nsize}.MirY
             Case "V", "v"
-                Return New SvgPath.V(cmd) With {.OSize = OSize, .Nsize = Nsize}.MirY
+                Return New SvgPath.V(cmd) With {.OSize = 框, .Nsize = Nsize}.MirY
             Case "A", "a"
-                Return New SvgPath.A(cmd) With {.OSize = OSize, .Nsize = Nsize}.MirY
+                Return New SvgPath.A(cmd) With {.OSize = 框, .Nsize = Nsize}.MirY
             Case "C", "c"
-                Return New SvgPath.C(cmd) With {.OSize = OSize, .Nsize = Nsize}.MirY
+                Return New SvgPath.C(cmd) With {.OSize = 框, .Nsize = Nsize}.MirY
             Case "S", "s"
-                Return New SvgPath.S(cmd) With {.OSize = OSize, .Nsize = Nsize}.MirY
+                Return New SvgPath.S(cmd) With {.OSize = 框, .Nsize = Nsize}.MirY
             Case "T", "t"
-                Return New SvgPath.T(cmd) With {.OSize = OSize, .Nsize = Nsize}.MirY
+                Return New SvgPath.T(cmd) With {.OSize = 框, .Nsize = Nsize}.MirY
             Case Else
                 Return "Z"
         End Select
     End Function
     Private Shadows Function MirX(ByVal text As String) As String
         Dim cmd As Act = Arr(text)
+        ' A lowercase command holds offsets, which a mirror negates: they are mirrored in a box of
+        ' size 0.
+        Dim 框 As Size = If(cmd.Key = LCase(cmd.Key), New Size(0, 0), OSize)
         Select Case cmd.Key
             Case "M", "m"
-                Return New SvgPath.M(cmd) With {.OSize = OSize, .Nsize = Nsize}.MirX
+                Return New SvgPath.M(cmd) With {.OSize = 框, .Nsize = Nsize}.MirX
             Case "L", "l"
-                Return New SvgPath.L(cmd) With {.OSize = OSize, .Nsize = Nsize}.MirX
+                Return New SvgPath.L(cmd) With {.OSize = 框, .Nsize = Nsize}.MirX
             Case "Q", "q"
-                Return New SvgPath.Q(cmd) With {.OSize = OSize, .Nsize = Nsize}.MirX
+                Return New SvgPath.Q(cmd) With {.OSize = 框, .Nsize = Nsize}.MirX
             Case "H", "h"
-                Return New SvgPath.H(cmd) With {.OSize = OSize, .Nsize = Nsize}.MirX
+                Return New SvgPath.H(cmd) With {.OSize = 框, .Nsize = Nsize}.MirX
             Case "V", "v"
-                Return New SvgPath.V(cmd) With {.OSize = OSize, .Nsize = Nsize}.MirX
+                Return New SvgPath.V(cmd) With {.OSize = 框, .Nsize = Nsize}.MirX
             Case "A", "a"
-                Return New SvgPath.A(cmd) With {.OSize = OSize, .Nsize = Nsize}.MirX
+                Return New SvgPath.A(cmd) With {.OSize = 框, .Nsize = Nsize}.MirX
             Case "C", "c"
-                Return New SvgPath.C(cmd) With {.OSize = OSize, .Nsize = Nsize}.MirX
+                Return New SvgPath.C(cmd) With {.OSize = 框, .Nsize = Nsize}.MirX
             Case "S", "s"
-                Return New SvgPath.S(cmd) With {.OSize = OSize, .Nsize = Nsize}.MirX
+                Return New SvgPath.S(cmd) With {.OSize = 框, .Nsize = Nsize}.MirX
             Case "T", "t"
-                Return New SvgPath.T(cmd) With {.OSize = OSize, .Nsize = Nsize}.MirX
+                Return New SvgPath.T(cmd) With {.OSize = 框, .Nsize = Nsize}.MirX
             Case Else
                 Return "Z"
         End Select
     End Function
     Private Shadows Function Move(ByVal text As String) As String
         Dim cmd As Act = Arr(text)
+        ' A lowercase command holds offsets from the point before it, which the move has shifted
+        ' already.
+        Dim 移 As Windows.Point = If(cmd.Key = LCase(cmd.Key), New Windows.Point(0, 0), Mpoint)
         Select Case cmd.Key
             Case "M", "m"
                 ' Only the move path copies Mpoint; the other operations never read it.
-                Return New SvgPath.M(cmd) With {.OSize = OSize, .Nsize = Nsize, .Mpoint = Mpoint}.Move
+                Return New SvgPath.M(cmd) With {.OSize = OSize, .Nsize = Nsize, .Mpoint = 移}.Move
             Case "L", "l"
-                Return New SvgPath.L(cmd) With {.OSize = OSize, .Nsize = Nsize, .Mpoint = Mpoint}.Move
+                Return New SvgPath.L(cmd) With {.OSize = OSize, .Nsize = Nsize, .Mpoint = 移}.Move
             Case "Q", "q"
-                Return New SvgPath.Q(cmd) With {.OSize = OSize, .Nsize = Nsize, .Mpoint = Mpoint}.Move
+                Return New SvgPath.Q(cmd) With {.OSize = OSize, .Nsize = Nsize, .Mpoint = 移}.Move
             Case "H", "h"
-                Return New SvgPath.H(cmd) With {.OSize = OSize, .Nsize = Nsize, .Mpoint = Mpoint}.Move
+                Return New SvgPath.H(cmd) With {.OSize = OSize, .Nsize = Nsize, .Mpoint = 移}.Move
             Case "V", "v"
-                Return New SvgPath.V(cmd) With {.OSize = OSize, .Nsize = Nsize, .Mpoint = Mpoint}.Move
+                Return New SvgPath.V(cmd) With {.OSize = OSize, .Nsize = Nsize, .Mpoint = 移}.Move
             Case "A", "a"
-                Return New SvgPath.A(cmd) With {.OSize = OSize, .Nsize = Nsize, .Mpoint = Mpoint}.Move
+                Return New SvgPath.A(cmd) With {.OSize = OSize, .Nsize = Nsize, .Mpoint = 移}.Move
             Case "C", "c"
-                Return New SvgPath.C(cmd) With {.OSize = OSize, .Nsize = Nsize, .Mpoint = Mpoint}.Move
+                Return New SvgPath.C(cmd) With {.OSize = OSize, .Nsize = Nsize, .Mpoint = 移}.Move
             Case "S", "s"
-                Return New SvgPath.S(cmd) With {.OSize = OSize, .Nsize = Nsize, .Mpoint = Mpoint}.Move
+                Return New SvgPath.S(cmd) With {.OSize = OSize, .Nsize = Nsize, .Mpoint = 移}.Move
             Case "T", "t"
-                Return New SvgPath.T(cmd) With {.OSize = OSize, .Nsize = Nsize, .Mpoint = Mpoint}.Move
+                Return New SvgPath.T(cmd) With {.OSize = OSize, .Nsize = Nsize, .Mpoint = 移}.Move
             Case Else
                 Return "Z"
         End Select
@@ -399,14 +411,14 @@ Public Class SvgPath
         Private Shadows Function reStr() As String
             ' No separator is added between commands; the next letter delimits them. "M 1 2" and
             ' "L 3 4" join as "M 1 2L 3 4". Key keeps the letter's case as read.
-            Return Key & " " & X & " " & Y
+            Return FormattableString.Invariant($"{Key} {X} {Y}")
         End Function
 
         Public Sub New(ByVal cmd As Act)
             Key = "M"
             Key = cmd.Key
-            ' Each item is a string from Split and is converted on assignment to Double. A missing
-            ' item throws, and numbers beyond the two read are ignored.
+            ' Each item is a number from Arr. A missing item throws, and numbers beyond the two read are
+            ' ignored.
             X = cmd.Arr(0)
             Y = cmd.Arr(1)
         End Sub
@@ -440,7 +452,7 @@ Public Class SvgPath
             Return reStr()
         End Function
         Private Shadows Function reStr() As String
-            Return Key & " " & X & " " & Y
+            Return FormattableString.Invariant($"{Key} {X} {Y}")
         End Function
 
         Public Sub New(ByVal cmd As Act)
@@ -478,7 +490,7 @@ Public Class SvgPath
             Return reStr()
         End Function
         Private Shadows Function reStr() As String
-            Return Key & " " & X
+            Return FormattableString.Invariant($"{Key} {X}")
         End Function
 
         ''' <summary>
@@ -516,7 +528,7 @@ Public Class SvgPath
             Return reStr()
         End Function
         Private Shadows Function reStr() As String
-            Return Key & " " & Y
+            Return FormattableString.Invariant($"{Key} {Y}")
         End Function
 
         Public Sub New(ByVal cmd As Act)
@@ -542,13 +554,15 @@ Public Class SvgPath
 
         Public Shadows Function MirX() As String
             X = OSize.Width - X
-            ' RX is mirrored together with X.
-            RX = OSize.Width - RX
+            ' The radii stay; the mirror turns the arc the other way round.
+            XR = -XR
+            FL2 = 1 - FL2
             Return reStr()
         End Function
         Public Shadows Function MirY() As String
             Y = OSize.Height - Y
-            RY = OSize.Height - RY
+            XR = -XR
+            FL2 = 1 - FL2
             Return reStr()
         End Function
         Public Shadows Function Zoom() As String
@@ -561,14 +575,11 @@ Public Class SvgPath
         Public Shadows Function Move() As String
             X = X + Mpoint.X
             Y = Y + Mpoint.Y
-            ' Radii are shifted along with the end point.
-            RX = RX + Mpoint.X
-            RY = RY + Mpoint.Y
             Return reStr()
         End Function
         Private Shadows Function reStr() As String
-            ' XR and both flags pass through every operation unchanged.
-            Return Key & " " & RX & " " & RY & " " & XR & " " & FL1 & " " & FL2 & " " & X & " " & Y
+            ' A mirror negates XR and flips the sweep flag; the large-arc flag never changes.
+            Return FormattableString.Invariant($"{Key} {RX} {RY} {XR} {FL1} {FL2} {X} {Y}")
         End Function
 
         ''' <summary>
@@ -633,7 +644,7 @@ Public Class SvgPath
             Return reStr()
         End Function
         Private Shadows Function reStr() As String
-            Return Key & " " & X1 & " " & Y1 & " " & X2 & " " & Y2 & " " & ENDX & " " & ENDY
+            Return FormattableString.Invariant($"{Key} {X1} {Y1} {X2} {Y2} {ENDX} {ENDY}")
         End Function
 
         ''' <summary>
@@ -687,7 +698,7 @@ Public Class SvgPath
             Return reStr()
         End Function
         Private Shadows Function reStr() As String
-            Return Key & " " & X2 & " " & Y2 & " " & EX & " " & EY
+            Return FormattableString.Invariant($"{Key} {X2} {Y2} {EX} {EY}")
         End Function
 
         ''' <summary>
@@ -738,7 +749,7 @@ Public Class SvgPath
             Return reStr()
         End Function
         Private Shadows Function reStr() As String
-            Return Key & " " & X & " " & Y & " " & EX & " " & EY
+            Return FormattableString.Invariant($"{Key} {X} {Y} {EX} {EY}")
         End Function
 
         Public Sub New(ByVal cmd As Act)
@@ -778,7 +789,7 @@ Public Class SvgPath
             Return reStr()
         End Function
         Private Shadows Function reStr() As String
-            Return Key & " " & X & " " & Y
+            Return FormattableString.Invariant($"{Key} {X} {Y}")
         End Function
 
         Public Sub New(ByVal cmd As Act)
