@@ -90,13 +90,15 @@ Public Class 矢量化2404
             矢量.Potrace_Trace(原片, 曲线, False)
             成片 = 矢量.getBT
 
-            ' 成片 is read before 副片 is traced, so it reflects 原片. The secondary threshold stays on
-            ' the tracer until 阈值 is set again.
+            ' 成片 is read before 副片 is traced, so it reflects 原片. The tracer gets 阈值 back after
+            ' the secondary trace.
             If 副片 IsNot Nothing Then
+                Dim 主阈 = 矢量.阈值
                 矢量.Clear()
                 副线.Clear()
                 矢量.阈值 = 副阈 / 255
                 矢量.Potrace_Trace(副片, 副线, False)
+                矢量.阈值 = 主阈
             End If
             ' Not raised when any earlier step throws; the exception is only logged.
             RaiseEvent 返回图像(成片)
@@ -219,7 +221,8 @@ Public Class 矢量化2404
             End If
             副片1f.Dispose()
             RaiseEvent 返回提示("开始进行位图的保存")
-            副片1b.Save(地址)
+            ' The default 地址 is a folder, which can't be saved to: the trace then goes on unsaved.
+            If Not IO.Directory.Exists(地址) Then 副片1b.Save(地址)
             Dim bg_r1 As Bitmap
             bg_r1 = New Bitmap(512, 512)
             Dim f1 As Graphics = Graphics.FromImage(bg_r1)

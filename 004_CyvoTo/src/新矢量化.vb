@@ -219,7 +219,8 @@ Public Class 新矢量化
             End Using
 
             RaiseEvent 返回提示("开始进行位图的保存")
-            b2.Save(地址)
+            ' The default 地址 is a folder, which can't be saved to: the trace then goes on unsaved.
+            If Not IO.Directory.Exists(地址) Then b2.Save(地址)
             b2.Dispose()
 
             ' A second copy without the overlay, so the main image is traced on its own.
