@@ -46,7 +46,7 @@ Public Class EXIF
                 Return text
             Catch ex As Exception
 
-                Return ex.ToString
+                Return ""
             End Try
 
         End Function
@@ -62,7 +62,7 @@ Public Class EXIF
                 If File.Exists(imageFlePath) Then
                     Using fs As Stream = New FileStream(imageFlePath, FileMode.Open, FileAccess.ReadWrite, FileShare.ReadWrite)
                         If extName = "PNG" Then
-                            imageDecoder = New PngBitmapDecoder(fs, BitmapCreateOptions.PreservePixelFormat, BitmapCacheOption.Default)
+                            imageDecoder = New PngBitmapDecoder(fs, BitmapCreateOptions.PreservePixelFormat, BitmapCacheOption.OnLoad)
                         Else
                             imageDecoder = New JpegBitmapDecoder(fs, BitmapCreateOptions.PreservePixelFormat, BitmapCacheOption.OnLoad)
                         End If
@@ -71,10 +71,8 @@ Public Class EXIF
 
                     If frame IsNot Nothing Then
                         If extName = "PNG" Then
-                            Dim writer As InPlaceBitmapMetadataWriter = frame.CreateInPlaceBitmapMetadataWriter()
-                            If writer.TrySave() Then
-                                writer.SetQuery("/Text/Description", comments)
-                            End If
+                            Dim writer As BitmapMetadata = TryCast(frame.Metadata.Clone(), BitmapMetadata)
+                            writer.SetQuery("/Text/Description", comments)
                             Dim pngEncoder As BitmapEncoder = New PngBitmapEncoder()
                             pngEncoder.Frames.Add(BitmapFrame.Create(frame, frame.Thumbnail, writer, frame.ColorContexts))
                             Using fs As Stream = File.Open(imageFlePath, FileMode.Create, FileAccess.ReadWrite)
@@ -259,7 +257,7 @@ Public Class EXIF
                 Using fs As Stream = File.Open(imageFilePath, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
 
                     If extName = "PNG" Then
-                        readBitmapDecoder = New PngBitmapDecoder(fs, BitmapCreateOptions.PreservePixelFormat, BitmapCacheOption.Default)
+                        readBitmapDecoder = New PngBitmapDecoder(fs, BitmapCreateOptions.PreservePixelFormat, BitmapCacheOption.OnLoad)
                     Else
                         readBitmapDecoder = New JpegBitmapDecoder(fs, BitmapCreateOptions.PreservePixelFormat, BitmapCacheOption.OnLoad)
                     End If
@@ -273,7 +271,7 @@ Public Class EXIF
                         If (extName = "PNG") Then
                             bitmapComments = xreadBitmapMetadata.GetQuery("/Text/Description")
                         Else
-                            str = xreadBitmapMetadata.GetQuery("/app1/ifd/exif:{uint=37510}")
+                            str = If(xreadBitmapMetadata.GetQuery("/app1/ifd/exif:{uint=37510}"), "")
                             Dim commentBytes As Byte() = System.Text.Encoding.Default.GetBytes(str)
                             bitmapComments = System.Text.Encoding.GetEncoding("ascii").GetString(commentBytes)
                         End If
