@@ -4,15 +4,15 @@ Imports CyvoTo.FenmetraFunc
 Namespace CyvoTo
 Public Class Md5
     ''' <summary>
-    ''' With ASCIIEncoding every non-ASCII character hashes as "?", so strings differing only in
-    ''' such characters collide.
+    ''' Hashes the UTF-8 bytes, so ASCII text hashes as before and other characters keep their own
+    ''' bytes.
     ''' </summary>
     Public Shared Function MD5S(ByVal strSource As String, Optional ByVal Code As Integer = 32) As String
         Dim byteSource() As Byte
         Dim byteResult() As Byte
         Dim strResult As String
         Dim i As Integer
-        byteSource = New System.Text.ASCIIEncoding().GetBytes(strSource)
+        byteSource = New System.Text.UTF8Encoding().GetBytes(strSource)
         byteResult = System.Security.Cryptography.HashAlgorithm.Create("MD5").ComputeHash(byteSource)
         strResult = ""
         Select Case Code
@@ -70,7 +70,7 @@ Public Class Md5
         Dim byteResult() As Byte
         Dim strResult As String
         Dim i As Integer
-        byteSource = New System.Text.ASCIIEncoding().GetBytes(strSource)
+        byteSource = New System.Text.UTF8Encoding().GetBytes(strSource)
         byteResult = System.Security.Cryptography.HashAlgorithm.Create("MD5").ComputeHash(byteSource)
         strResult = ""
         Select Case Code

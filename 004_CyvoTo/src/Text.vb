@@ -40,11 +40,11 @@ Public Class Text
             StopRun = value
         End Set
     End Property
-    Public Property _FileValue As Integer
+    Public Property _FileValue As String
         Get
             Return FileValue
         End Get
-        Set(ByVal value As Integer)
+        Set(ByVal value As String)
             FileValue = value
         End Set
     End Property
@@ -249,8 +249,8 @@ Public Class Text
     Public Function Inline(All As String, d As String) As Boolean
 
         Try
-            ' Splits on LF only, so in a CRLF file each piece keeps its trailing CR.
-            Dim A() = Split(All, vbLf)
+            ' CRLF is made LF first, so lines written with either ending compare without a CR.
+            Dim A() = Split(All.Replace(vbCrLf, vbLf), vbLf)
             Dim R As Boolean = False
             For I = 0 To UBound(A)
                 If A(I) = d Then
