@@ -38,6 +38,7 @@ Public Class CyvoToTests
     Public Sub Md5S_OfAbc_IsTheKnownDigest()
         Assert.Equal("900150983cd24fb0d6963f7d28e17f72", Md5.MD5S("abc"))
         Assert.Equal("3cd24fb0d6963f7d", Md5.MD5S("abc", 16))
+        Assert.NotEqual(Md5.MD5S("一"), Md5.MD5S("二"))
     End Sub
 
     <Fact>
@@ -59,6 +60,27 @@ Public Class CyvoToTests
         AddHandler p.ReP, Sub(t) 结果 = t
         p.ZPath()
         Assert.Equal("M 100 50Q 100 25 50 50Z", 结果)
+    End Sub
+
+    <Fact>
+    Public Sub SvgPath_MirrorAndMove_KeepRelativeOffsetsAndArcRadii_InAnyCulture()
+        Dim p As New SvgPath With {.Content = "m 100 100 l 10 20 A 30 40 0 0 1 200 300 Z"}
+        Dim 结果 As String = Nothing
+        AddHandler p.ReP, Sub(t) 结果 = t
+        p.XPath()
+        Assert.Equal("M 924 100l -10 20A 30 40 0 0 0 824 300Z", 结果)
+        p.Mpoint = New Windows.Point(5, 6)
+        p.MPath()
+        Assert.Equal("M 105 106l 10 20A 30 40 0 0 1 205 306Z", 结果)
+        Dim 原 = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            p.Content = "M 1.5 2"
+            p.MPath()
+            Assert.Equal("M 6.5 8", 结果)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = 原
+        End Try
     End Sub
 
     <Fact>
@@ -94,6 +116,32 @@ Public Class CyvoToTests
         v.生成()
         Assert.Equal(200, v.忽略)
         Assert.Equal(100, v.角阈)
+    End Sub
+
+    <Fact>
+    Public Sub 矢量化2404_剪裁WithASecondPicture_KeepsTheMainThreshold_And存储ToTheDefaultFolderStillTraces()
+        Dim bm As New Bitmap(40, 40)
+        Dim v As New 矢量化2404 With {.原片 = bm, .副片 = bm, .阈值 = 100, .副阈 = 200}
+        v.剪裁()
+        Assert.Equal(100, v.阈值)
+        Dim 提示 As New List(Of String)
+        AddHandler v.返回提示, Sub(m) 提示.Add(m)
+        v.存储()
+        Assert.Contains("开始初始化操作", 提示)
+    End Sub
+
+    <Fact>
+    Public Sub Text_Inline_FindsAWholeLineOfACrLfFile()
+        Assert.True(New Text().Inline("一" & vbCrLf & "二" & vbCrLf, "二"))
+    End Sub
+
+    <Fact>
+    Public Sub EXIF_GetExif_OfAPictureWithoutTheTag_IsEmpty()
+        Dim f = Path.Combine(临时目录(), "a.png")
+        Using bm As New Bitmap(4, 4)
+            bm.Save(f, Imaging.ImageFormat.Png)
+        End Using
+        Assert.Equal("", EXIF.Img.GetExif(f, EXIF.Propty.用户注释))
     End Sub
 
     <Fact>
