@@ -35,7 +35,7 @@ Public Class SetUp
         进度提示.Visibility = Windows.Visibility.Visible
         If File.Exists(AppDomain.CurrentDomain.BaseDirectory & Support) Then
             安装.Content = "正在安装中……"
-            File.Copy(AppDomain.CurrentDomain.BaseDirectory & Support, 安装位置 & "\" & Support)
+            File.Copy(AppDomain.CurrentDomain.BaseDirectory & Support, 安装位置 & "\" & Support, True)
         Else
             安装.Content = ">>>正在安装中……"
         End If
