@@ -609,7 +609,7 @@ Public Class MainWindow
                             New Action(Sub() SetWeiyi()))
                 End Sub)
         Case "GRID"
-            ' Only the panel's LTG changes here; Com.NewP.LTG keeps its value.
+            Com.NewP.LTG = New Point(xy.X, xy.Y)
             Page.LTG = New Point(xy.X, xy.Y)
             ThreadPool.QueueUserWorkItem(
                 Sub(O)
@@ -681,8 +681,12 @@ End If
             Dim j As New MyJson
             j.Obj = Com.NewP
             j.Path = path
-            Com.NewP = JsonConvert.DeserializeObject(Of RalnoLio.Page)(j.ReadJsonD)
-            Index_ReAction("Open")
+            Try
+                Com.NewP = JsonConvert.DeserializeObject(Of RalnoLio.Page)(j.ReadJsonD)
+                Index_ReAction("Open")
+            Catch ex As Exception
+                MsgBox(ex.Message)
+            End Try
 
         End If
     End Sub
