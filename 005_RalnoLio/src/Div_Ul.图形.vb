@@ -517,13 +517,13 @@ Partial Public Class Div_Ul
     End Function
 
     Private Function 新编号(编号 As Long) As Long
-        Dim 页 As Long = (编号 Mod 100000000) / 1000000
-        Dim 组 As Long = 编号 / 1000
+        Dim 页 As Long = (编号 Mod 100000000) \ 1000000
+        Dim 组 As Long = 编号 \ 1000
         Dim 表 As Long = 编号 - (组 * 1000)
         Dim 行 As New List(Of Long)
         行.Add(0)
         Me.M.控件库.ForEach(Sub(x)
-                                If (x.编号 / 1000000) Mod 100 = 页 AndAlso x.编号 Mod 1000 = 表 Then
+                                If (x.编号 \ 1000000) Mod 100 = 页 AndAlso x.编号 Mod 1000 = 表 Then
                                     行.Add(x.编号)
 
                                 End If
