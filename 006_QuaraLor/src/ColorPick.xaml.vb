@@ -108,15 +108,15 @@ Public Class ColorPick
     End Sub
     Dim Oc As String = ""
     Private Sub GetR_ValueChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Double))
-        ' True when the slider matches the selected colour's channel, so SetColor reports the
+        ' True when the composed colour matches the selected colour, so SetColor reports the
         ' listed name and colour instead of the hex text.
-        SetColor(IIf(GetR.Value = SelColor.色彩.R, True, False))
+        SetColor(IIf(Color.FromRgb(GetR.Value, GetG.Value, GetB.Value) = SelColor.色彩, True, False))
     End Sub
     Private Sub GetG_ValueChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Double))
-        SetColor(IIf(GetG.Value = SelColor.色彩.G, True, False))
+        SetColor(IIf(Color.FromRgb(GetR.Value, GetG.Value, GetB.Value) = SelColor.色彩, True, False))
     End Sub
     Private Sub GetB_ValueChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Double))
-        SetColor(IIf(GetB.Value = SelColor.色彩.B, True, False))
+        SetColor(IIf(Color.FromRgb(GetR.Value, GetG.Value, GetB.Value) = SelColor.色彩, True, False))
     End Sub
     Private Sub SetColor(Optional 库 As Boolean = False)
         ' Slider values are doubles in 0–255 and are narrowed to bytes here.
