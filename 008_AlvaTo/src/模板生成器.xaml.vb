@@ -165,6 +165,7 @@ Partial Public Class 模板生成器
 
     Private Sub 生成_Click(sender As Object, e As RoutedEventArgs)
         读取()
+        If 准备.模板 Is Nothing Then MsgBox("请输入模板图片路径") : Return
         准备.权限 = SaveMem()
         准备.尺寸 = New System.Drawing.Size(准备.模板.Width + 准备.权限.Width + 20, IIf(准备.模板.Height > 准备.权限.Height + 90, 准备.模板.Height, 准备.权限.Height + 90) + 20)
         Dim A As New Bitmap(准备.尺寸.Width, 准备.尺寸.Height)
@@ -195,7 +196,7 @@ Partial Public Class 模板生成器
     End Class
     Public Sub 读取()
         ' With an empty path, 模板 keeps the previously loaded image. On first use it is Nothing,
-        ' and the size calculation in the callers throws.
+        ' and the callers stop with a message.
         Dim 文件 As String = LoadPic.Text.Trim
         If 文件 <> "" Then
             Dim Des = CyvoTo.EXIF.Img.读PNG(文件)
@@ -309,6 +310,7 @@ Partial Public Class 模板生成器
 
     Private Sub 显示_Click(sender As Object, e As RoutedEventArgs)
         读取()
+        If 准备.模板 Is Nothing Then MsgBox("请输入模板图片路径") : Return
         准备.权限 = SaveMem()
         准备.尺寸 = New System.Drawing.Size(准备.模板.Width + 准备.权限.Width + 20, IIf(准备.模板.Height > 准备.权限.Height + 90, 准备.模板.Height, 准备.权限.Height + 90) + 20)
         Dim A As New Bitmap(准备.尺寸.Width, 准备.尺寸.Height)
