@@ -137,8 +137,9 @@ Public Class 矢量化
 
         RaiseEvent 返回提示("开始进行位图的保存")
         Try
-            ' If saving throws, the 1024 preview is never raised and the exception is only logged.
-            v.Save(地址)
+            ' If saving throws, the 1024 preview is never raised and the exception is only logged. The
+            ' default 地址 is a folder, which can't be saved to: the preview then comes unsaved.
+            If Not IO.Directory.Exists(地址) Then v.Save(地址)
             RaiseEvent 返回提示("新建标准位图，并进行位图重绘")
             Dim v2 As New Bitmap(1024, 1024)
             Dim g2 As Graphics = Graphics.FromImage(v2)
