@@ -63,14 +63,15 @@ Public Class Md5
     End Function
 
     ''' <summary>
-    ''' Same output as MD5S, but it needs an instance.
+    ''' Same output as MD5S for ASCII text, but it needs an instance. It keeps ASCIIEncoding, as the
+    ''' style files' names are made with it.
     ''' </summary>
     Public Function MD5Y(ByVal strSource As String, ByVal Code As Int16) As String
         Dim byteSource() As Byte
         Dim byteResult() As Byte
         Dim strResult As String
         Dim i As Integer
-        byteSource = New System.Text.UTF8Encoding().GetBytes(strSource)
+        byteSource = New System.Text.ASCIIEncoding().GetBytes(strSource)
         byteResult = System.Security.Cryptography.HashAlgorithm.Create("MD5").ComputeHash(byteSource)
         strResult = ""
         Select Case Code
