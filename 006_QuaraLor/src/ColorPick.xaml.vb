@@ -108,19 +108,20 @@ Public Class ColorPick
     End Sub
     Dim Oc As String = ""
     Private Sub GetR_ValueChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Double))
-        ' True when the composed colour matches the selected colour, so SetColor reports the
-        ' listed name and colour instead of the hex text.
-        SetColor(IIf(Color.FromRgb(GetR.Value, GetG.Value, GetB.Value) = SelColor.色彩, True, False))
+        SetColor()
     End Sub
     Private Sub GetG_ValueChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Double))
-        SetColor(IIf(Color.FromRgb(GetR.Value, GetG.Value, GetB.Value) = SelColor.色彩, True, False))
+        SetColor()
     End Sub
     Private Sub GetB_ValueChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Double))
-        SetColor(IIf(Color.FromRgb(GetR.Value, GetG.Value, GetB.Value) = SelColor.色彩, True, False))
+        SetColor()
     End Sub
-    Private Sub SetColor(Optional 库 As Boolean = False)
+    Private Sub SetColor()
         ' Slider values are doubles in 0–255 and are narrowed to bytes here.
         Dim B As Color = Color.FromRgb(GetR.Value, GetG.Value, GetB.Value)
+        ' True when the composed colour matches the selected colour, so the listed name and colour
+        ' are reported instead of the hex text.
+        Dim 库 As Boolean = B = SelColor.色彩
         ShowColor.Background = New SolidColorBrush(B)
         SelC()
         ' Oc holds the last reported hex, so ReColor fires once per distinct colour even when
