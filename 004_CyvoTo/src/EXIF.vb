@@ -71,10 +71,10 @@ Public Class EXIF
 
                     If frame IsNot Nothing Then
                         If extName = "PNG" Then
-                            Dim writer As BitmapMetadata = TryCast(frame.Metadata.Clone(), BitmapMetadata)
-                            writer.SetQuery("/Text/Description", comments)
+                            Dim metadata As BitmapMetadata = TryCast(frame.Metadata.Clone(), BitmapMetadata)
+                            metadata.SetQuery("/Text/Description", comments)
                             Dim pngEncoder As BitmapEncoder = New PngBitmapEncoder()
-                            pngEncoder.Frames.Add(BitmapFrame.Create(frame, frame.Thumbnail, writer, frame.ColorContexts))
+                            pngEncoder.Frames.Add(BitmapFrame.Create(frame, frame.Thumbnail, metadata, frame.ColorContexts))
                             Using fs As Stream = File.Open(imageFlePath, FileMode.Create, FileAccess.ReadWrite)
                                 ''保存图片
                                 pngEncoder.Save(fs)
