@@ -72,6 +72,10 @@ Public Class CyvoToTests
         p.Mpoint = New Windows.Point(5, 6)
         p.MPath()
         Assert.Equal("M 105 106l 10 20A 30 40 0 0 1 205 306Z", 结果)
+        ' Pairs that repeat a command without its letter are kept; after m they are l.
+        p.Content = "m 100 100 10 20 L 1 2 3 4"
+        p.MPath()
+        Assert.Equal("M 105 106l 10 20L 6 8L 8 10", 结果)
         Dim 原 = Threading.Thread.CurrentThread.CurrentCulture
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
         Try

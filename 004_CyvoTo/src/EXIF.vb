@@ -31,7 +31,7 @@ Public Class EXIF
             Dim item As PropertyItem = srcBitmap.PropertyItems(0)
             item.Id = id
             item.Type = Type.PropertyTagTypeByte
-            item.Value = System.Text.Encoding.GetEncoding("ascii").GetBytes(value)
+            item.Value = System.Text.Encoding.UTF8.GetBytes(value)
             item.Len = item.Value.Length
             srcBitmap.SetPropertyItem(item)
             srcBitmap.Save(p)
@@ -41,7 +41,7 @@ Public Class EXIF
             Try
                 Dim srcBitmap As Image = Image.FromFile(p)
                 Dim item As PropertyItem = srcBitmap.GetPropertyItem(id)
-                Dim text As String = System.Text.Encoding.GetEncoding("ascii").GetString(item.Value)
+                Dim text As String = System.Text.Encoding.UTF8.GetString(item.Value)
                 srcBitmap.Dispose()
                 Return text
             Catch ex As Exception
@@ -154,9 +154,9 @@ Public Class EXIF
                     If readBitmapMetadata IsNot Nothing Then
 
                         Try
-                            Dim commentBytes As Byte() = System.Text.Encoding.Default.GetBytes(readBitmapMetadata.GetQuery("/Text/Description").ToString)
+                            Dim commentBytes As Byte() = System.Text.Encoding.UTF8.GetBytes(readBitmapMetadata.GetQuery("/Text/Description").ToString)
 
-                            bitmapComments = System.Text.Encoding.GetEncoding("ascii").GetString(commentBytes)
+                            bitmapComments = System.Text.Encoding.UTF8.GetString(commentBytes)
                         Catch ex As Exception
 
                         End Try
@@ -236,8 +236,8 @@ Public Class EXIF
 
                     Dim xreadBitmapMetadata As BitmapMetadata = TryCast(readBitmapFrame.Metadata.Clone(), BitmapMetadata)
                     If xreadBitmapMetadata IsNot Nothing Then
-                        Dim commentBytes As Byte() = System.Text.Encoding.Default.GetBytes(If(xreadBitmapMetadata.GetQuery("/app1/ifd/exif:{uint=37510}"), "").ToString)
-                        bitmapComments = System.Text.Encoding.GetEncoding("ascii").GetString(commentBytes)
+                        Dim commentBytes As Byte() = System.Text.Encoding.UTF8.GetBytes(If(xreadBitmapMetadata.GetQuery("/app1/ifd/exif:{uint=37510}"), "").ToString)
+                        bitmapComments = System.Text.Encoding.UTF8.GetString(commentBytes)
                     End If
                 End If
             End If
@@ -272,8 +272,8 @@ Public Class EXIF
                             bitmapComments = xreadBitmapMetadata.GetQuery("/Text/Description")
                         Else
                             str = If(xreadBitmapMetadata.GetQuery("/app1/ifd/exif:{uint=37510}"), "")
-                            Dim commentBytes As Byte() = System.Text.Encoding.Default.GetBytes(str)
-                            bitmapComments = System.Text.Encoding.GetEncoding("ascii").GetString(commentBytes)
+                            Dim commentBytes As Byte() = System.Text.Encoding.UTF8.GetBytes(str)
+                            bitmapComments = System.Text.Encoding.UTF8.GetString(commentBytes)
                         End If
                     End If
                 End If

@@ -235,9 +235,36 @@ Public Class SvgPath
         text = text.Replace(",", " ")
         text = text.Replace("-", " -")
         text = Regex.Replace(text, "\s+", " ")
+        ' Numbers that repeat a command without its letter get the letter again, as in SVG.
+        text = Regex.Replace(text, RStr, Function(mt) 分组(mt.Value))
         ' A path's first m is absolute, as in SVG, so it is written M.
         text = Regex.Replace(text, "^\s*m", "M")
         Return text
+    End Function
+    ''' <summary>
+    ''' Writes the letter of one command before each of its groups of numbers. After M or m the
+    ''' further pairs are L or l. A group too short is left for Arr to throw on, as before.
+    ''' </summary>
+    Private Shared Function 分组(ByVal text As String) As String
+        Dim key As String = Mid(text, 1, 1)
+        Dim n As Integer
+        Select Case UCase(key)
+            Case "H", "V" : n = 1
+            Case "M", "L", "T" : n = 2
+            Case "S", "Q" : n = 4
+            Case "C" : n = 6
+            Case "A" : n = 7
+            Case Else : Return text
+        End Select
+        Dim 数 As String() = Split(Trim(Mid(text, 2)), " ")
+        If 数.Length <= n Then Return text
+        Dim result As String = ""
+        For i As Integer = 0 To 数.Length - 1 Step n
+            result &= key & " " & String.Join(" ", 数, i, Math.Min(n, 数.Length - i)) & " "
+            If key = "M" Then key = "L"
+            If key = "m" Then key = "l"
+        Next
+        Return result
     End Function
     ''' <summary>
     ''' Splits one match into its letter and its numbers, read with a dot as the decimal point
@@ -417,8 +444,8 @@ Public Class SvgPath
         Public Sub New(ByVal cmd As Act)
             Key = "M"
             Key = cmd.Key
-            ' Each item is a number from Arr. A missing item throws, and numbers beyond the two read are
-            ' ignored.
+            ' Each item is a number from Arr. A missing item throws; Sort has given each further pair
+            ' its own letter.
             X = cmd.Arr(0)
             Y = cmd.Arr(1)
         End Sub
