@@ -154,9 +154,7 @@ Public Class EXIF
                     If readBitmapMetadata IsNot Nothing Then
 
                         Try
-                            Dim commentBytes As Byte() = System.Text.Encoding.UTF8.GetBytes(readBitmapMetadata.GetQuery("/Text/Description").ToString)
-
-                            bitmapComments = System.Text.Encoding.UTF8.GetString(commentBytes)
+                            bitmapComments = readBitmapMetadata.GetQuery("/Text/Description").ToString
                         Catch ex As Exception
 
                         End Try
@@ -236,8 +234,7 @@ Public Class EXIF
 
                     Dim xreadBitmapMetadata As BitmapMetadata = TryCast(readBitmapFrame.Metadata.Clone(), BitmapMetadata)
                     If xreadBitmapMetadata IsNot Nothing Then
-                        Dim commentBytes As Byte() = System.Text.Encoding.UTF8.GetBytes(If(xreadBitmapMetadata.GetQuery("/app1/ifd/exif:{uint=37510}"), "").ToString)
-                        bitmapComments = System.Text.Encoding.UTF8.GetString(commentBytes)
+                        bitmapComments = If(xreadBitmapMetadata.GetQuery("/app1/ifd/exif:{uint=37510}"), "").ToString
                     End If
                 End If
             End If
@@ -272,8 +269,7 @@ Public Class EXIF
                             bitmapComments = xreadBitmapMetadata.GetQuery("/Text/Description")
                         Else
                             str = If(xreadBitmapMetadata.GetQuery("/app1/ifd/exif:{uint=37510}"), "")
-                            Dim commentBytes As Byte() = System.Text.Encoding.UTF8.GetBytes(str)
-                            bitmapComments = System.Text.Encoding.UTF8.GetString(commentBytes)
+                            bitmapComments = str
                         End If
                     End If
                 End If
